@@ -1,0 +1,28 @@
+Public Class RoomRead
+    Public Const DrawingAborted As String = "Rajzolás megszakítva"
+    Public Const FormTitle As String = "Helyiségek beolvasása"
+    Public Const ButtonReadText As String = "XML fájl beolvasása"
+    Public Const NameColumnText As String = "Név"
+    Public Const AreaColumnText As String = "Terület (m²)"
+    Public Const HeightColumnText As String = "Magasság (m)"
+    Public Const DrawColumnButtonText As String = "Lehelyez"
+    Public Const RefreshColumnButtonText As String = "Frissít"
+    Public Const FunctionText As String = "Funkció"
+    Public Const CoolingTempText As String = "Nyári belső hőmérséklet (°C)"
+    Public Const OuterTempText As String = "Téli külső hőmérséklet (°C)"
+    Public Const InnerTempText As String = "Téli belső hőmérséklet (°C)"
+
+    Public Const ReadError As String = "Hibás XML! Azonos azonosítójú helyiségek!"
+    Public Const AreaQ As String = "Kívánja megadni a helyiség kontúrját?"
+    Public Const AreaD As String = "Helyiség kontúr rajzolása"
+    Public Const RoomNumberInput As String = "Kérem, adja meg a helyiség sorszámát!"
+    Public Const RoomModSucc As String = "A módosítás megtörtént"
+    Public Const RoomModFail As String = "A módosítás nem sikerült teljesen"
+
+    Public Const RoomDataCorrectTitle As String = "Adatok megadása"
+    Public Const RoomDataCorrectPlanPipeRoomType As String = "Planpipe típus:"
+    Public Const RoomDataCorrectPlanPipeRoomTypeDesc As String = "Kérem, válassza ki a helyiség típusának ("
+    Public Const RoomDataCorrectPlanPipeRoomTypeDesc2 As String = "legmegfelelőbb Planpipe helyiségtípust!"
+    Public Const RoomDataCorrectPlanPipeRoomTypeNoData As String = "nincs adat!"
+    Public Const RoomDataCorrectTemperatureBottom As String = "Hőmérséklet alatta:"
+End Class

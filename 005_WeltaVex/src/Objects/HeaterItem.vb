@@ -1,0 +1,40 @@
+Option Compare Text
+
+Imports WeltaVex.Objects
+
+Namespace Objects
+''' <summary>
+''' Holds a drawing handle and a heated power value. This class has no setter or SetValue override
+''' for them.
+''' </summary>
+Public Class HeaterItem
+    Inherits Item
+#Region "Field Definitions"
+    Private m_Handle As Autodesk.AutoCAD.DatabaseServices.Handle
+    Private m_HeatedPower As Double
+#End Region
+
+#Region "Constructor"
+    Public Sub New(ByVal aOwner As Wrapper, ByVal aIndex As Integer)
+        MyBase.New(aOwner, aIndex)
+    End Sub
+#End Region
+
+#Region "Property Definitions"
+    <WrapperProperty()> _
+    Public ReadOnly Property Handle() As Autodesk.AutoCAD.DatabaseServices.Handle
+        Get
+            Handle = m_Handle
+        End Get
+    End Property
+
+    <WrapperProperty()> _
+    Public ReadOnly Property HeatedPower() As Double
+        Get
+            HeatedPower = m_HeatedPower
+        End Get
+    End Property
+#End Region
+
+End Class
+End Namespace

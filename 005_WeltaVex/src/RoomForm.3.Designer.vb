@@ -1,0 +1,4 @@
+Partial Public Class RoomForm
+    Inherits System.Windows.Forms.Form
+
+End Class
