@@ -1,0 +1,17 @@
+#!/usr/bin/env bash
+# Builds every part and runs the tests (Visual Basic xunit projects under tests/) under Mono and Xvfb.
+set -euo pipefail
+cd "$(dirname "$0")"
+export MONO_IOMAP=all
+dotnet build WeltaVex.slnx -c Release -nologo -clp:ErrorsOnly
+runner=~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe
+status=0 passed=0 failed=0
+for dll in tests/*/bin/Release/net48/*.Tests.dll; do
+  [ -e "$dll" ] || continue
+  xml=$(mktemp)
+  xvfb-run -a mono "$runner" "$dll" -noshadow -xml "$xml" || status=1
+  passed=$((passed + $(grep -o '<assembly [^>]*' "$xml" | grep -o ' passed="[0-9]*"' | grep -o '[0-9]*' || echo 0)))
+  failed=$((failed + $(grep -o '<assembly [^>]*' "$xml" | grep -o ' failed="[0-9]*"' | grep -o '[0-9]*' || echo 0)))
+done
+echo "$passed passed, $failed failed"
+exit $status
