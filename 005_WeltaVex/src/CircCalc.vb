@@ -47,7 +47,7 @@ Public Class CircCalc
         Dim r As Integer
         'lekérdezzük a fütési hőmérsékletet
         Dim actpipe As New circpipetable
-        Dim hwtemp As Integer = WeltaVex.ProjectMan.ProjectManager.bp.Project.GetProperty("HWTemperature")
+        Dim hwtemp As Integer = WeltaVex.ProjectMan.ProjectManager.Instance.Project.GetProperty("HWTemperature")
         ttable = New TemperatureTable(hwtemp)
         'berakjuk a családok átmérő listáját is inicializáljuk mindenféle másál cuccot is
 

@@ -73,19 +73,19 @@ Public Class ConnectionJig
     ''' </summary>
     Public Sub SetConnPoint(ByVal system1 As Integer, ByVal system2 As Integer, ByVal height As Double)
         m_Height = height
-        DrawingManager.bm.StartDrawing()
+        DrawingManager.Instance.StartDrawing()
         m_State = State.ConnPoint
         m_ConLLine = New Line(New Point3d(-_distance / 2, 0, height), New Point3d(-_distance / 2, -_offset, height))
-        DrawingManager.bm.SetLayer(m_ConLLine, system1)
+        DrawingManager.Instance.SetLayer(m_ConLLine, system1)
         m_ConLCircle = New Circle(New Point3d(-_distance / 2, -_offset, height), Autodesk.AutoCAD.Geometry.Vector3d.ZAxis, _radius)
-        DrawingManager.bm.SetLayer(m_ConLCircle, system1)
+        DrawingManager.Instance.SetLayer(m_ConLCircle, system1)
 
         m_ConRLine = New Line(New Point3d(_distance / 2, 0, height), New Point3d(_distance / 2, -_offset, height))
-        DrawingManager.bm.SetLayer(m_ConRLine, system2)
+        DrawingManager.Instance.SetLayer(m_ConRLine, system2)
         m_ConRCircle = New Circle(New Point3d(_distance / 2, -_offset, height), Autodesk.AutoCAD.Geometry.Vector3d.ZAxis, _radius)
-        DrawingManager.bm.SetLayer(m_ConRCircle, system2)
+        DrawingManager.Instance.SetLayer(m_ConRCircle, system2)
 
-        DrawingManager.bm.EndDrawing()
+        DrawingManager.Instance.EndDrawing()
     End Sub
 
     Public Sub SetConnDirection()
@@ -100,11 +100,11 @@ Public Class ConnectionJig
         Dim h As List(Of Handle) = New List(Of Handle)
         ' Handles come back in this fixed order: left line, left circle, right line, right circle.
         ' The cache is committed once, after all four.
-        h.Add(WrapperCache.bq.AddToBlockTable(doc, m_ConLLine).Handle)
-        h.Add(WrapperCache.bq.AddToBlockTable(doc, m_ConLCircle).Handle)
-        h.Add(WrapperCache.bq.AddToBlockTable(doc, m_ConRLine).Handle)
-        h.Add(WrapperCache.bq.AddToBlockTable(doc, m_ConRCircle).Handle)
-        WrapperCache.bq.CommitCache(doc)
+        h.Add(WrapperCache.Instance.AddToBlockTable(doc, m_ConLLine).Handle)
+        h.Add(WrapperCache.Instance.AddToBlockTable(doc, m_ConLCircle).Handle)
+        h.Add(WrapperCache.Instance.AddToBlockTable(doc, m_ConRLine).Handle)
+        h.Add(WrapperCache.Instance.AddToBlockTable(doc, m_ConRCircle).Handle)
+        WrapperCache.Instance.CommitCache(doc)
         Return h.ToArray
     End Function
 

@@ -105,10 +105,10 @@ Public Class DocumentReplacer
                 Dim doc As Autodesk.AutoCAD.ApplicationServices.Document = ls.Item(sheet.Handle)
                 ' Every model-space object goes through insert. Objects already reached
                 ' through a connection from an earlier one return their existing replacer.
-                Using bt As Autodesk.AutoCAD.DatabaseServices.BlockTable = TryCast(Objects.WrapperCache.bq.GetDBObject(doc, doc.Database.BlockTableId), Autodesk.AutoCAD.DatabaseServices.BlockTable)
-                    Using btr As Autodesk.AutoCAD.DatabaseServices.BlockTableRecord = TryCast(Objects.WrapperCache.bq.GetDBObject(doc, bt(Autodesk.AutoCAD.DatabaseServices.BlockTableRecord.ModelSpace)), Autodesk.AutoCAD.DatabaseServices.BlockTableRecord)
+                Using bt As Autodesk.AutoCAD.DatabaseServices.BlockTable = TryCast(Objects.WrapperCache.Instance.GetDBObject(doc, doc.Database.BlockTableId), Autodesk.AutoCAD.DatabaseServices.BlockTable)
+                    Using btr As Autodesk.AutoCAD.DatabaseServices.BlockTableRecord = TryCast(Objects.WrapperCache.Instance.GetDBObject(doc, bt(Autodesk.AutoCAD.DatabaseServices.BlockTableRecord.ModelSpace)), Autodesk.AutoCAD.DatabaseServices.BlockTableRecord)
                         For Each oid As Autodesk.AutoCAD.DatabaseServices.ObjectId In btr
-                            Using obj As Autodesk.AutoCAD.DatabaseServices.DBObject = Objects.WrapperCache.bq.GetDBObject(doc, oid)
+                            Using obj As Autodesk.AutoCAD.DatabaseServices.DBObject = Objects.WrapperCache.Instance.GetDBObject(doc, oid)
                                 insert(floor.Handle, sheet.Handle, obj.Handle, doc)
                             End Using
                         Next
@@ -311,7 +311,7 @@ Public Class DocumentReplacer
     ''' not set, so the caller records that connection with no neighbour.
     ''' </summary>
     Private Function insertPipeSystemWithConnection(ByVal floor_handle As String, ByVal handle As String, ByVal h As Autodesk.AutoCAD.DatabaseServices.Handle, ByVal cIndex As Integer, ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document, ByVal sys As Integer, ByRef psr As PipeSystemReplacer, ByRef weight As Integer) As Boolean
-        Dim w As Objects.Wrapper = Objects.WrapperCache.bq.Retrieve(doc, h, False)
+        Dim w As Objects.Wrapper = Objects.WrapperCache.Instance.Retrieve(doc, h, False)
 
         If w Is Nothing OrElse Not TypeOf w Is Objects.PipeSystem Then
             Return False
@@ -458,7 +458,7 @@ Public Class DocumentReplacer
     ''' no wrapper return Nothing, so a connection to them is stored without a neighbour.
     ''' </summary>
     Private Function insert(ByVal floor_handle As String, ByVal handle As String, ByVal h As Autodesk.AutoCAD.DatabaseServices.Handle, ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document) As PipeSystemReplacer
-        Dim wr As Objects.Wrapper = Objects.WrapperCache.bq.Retrieve(doc, h, False)
+        Dim wr As Objects.Wrapper = Objects.WrapperCache.Instance.Retrieve(doc, h, False)
         If TypeOf wr Is Objects.Room Then
             Me.insertRoom(floor_handle, handle, wr)
             Return Nothing
@@ -608,12 +608,12 @@ Public Class DocumentReplacer
                     ' and leaves the lists short.
                     Try
 
-                        Objects_Properties.Item(nps).Add(CType(Objects.WrapperCache.bq.Retrieve(doc, CType(ps, Objects.Equipment).Room, False), Objects.Room).RoomNumber)
-                        Objects_Properties.Item(nps).Add(CType(Objects.WrapperCache.bq.Retrieve(doc, CType(ps, Objects.Equipment).Room, False), Objects.Room).RoomName)
+                        Objects_Properties.Item(nps).Add(CType(Objects.WrapperCache.Instance.Retrieve(doc, CType(ps, Objects.Equipment).Room, False), Objects.Room).RoomNumber)
+                        Objects_Properties.Item(nps).Add(CType(Objects.WrapperCache.Instance.Retrieve(doc, CType(ps, Objects.Equipment).Room, False), Objects.Room).RoomName)
 
-                        Objects_Properties2.Item(nps).Add(CType(Objects.WrapperCache.bq.Retrieve(doc, CType(ps, Objects.Equipment).Room, False), Objects.Room).Temperature)
-                        Objects_Properties2.Item(nps).Add(CType(Objects.WrapperCache.bq.Retrieve(doc, CType(ps, Objects.Equipment).Room, False), Objects.Room).OuterTemperature)
-                        Objects_Properties.Item(nps).Add(CType(Objects.WrapperCache.bq.Retrieve(doc, CType(ps, Objects.Equipment).Room, False), Objects.Room).FloorTemperature)
+                        Objects_Properties2.Item(nps).Add(CType(Objects.WrapperCache.Instance.Retrieve(doc, CType(ps, Objects.Equipment).Room, False), Objects.Room).Temperature)
+                        Objects_Properties2.Item(nps).Add(CType(Objects.WrapperCache.Instance.Retrieve(doc, CType(ps, Objects.Equipment).Room, False), Objects.Room).OuterTemperature)
+                        Objects_Properties.Item(nps).Add(CType(Objects.WrapperCache.Instance.Retrieve(doc, CType(ps, Objects.Equipment).Room, False), Objects.Room).FloorTemperature)
 
 
                     Catch ex As Exception
@@ -675,7 +675,7 @@ Public Class DocumentReplacer
     End Function
 
     Public Function getEntity(ByVal psr As PipeSystemReplacer) As Autodesk.AutoCAD.DatabaseServices.Entity
-        Return Objects.WrapperCache.bq.GetDBObject(psr.Doc, psr.PipeSystem.Handle)
+        Return Objects.WrapperCache.Instance.GetDBObject(psr.Doc, psr.PipeSystem.Handle)
     End Function
 
     Public Sub sendError(ByVal psr As PipeSystemReplacer, ByVal msg As String)
@@ -734,10 +734,10 @@ Public Class DocumentReplacer
         circle.Layer = layer
         ' Drawn in the current space of psr's document, which is paper space when that is
         ' current.
-        Using ms As Autodesk.AutoCAD.DatabaseServices.BlockTableRecord = Objects.WrapperCache.bq.GetDBObject(psr.Doc, _
+        Using ms As Autodesk.AutoCAD.DatabaseServices.BlockTableRecord = Objects.WrapperCache.Instance.GetDBObject(psr.Doc, _
                                                                                                              psr.Doc.Database.CurrentSpaceId)
             ms.UpgradeOpen()
-            Objects.WrapperCache.bq.AddToBlockTableRecord(psr.Doc, ms, circle)
+            Objects.WrapperCache.Instance.AddToBlockTableRecord(psr.Doc, ms, circle)
             circle.Layer = layer
         End Using
     End Sub
@@ -749,9 +749,9 @@ Public Class DocumentReplacer
         }
 
         mtext.Layer = layer
-        Using ms As Autodesk.AutoCAD.DatabaseServices.BlockTableRecord = Objects.WrapperCache.bq.GetDBObject(psr.Doc, psr.Doc.Database.CurrentSpaceId)
+        Using ms As Autodesk.AutoCAD.DatabaseServices.BlockTableRecord = Objects.WrapperCache.Instance.GetDBObject(psr.Doc, psr.Doc.Database.CurrentSpaceId)
             ms.UpgradeOpen()
-            Objects.WrapperCache.bq.AddToBlockTableRecord(psr.Doc, ms, mtext)
+            Objects.WrapperCache.Instance.AddToBlockTableRecord(psr.Doc, ms, mtext)
             mtext.Layer = layer
         End Using
 
@@ -788,7 +788,7 @@ Public Class DocumentReplacer
         ' keeps its colour.
         If Not isLayerExists(doc, name) Then
             Dim ltr As New Autodesk.AutoCAD.DatabaseServices.LayerTableRecord
-            Objects.WrapperCache.bq.AddToSymbolTable(doc, doc.Database.LayerTableId, ltr)
+            Objects.WrapperCache.Instance.AddToSymbolTable(doc, doc.Database.LayerTableId, ltr)
             ltr.Name = name
             ltr.Color = Autodesk.AutoCAD.Colors.Color.FromColorIndex(Autodesk.AutoCAD.Colors.ColorMethod.ByLayer, col)
         End If
@@ -799,10 +799,10 @@ Public Class DocumentReplacer
     ''' the same name counts as missing.
     ''' </summary>
     Public Shared Function isLayerExists(ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document, ByVal name As String) As Boolean
-        Using lt As Autodesk.AutoCAD.DatabaseServices.LayerTable = Objects.WrapperCache.bq.GetDBObject(doc, doc.Database.LayerTableId)
+        Using lt As Autodesk.AutoCAD.DatabaseServices.LayerTable = Objects.WrapperCache.Instance.GetDBObject(doc, doc.Database.LayerTableId)
             For Each oid As Autodesk.AutoCAD.DatabaseServices.ObjectId In lt
 
-                Using ltr As Autodesk.AutoCAD.DatabaseServices.LayerTableRecord = Objects.WrapperCache.bq.GetDBObject(doc, oid)
+                Using ltr As Autodesk.AutoCAD.DatabaseServices.LayerTableRecord = Objects.WrapperCache.Instance.GetDBObject(doc, oid)
                     ltr.UpgradeOpen()
                     If ltr.Name.ToUpper = name.ToUpper Then
                         If Not ltr.IsErased Then

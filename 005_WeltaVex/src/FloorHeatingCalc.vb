@@ -284,9 +284,9 @@ Public Class FloorHeatingCalc
         Else
             Try
                 If cooling Then
-                    Return CDbl(ProjectManager.bp.Project.GetProperty("CC_Forw"))
+                    Return CDbl(ProjectManager.Instance.Project.GetProperty("CC_Forw"))
                 Else
-                    Return CDbl(ProjectManager.bp.Project.GetProperty("FH_Forw"))
+                    Return CDbl(ProjectManager.Instance.Project.GetProperty("FH_Forw"))
                 End If
             Catch ex As Autodesk.AutoCAD.Runtime.Exception
                 Return 0
@@ -304,9 +304,9 @@ Public Class FloorHeatingCalc
         Else
             Try
                 If cooling Then
-                    Return CDbl(ProjectManager.bp.Project.GetProperty("CC_Bacw"))
+                    Return CDbl(ProjectManager.Instance.Project.GetProperty("CC_Bacw"))
                 Else
-                    Return CDbl(ProjectManager.bp.Project.GetProperty("FH_Bacw"))
+                    Return CDbl(ProjectManager.Instance.Project.GetProperty("FH_Bacw"))
                 End If
             Catch ex As Autodesk.AutoCAD.Runtime.Exception
                 Return 0
@@ -1232,10 +1232,10 @@ Public Class FloorHeatingCalc
         Dim actualpc As Integer
         Dim result As Integer = 1
         Try
-            If Not ProjectManager.bp.CheckProject() Then Return 0
-            ProjectManager.bp.Project.Lock()
+            If Not ProjectManager.Instance.CheckProject() Then Return 0
+            ProjectManager.Instance.Project.Lock()
             Try
-                Dim cla As New ProjectMan.ProjectManager.LevelSheets(ProjectMan.ProjectManager.bp.Project)
+                Dim cla As New ProjectMan.ProjectManager.LevelSheets(ProjectMan.ProjectManager.Instance.Project)
                 cla.Start()
                 Try
                     For Each slev As String In cla.Sheets
@@ -1248,20 +1248,20 @@ Public Class FloorHeatingCalc
                 End Try
 
                 ' A fresh sheet set is opened so the calculation sees the joined pipes.
-                cla = New ProjectMan.ProjectManager.LevelSheets(ProjectMan.ProjectManager.bp.Project)
+                cla = New ProjectMan.ProjectManager.LevelSheets(ProjectMan.ProjectManager.Instance.Project)
                 cla.Start()
                 Try
 
                     'Régi hibák törlése
-                    For Each floor As Project.Floor In ProjectMan.ProjectManager.bp.Project.Floors
-                        For Each sheet As Project.Sheet In ProjectMan.ProjectManager.bp.Project.Sheets(floor.Handle)
+                    For Each floor As Project.Floor In ProjectMan.ProjectManager.Instance.Project.Floors
+                        For Each sheet As Project.Sheet In ProjectMan.ProjectManager.Instance.Project.Sheets(floor.Handle)
                             ' Markers from the previous run are removed before new errors are
                             ' drawn.
                             AcadHelper.RemoveEntities(cla(sheet.Handle), "_HCAD_ERROR")
                         Next
                     Next
 
-                    Dim doc As New DocumentReplacer(ProjectMan.ProjectManager.bp.Project, cla, True)
+                    Dim doc As New DocumentReplacer(ProjectMan.ProjectManager.Instance.Project, cla, True)
                     Using doc
                         If FHCalc(doc, pccount, actualpc) = 0 Then
                             result = 0
@@ -1276,10 +1276,10 @@ Public Class FloorHeatingCalc
                     Throw
                 End Try
             Finally
-                ProjectMan.ProjectManager.bp.Project.Unlock()
+                ProjectMan.ProjectManager.Instance.Project.Unlock()
             End Try
         Catch ex As System.Exception
-            ErrorHandler.bn.ErrorMessage(ex, MsgBoxStyle.OkOnly)
+            ErrorHandler.Instance.ErrorMessage(ex, MsgBoxStyle.OkOnly)
             Return 0
         End Try
         Return result

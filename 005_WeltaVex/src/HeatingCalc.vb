@@ -84,14 +84,14 @@ Public Class HeatingCalc
     ''' </summary>
     Public Function HeatingCalcMain(ByVal isCool As Boolean, ByRef returnstring As String, ByRef outputt As Hashtable, ByRef pipet As Hashtable, ByRef fittingt As Hashtable, ByRef equipmentt As Hashtable, ByVal projectd As ProjectTable, ByRef actualpc As Integer, ByVal doc As DocumentReplacer, ByRef volthiba As Integer) As Integer
 
-        temperature_forward = ProjectManager.bp.Project.GetProperty("HC_Forw")
-        temperature_backward = ProjectManager.bp.Project.GetProperty("HC_Bacw")
+        temperature_forward = ProjectManager.Instance.Project.GetProperty("HC_Forw")
+        temperature_backward = ProjectManager.Instance.Project.GetProperty("HC_Bacw")
 
-        temperature_ccforward = ProjectManager.bp.Project.GetProperty("CC_Forw")
-        temperature_ccbackward = ProjectManager.bp.Project.GetProperty("CC_Bacw")
+        temperature_ccforward = ProjectManager.Instance.Project.GetProperty("CC_Forw")
+        temperature_ccbackward = ProjectManager.Instance.Project.GetProperty("CC_Bacw")
 
-        calculation_velocity = ProjectManager.bp.Project.GetProperty("HeatingCalcVelocity")
-        heatingstrangvelocity = ProjectManager.bp.Project.GetProperty("HeatingStrangVelocity")
+        calculation_velocity = ProjectManager.Instance.Project.GetProperty("HeatingCalcVelocity")
+        heatingstrangvelocity = ProjectManager.Instance.Project.GetProperty("HeatingStrangVelocity")
 
         outputtables = outputt
         pipetables = pipet

@@ -11,10 +11,10 @@ Public Class Labeller
     Dim doc As Document = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
 
     Try
-      Objects.WrapperCache.Cache.StartCache(doc)
+      Objects.WrapperCache.Instance.StartCache(doc)
 
       Dim layer As String = "_PL_LABEL_RADIATOR"
-      Objects.WrapperCache.Cache.CreateLayer(doc, layer, System.Drawing.Color.Magenta)
+      Objects.WrapperCache.Instance.CreateLayer(doc, layer, System.Drawing.Color.Magenta)
       ' Earlier labels on this layer are removed first, so running the command again replaces
       ' labels instead of stacking duplicates.
       AcadHelper.RemoveEntities(doc, layer)
@@ -27,7 +27,7 @@ Public Class Labeller
 
       For Each id As ObjectId In ids
 
-        Dim wr As Objects.Wrapper = Objects.WrapperCache.Cache.Retrieve(doc, id, False)
+        Dim wr As Objects.Wrapper = Objects.WrapperCache.Instance.Retrieve(doc, id, False)
         If TypeOf wr Is Objects.Radiator Then
           Dim rad As Objects.Radiator = wr
 
@@ -48,10 +48,10 @@ Public Class Labeller
           ent.TextHeight = 125.0
           ent.Layer = layer
 
-          Using bt As BlockTable = Objects.WrapperCache.Cache.GetDBObject(doc, doc.Database.BlockTableId), _
-            btr As BlockTableRecord = Objects.WrapperCache.Cache.GetDBObject(doc, bt(BlockTableRecord.ModelSpace))
+          Using bt As BlockTable = Objects.WrapperCache.Instance.GetDBObject(doc, doc.Database.BlockTableId), _
+            btr As BlockTableRecord = Objects.WrapperCache.Instance.GetDBObject(doc, bt(BlockTableRecord.ModelSpace))
 
-            Objects.WrapperCache.Cache.AddToBlockTable(doc, ent)
+            Objects.WrapperCache.Instance.AddToBlockTable(doc, ent)
           End Using
 
         End If
@@ -64,11 +64,11 @@ Public Class Labeller
 
       pm.Stop()
 
-      Objects.WrapperCache.Cache.EndCache(doc)
+      Objects.WrapperCache.Instance.EndCache(doc)
 
     Catch ex As System.Exception
       ' Any exception discards the cached changes before the message is shown.
-      Objects.WrapperCache.Cache.AbortCache(doc)
+      Objects.WrapperCache.Instance.AbortCache(doc)
       ErrorHandler.Instance.ErrorMessage(ex, MsgBoxStyle.OkOnly)
     End Try
 
@@ -78,12 +78,12 @@ Public Class Labeller
   Public Sub LabelEquipment()
     Dim doc As Document = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
 
-    Objects.WrapperCache.Cache.StartCache(doc)
+    Objects.WrapperCache.Instance.StartCache(doc)
 
     Try
 
       Dim layer As String = "_PL_LABEL_EN"
-      Objects.WrapperCache.Cache.CreateLayer(doc, layer, System.Drawing.Color.Red)
+      Objects.WrapperCache.Instance.CreateLayer(doc, layer, System.Drawing.Color.Red)
       AcadHelper.RemoveEntities(doc, layer)
 
       ' Annotation text is looked up by equipment TypeId in the TypeIdAnnotation table.
@@ -97,7 +97,7 @@ Public Class Labeller
       Dim ids As ObjectIdCollection = AcadHelper.GetEntities(doc, "")
       For Each id As ObjectId In ids
 
-        Dim wr As Objects.Wrapper = Objects.WrapperCache.Cache.Retrieve(doc, id, False)
+        Dim wr As Objects.Wrapper = Objects.WrapperCache.Instance.Retrieve(doc, id, False)
         If TypeOf wr Is Objects.Equipment Then
           Dim idx As Database.Table.Index = annotationTable.GetIndex("TypeID", "TypeID")
           idx.SetFilter(CType(wr, Objects.Equipment).TypeId)
@@ -109,9 +109,9 @@ Public Class Labeller
             mtext.Layer = layer
             mtext.Contents = CStr(idx.FilterDataSet.Fields.FieldByName("Annotation").Value)
             mtext.TextHeight = 125.0
-            Objects.WrapperCache.Cache.AddToBlockTable(doc, mtext)
+            Objects.WrapperCache.Instance.AddToBlockTable(doc, mtext)
 
-            Dim br As BlockReference = Objects.WrapperCache.Cache.GetDBObject(doc, wr.Handle)
+            Dim br As BlockReference = Objects.WrapperCache.Instance.GetDBObject(doc, wr.Handle)
             ' The text is created at the origin. Displacing it by the vector from the origin to
             ' the block position moves it onto the insertion point.
             mtext.TransformBy(Matrix3d.Displacement(Point3d.Origin.GetVectorTo(br.Position)))
@@ -119,11 +119,11 @@ Public Class Labeller
         End If
       Next
 
-      Objects.WrapperCache.Cache.EndCache(doc)
+      Objects.WrapperCache.Instance.EndCache(doc)
 
 
     Catch ex As Autodesk.AutoCAD.Runtime.Exception
-      Objects.WrapperCache.Cache.AbortCache(doc)
+      Objects.WrapperCache.Instance.AbortCache(doc)
       ErrorHandler.Instance.ErrorMessage(ex, MsgBoxStyle.OkOnly)
     End Try
   End Sub

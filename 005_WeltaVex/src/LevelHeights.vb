@@ -70,7 +70,7 @@ Public Class LevelHeights
         FormSupport.FillComboBox(FamilyComboBox, "pipefamily", "familyid", "family", True)
 
         'A beállítási adatok átvele
-        If ProjectManager.bp.Project Is Nothing Then
+        If ProjectManager.Instance.Project Is Nothing Then
             MsgBox("Kérem, hozzon létre vagy töltsön be egy projektet!")
             Me.Close()
             Exit Sub
@@ -87,14 +87,14 @@ Public Class LevelHeights
         ' Grid layout that the closing checks rely on: each floor row (grey, read-only,
         ' DEFAULT_TAG, height in column 3) comes before its own sheet rows, which carry the sheet
         ' handle as tag.
-        For Each fl As Floor In ProjectManager.bp.Project.Floors
+        For Each fl As Floor In ProjectManager.Instance.Project.Floors
             Dim row As Integer = DataGridView1.Rows.Add()
             DataGridView1.Rows(row).ReadOnly = True
             DataGridView1.Rows(row).Cells("LevelColumn").Value = fl.Name
             DataGridView1.Rows(row).Cells(3).Value = fl.Height
             DataGridView1.Rows(row).Tag = DEFAULT_TAG
             DataGridView1.Rows(row).DefaultCellStyle.BackColor = Color.LightGray
-            For Each sh As Sheet In ProjectManager.bp.Project.Sheets(fl.Handle)
+            For Each sh As Sheet In ProjectManager.Instance.Project.Sheets(fl.Handle)
                 row = DataGridView1.Rows.Add()
                 DataGridView1.Rows(row).Cells("LevelColumn").Value = "      " & sh.Name
                 DataGridView1.Rows(row).Tag = sh.Handle

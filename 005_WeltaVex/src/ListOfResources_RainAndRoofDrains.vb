@@ -228,7 +228,7 @@ Public Class ListOfResources_RainAndRoofDrains
 
         '-----------------------------------------------
 
-        If CInt(ProjectMan.ProjectManager.cc.Project.GetProperty("VacuumRoofFixMode")) <> 2 Then
+        If CInt(ProjectMan.ProjectManager.Instance.Project.GetProperty("VacuumRoofFixMode")) <> 2 Then
 
             ' This whole fixing-hardware block is skipped when the project property
             ' VacuumRoofFixMode is 2.

@@ -50,7 +50,7 @@ Public Class PCEPPDForm
         m.Invoke(w, New Object() {"Diameter", Diameter})
         SetValues(w, m)
 
-        w.Modified(Drawing.DrawingManager.ActiveDrawing.Document)
+        w.Modified(Drawing.DrawingManager.Instance.Document)
 		Return DialogResult.OK
 	End Function
 

@@ -335,7 +335,7 @@ Public Class ReadRoom
                             rcor.RoomDataCorrect_RoomType = 0
                         End If
                         If VersionShift.ShowModal(rcor, True) = Windows.Forms.DialogResult.OK Then
-                            DrawingManager.bm.DrawRoomWW_NotPoly(GridView.Rows(e.RowIndex).Tag.ToString, Me.Label1.Text, GridView.Rows(e.RowIndex), areaseld, rcor.RoomDataCorrect_RoomNumber, rcor.RoomDataCorrect_RoomName, rcor.RoomDataCorrect_RoomType, rcor.RoomDataCorrect_FloorTemperature, isfail)
+                            DrawingManager.Instance.DrawRoomWW_NotPoly(GridView.Rows(e.RowIndex).Tag.ToString, Me.Label1.Text, GridView.Rows(e.RowIndex), areaseld, rcor.RoomDataCorrect_RoomNumber, rcor.RoomDataCorrect_RoomName, rcor.RoomDataCorrect_RoomType, rcor.RoomDataCorrect_FloorTemperature, isfail)
                         End If
                         Me.Show() ' mutassa ismét magát a ch_form-ja
                         GridView.ClearSelection()
@@ -350,7 +350,7 @@ Public Class ReadRoom
 
                     Else ' ha frissítés...
                         Dim isfail As Integer = 0
-                        DrawingManager.bm.EditRoomWW(GridView.Rows(e.RowIndex).Tag.ToString, Me.Label1.Text, GridView.Rows(e.RowIndex), areaseld, isfail)
+                        DrawingManager.Instance.EditRoomWW(GridView.Rows(e.RowIndex).Tag.ToString, Me.Label1.Text, GridView.Rows(e.RowIndex), areaseld, isfail)
                         ' Here isfail = 1 means the update succeeded.
                         If isfail = 1 Then
                             MessageBox.Show("A módosítás megtörtént", "WeltaVex", MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -376,9 +376,9 @@ Public Class ReadRoom
         Dim entities = AcadHelper.GetEntities(ad, "")
         Dim roomId As ObjectId
         For Each roomId In entities
-            Objects.WrapperCache.bq.StartCache(ad)
+            Objects.WrapperCache.Instance.StartCache(ad)
             Dim tmpWrp As Objects.Wrapper
-            tmpWrp = Objects.WrapperCache.bq.Retrieve(DrawingManager.bm.Document, roomId, False)
+            tmpWrp = Objects.WrapperCache.Instance.Retrieve(DrawingManager.Instance.Document, roomId, False)
             ' GetType Is matches Objects.Room exactly, so types derived from it are not collected.
             If Not tmpWrp Is Nothing AndAlso tmpWrp.GetType Is GetType(Objects.Room) Then ' a bázisgyűjtemény tartalmaz már erről az elemről képet
                 Dim room As Objects.Room = CType(tmpWrp, Objects.Room)
@@ -386,7 +386,7 @@ Public Class ReadRoom
                 Me.generatedrooms_path.Add(room.WWSourceFile)
                 Me.generatedrooms_id.Add(room.WWSourceItemID)
             End If
-            Objects.WrapperCache.bq.EndCache(ad)
+            Objects.WrapperCache.Instance.EndCache(ad)
         Next
 
     End Sub

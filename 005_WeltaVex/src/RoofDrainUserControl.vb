@@ -44,7 +44,7 @@ Public Class RoofDrainUserControl
             usedTypeId &= ".Overflow"
             newObj.SetValue("EmergencyOverFlow", True)
         End If
-        newObj.CreateCustomObject(p, Drawing.DrawingManager.bm.Document, usedTypeId, "0")
+        newObj.CreateCustomObject(p, Drawing.DrawingManager.Instance.Document, usedTypeId, "0")
 
         ObjectCreated(newObj)
 
@@ -58,7 +58,7 @@ Public Class RoofDrainUserControl
         MyBase.BeforeCommit(obj)
 
         Roof.SetRoofDrain(CType(obj, Objects.RoofDrain))
-        Roof.Modified(Drawing.DrawingManager.bm.Document)
+        Roof.Modified(Drawing.DrawingManager.Instance.Document)
         obj.SetValue("RoofDrainName", RoofDrainNameTextBox.Text)
 
         With CType(obj, Objects.RoofDrain)
@@ -71,8 +71,8 @@ Public Class RoofDrainUserControl
             drainLabelText &= .RoofDrainName
 
             ' The layer is created before the text is placed on it.
-            Objects.WrapperCache.bq.CreateLayer(Drawing.DrawingManager.bm.Document, "_PL_LABEL_RDMAIN", System.Drawing.Color.Red)
-            AcadHelper.AddText(.Position, drainLabelText, 125, PipeSys.RainDrain, Drawing.DrawingManager.bm.Document, "_PL_LABEL_RDMAIN")
+            Objects.WrapperCache.Instance.CreateLayer(Drawing.DrawingManager.Instance.Document, "_PL_LABEL_RDMAIN", System.Drawing.Color.Red)
+            AcadHelper.AddText(.Position, drainLabelText, 125, PipeSys.RainDrain, Drawing.DrawingManager.Instance.Document, "_PL_LABEL_RDMAIN")
 
         End With
 

@@ -26,8 +26,8 @@ Partial Public Class RoomForm
         Me.SelectWall(-1)
 
 
-        If ProjectManager.bp.Project IsNot Nothing Then
-            Dim prop As Object = ProjectManager.bp.Project.GetProperty("WinterTemperature")
+        If ProjectManager.Instance.Project IsNot Nothing Then
+            Dim prop As Object = ProjectManager.Instance.Project.GetProperty("WinterTemperature")
             If prop IsNot Nothing Then
                 OuterTemperature = CDbl(prop)
             Else
@@ -36,14 +36,14 @@ Partial Public Class RoomForm
 
             Dim hatchHandle As String = ""
             Dim boundaryHandle As String = ""
-            ProjectManager.bp.Project.GetHandlesOfDocument(Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument, hatchHandle, boundaryHandle)
+            ProjectManager.Instance.Project.GetHandlesOfDocument(Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument, hatchHandle, boundaryHandle)
             ' An empty hatch handle means the active drawing is not linked to a floor, so the last
             ' saved height is used.
             If Not hatchHandle = "" Then
-                Dim floor As Project.Floor = ProjectManager.bp.Project(hatchHandle)
+                Dim floor As Project.Floor = ProjectManager.Instance.Project(hatchHandle)
                 ' Room height is the floor height less the project's slab thickness, for example
                 ' 3000 - 300 = 2700.
-                RoomHeight = floor.Height - CInt(ProjectManager.bp.Project.GetProperty("Slab_thickness"))
+                RoomHeight = floor.Height - CInt(ProjectManager.Instance.Project.GetProperty("Slab_thickness"))
             Else
                 RoomHeight = m_SaveHeight
             End If

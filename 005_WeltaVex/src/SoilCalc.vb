@@ -285,7 +285,7 @@ Public Class SoilCalc
 
         Dim bt As Integer = 0
 
-        bt = ProjectManager.bp.Project.GetProperty("BuildingType")
+        bt = ProjectManager.Instance.Project.GetProperty("BuildingType")
         ' getkparam returns 0 when no buildingtype row matches. That makes every flow 0, and
         ' CalcRecursive then resizes no pipe. A missing buildingtype table throws out of this
         ' method.

@@ -40,7 +40,7 @@ Public Class SoilPipeForm
         FillComboBox(ComboBox_FixHold, dt, "id", "FixHold", "", False, "", "", Nothing, "", False)
 
         ' Must stay before reading the project property below, which needs an open project.
-        If ProjectMan.ProjectManager.bp.Project Is Nothing Then
+        If ProjectMan.ProjectManager.Instance.Project Is Nothing Then
             MsgBox("Nem tudok projektet megnyitni!")
             Close()
             Exit Sub
@@ -48,7 +48,7 @@ Public Class SoilPipeForm
 
         ' The project setting is read only on first use; later dialogs reuse the choice from the
         ' last OK close.
-        If LastFixing = -1 Then LastFixing = CInt(ProjectMan.ProjectManager.bp.Project.GetProperty("VacuumRoofFixMode"))
+        If LastFixing = -1 Then LastFixing = CInt(ProjectMan.ProjectManager.Instance.Project.GetProperty("VacuumRoofFixMode"))
         SetComboValue(ComboBox_FixHold, LastFixing)
 
         'kettős folyó rajzolása

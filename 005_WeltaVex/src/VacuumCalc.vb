@@ -145,13 +145,13 @@ Public Class VacuumCalc
         Pipe_RoofDrainhash.Clear()
         pressure_on_branches.Clear()
 
-        If ProjectMan.ProjectManager.bp.Project.GetProperty("VerticalBorder") IsNot Nothing Then
-            If CInt(ProjectMan.ProjectManager.bp.Project.GetProperty("VerticalBorder")) > 1 Then
-                verticalborder = CInt(ProjectMan.ProjectManager.bp.Project.GetProperty("VerticalBorder"))
+        If ProjectMan.ProjectManager.Instance.Project.GetProperty("VerticalBorder") IsNot Nothing Then
+            If CInt(ProjectMan.ProjectManager.Instance.Project.GetProperty("VerticalBorder")) > 1 Then
+                verticalborder = CInt(ProjectMan.ProjectManager.Instance.Project.GetProperty("VerticalBorder"))
             End If
         End If
 
-        ttable = New TemperatureTable(CInt(ProjectMan.ProjectManager.bp.Project.GetProperty("RainWaterTemperature")))
+        ttable = New TemperatureTable(CInt(ProjectMan.ProjectManager.Instance.Project.GetProperty("RainWaterTemperature")))
 
         ' FIRST SECTION: PROCESS PIPES
         ' Get firstpipeindex and the down pipe index (vertical run longer than the limit)

@@ -109,10 +109,10 @@ Namespace Drawing
             m_EdgeStr.StartPoint = m_Start
             m_Curve.EndPoint = m_End
             m_EdgeStr.EndPoint = m_End
-            DrawingManager.bm.SetLayer(m_Curve, m_System)
-            WeltaVex.Objects.WrapperCache.bq.AddToBlockTable(DrawingManager.bm.Document, m_Curve)
+            DrawingManager.Instance.SetLayer(m_Curve, m_System)
+            WeltaVex.Objects.WrapperCache.Instance.AddToBlockTable(DrawingManager.Instance.Document, m_Curve)
             m_Curve.Draw()
-            DrawingManager.bm.UpdateLayer(m_Curve)
+            DrawingManager.Instance.UpdateLayer(m_Curve)
         End Sub
 
 
@@ -147,10 +147,10 @@ Namespace Drawing
             m_EdgeStr.StartPoint = m_Start
             m_Curve.EndPoint = m_End
             m_EdgeStr.EndPoint = m_End
-            DrawingManager.bm.SetLayer(m_Curve, m_System)
-            WeltaVex.Objects.WrapperCache.bq.AddToBlockTable(DrawingManager.bm.Document, m_Curve)
+            DrawingManager.Instance.SetLayer(m_Curve, m_System)
+            WeltaVex.Objects.WrapperCache.Instance.AddToBlockTable(DrawingManager.Instance.Document, m_Curve)
             m_Curve.Draw()
-            DrawingManager.bm.UpdateLayer(m_Curve)
+            DrawingManager.Instance.UpdateLayer(m_Curve)
         End Sub
 
 
@@ -159,8 +159,8 @@ Namespace Drawing
             m_State = State.Arc
             m_Curve = New Arc
             m_EdgeStr.Handle = m_Curve.Handle
-            DrawingManager.bm.SetLayer(m_Curve, m_System)
-            WeltaVex.Objects.WrapperCache.bq.AddToBlockTable(DrawingManager.bm.Document, m_Curve)
+            DrawingManager.Instance.SetLayer(m_Curve, m_System)
+            WeltaVex.Objects.WrapperCache.Instance.AddToBlockTable(DrawingManager.Instance.Document, m_Curve)
             UpdateArc()
         End Sub
 
@@ -171,7 +171,7 @@ Namespace Drawing
             m_Text.Contents = text
             m_Text.SetDatabaseDefaults()
             m_Text.TextHeight = size
-            DrawingManager.bm.SetLayer(m_Text, m_System)
+            DrawingManager.Instance.SetLayer(m_Text, m_System)
         End Sub
 
         ''' <summary>
@@ -183,16 +183,16 @@ Namespace Drawing
             m_State = State.ConnPoint
             m_d = d
             m_ConLLine = New Line(New Point3d(-d / 2, 0, 0), New Point3d(-d / 2, -CONN_DISTANCE, 0))
-            DrawingManager.bm.SetLayer(m_ConLLine, 6)
+            DrawingManager.Instance.SetLayer(m_ConLLine, 6)
 
             m_ConLCircle = New Circle(New Point3d(-d / 2, -CONN_DISTANCE, 0), Vector3d.ZAxis, CONN_RADIUS)
-            DrawingManager.bm.SetLayer(m_ConLCircle, 6)
+            DrawingManager.Instance.SetLayer(m_ConLCircle, 6)
 
             m_ConRLine = New Line(New Point3d(d / 2, 0, 0), New Point3d(d / 2, -CONN_DISTANCE, 0))
-            DrawingManager.bm.SetLayer(m_ConRLine, 7)
+            DrawingManager.Instance.SetLayer(m_ConRLine, 7)
 
             m_ConRCircle = New Circle(New Point3d(d / 2, -CONN_DISTANCE, 0), Vector3d.ZAxis, CONN_RADIUS)
-            DrawingManager.bm.SetLayer(m_ConRCircle, 7)
+            DrawingManager.Instance.SetLayer(m_ConRCircle, 7)
 
         End Sub
 
@@ -225,7 +225,7 @@ Namespace Drawing
             m_Edges.Add(m_EdgeStr)
             m_Curves.Add(m_Curve)
             m_Curve.Draw()
-            DrawingManager.bm.UpdateLayer(m_Curve)
+            DrawingManager.Instance.UpdateLayer(m_Curve)
             m_Curve = Nothing
 
             If m_Curves.Count > 1 Then
@@ -249,7 +249,7 @@ Namespace Drawing
             m_Hatch = New Hatch
             m_Hatch.SetDatabaseDefaults()
             m_Hatch.PatternScale = 5 * scale
-            DrawingManager.bm.SetLayer(m_Hatch, m_System)
+            DrawingManager.Instance.SetLayer(m_Hatch, m_System)
         End Sub
 
         ''' <summary>
@@ -263,7 +263,7 @@ Namespace Drawing
             ' A handle is only assigned once the polygon is in the database, so this must run
             ' after the polygon is added to the block.
             rbin.Add(New TypedValue(LispDataType.Text, m_Poly.Handle.ToString))
-            rbin.Add(New TypedValue(LispDataType.Text, DrawingManager.bm.GetLayer(m_System)))
+            rbin.Add(New TypedValue(LispDataType.Text, DrawingManager.Instance.GetLayer(m_System)))
             rbin.Add(New TypedValue(LispDataType.Double, distance))
             ' Spacing is sent once whole and twice halved, e.g. 200 gives 200, 100, 100.
             rbin.Add(New TypedValue(LispDataType.Double, distance / 2))
@@ -302,7 +302,7 @@ Namespace Drawing
                 Select Case i
                     Case 3
                         Dim hotHandle As New Handle(Long.Parse(rv.Value.ToString, NumberStyles.HexNumber))
-                        Dim obj As DBObject = WrapperCache.bq.GetDBObject(DrawingManager.bm.Document, hotHandle)
+                        Dim obj As DBObject = WrapperCache.Instance.GetDBObject(DrawingManager.Instance.Document, hotHandle)
                         Try
                             ' The pipe lines are kept as in-memory clones and the drawn originals
                             ' are erased, so only the clones reach the block.
@@ -314,7 +314,7 @@ Namespace Drawing
                         End Try
                     Case 4
                         Dim coldHandle As New Handle(Long.Parse(rv.Value.ToString, NumberStyles.HexNumber))
-                        Dim obj As DBObject = WrapperCache.bq.GetDBObject(DrawingManager.bm.Document, coldHandle)
+                        Dim obj As DBObject = WrapperCache.Instance.GetDBObject(DrawingManager.Instance.Document, coldHandle)
                         Try
                             m_ColdLine = TryCast(obj.Clone, Entity)
                             obj.UpgradeOpen()
@@ -338,7 +338,7 @@ Namespace Drawing
         ''' </summary>
         Public Function CreateBlockTableRecord(name As String, form As FloorHeatingForm) As BlockReference
             Dim btr As BlockTableRecord
-            btr = WrapperCache.bq.CreateBlockTableRecord(DrawingManager.bm.Document, name)
+            btr = WrapperCache.Instance.CreateBlockTableRecord(DrawingManager.Instance.Document, name)
 
             ' With no drawn edge, the base point falls back to the label position.
             If Not m_HasEnd Then
@@ -347,13 +347,13 @@ Namespace Drawing
 
 
             m_Text.Color = Color.FromColorIndex(ColorMethod.ByBlock, 0)
-            WrapperCache.bq.AddToBlockTableRecord(DrawingManager.bm.Document, btr, m_Text)
+            WrapperCache.Instance.AddToBlockTableRecord(DrawingManager.Instance.Document, btr, m_Text)
 
             If Not m_Poly Is Nothing Then
                 m_Poly.Color = Color.FromColorIndex(ColorMethod.ByBlock, 0)
                 ' The polygon must be in the database before the hatch loop refers to its ObjectId
                 ' and before RollPipes reads its handle.
-                WrapperCache.bq.AddToBlockTableRecord(DrawingManager.bm.Document, btr, m_Poly)
+                WrapperCache.Instance.AddToBlockTableRecord(DrawingManager.Instance.Document, btr, m_Poly)
 
                 If Not form Is Nothing Then
                     If form.DisableHatch Then
@@ -364,8 +364,8 @@ Namespace Drawing
                             Case PlacingModes.PLATE
                                 RollPipes(RollMode.Spiral, form.PipeDistanceDbl)
                         End Select
-                        If Not m_HotLine Is Nothing Then WrapperCache.bq.AddToBlockTableRecord(DrawingManager.bm.Document, btr, TryCast(m_HotLine, Entity))
-                        If Not m_ColdLine Is Nothing Then WrapperCache.bq.AddToBlockTableRecord(DrawingManager.bm.Document, btr, TryCast(m_ColdLine, Entity))
+                        If Not m_HotLine Is Nothing Then WrapperCache.Instance.AddToBlockTableRecord(DrawingManager.Instance.Document, btr, TryCast(m_HotLine, Entity))
+                        If Not m_ColdLine Is Nothing Then WrapperCache.Instance.AddToBlockTableRecord(DrawingManager.Instance.Document, btr, TryCast(m_ColdLine, Entity))
                     Else
                         ' Pattern scale is five times the font size, e.g. size 2 gives 10.
                         HatchPolygon(form.FontSize)
@@ -373,7 +373,7 @@ Namespace Drawing
                             m_Hatch.Color = Color.FromColorIndex(ColorMethod.ByBlock, 0)
                             ' The hatch is put in the database before its loop, pattern and
                             ' evaluation are set.
-                            WrapperCache.bq.AddToBlockTableRecord(DrawingManager.bm.Document, btr, m_Hatch)
+                            WrapperCache.Instance.AddToBlockTableRecord(DrawingManager.Instance.Document, btr, m_Hatch)
                             Dim ol As New ObjectIdCollection
                             If Not m_Poly Is Nothing Then ol.Add(m_Poly.ObjectId)
                             m_Hatch.AppendLoop(HatchLoopTypes.Default, ol)
@@ -389,18 +389,18 @@ Namespace Drawing
             ' enough.
             If Not m_ConLLine Is Nothing Then
                 m_ConLLine.Color = Color.FromColorIndex(ColorMethod.ByBlock, 0)
-                WrapperCache.bq.AddToBlockTableRecord(DrawingManager.bm.Document, btr, m_ConLLine)
+                WrapperCache.Instance.AddToBlockTableRecord(DrawingManager.Instance.Document, btr, m_ConLLine)
                 m_ConLCircle.Color = Color.FromColorIndex(ColorMethod.ByBlock, 0)
-                WrapperCache.bq.AddToBlockTableRecord(DrawingManager.bm.Document, btr, m_ConLCircle)
+                WrapperCache.Instance.AddToBlockTableRecord(DrawingManager.Instance.Document, btr, m_ConLCircle)
                 m_ConRLine.Color = Color.FromColorIndex(ColorMethod.ByBlock, 0)
-                WrapperCache.bq.AddToBlockTableRecord(DrawingManager.bm.Document, btr, m_ConRLine)
+                WrapperCache.Instance.AddToBlockTableRecord(DrawingManager.Instance.Document, btr, m_ConRLine)
                 m_ConRCircle.Color = Color.FromColorIndex(ColorMethod.ByBlock, 0)
-                WrapperCache.bq.AddToBlockTableRecord(DrawingManager.bm.Document, btr, m_ConRCircle)
+                WrapperCache.Instance.AddToBlockTableRecord(DrawingManager.Instance.Document, btr, m_ConRCircle)
             End If
 
             btr.Origin = m_SaveStart
 
-            CreateBlockTableRecord = WrapperCache.bq.CreateBlock(DrawingManager.bm.Document, btr.ObjectId, m_SaveStart)
+            CreateBlockTableRecord = WrapperCache.Instance.CreateBlock(DrawingManager.Instance.Document, btr.ObjectId, m_SaveStart)
         End Function
 
         ''' <summary>
@@ -409,7 +409,7 @@ Namespace Drawing
         ''' </summary>
         Public Function CreateCeilingBlockTableRecord(name As String, hatch As String) As BlockReference
             Dim btr As BlockTableRecord
-            btr = WrapperCache.bq.CreateBlockTableRecord(DrawingManager.bm.Document, name)
+            btr = WrapperCache.Instance.CreateBlockTableRecord(DrawingManager.Instance.Document, name)
 
             ' Requires SetStamp to have run whenever no edge was drawn.
             If Not m_HasEnd Then
@@ -419,13 +419,13 @@ Namespace Drawing
 
             If Not m_Poly Is Nothing Then
                 m_Poly.Color = Color.FromColorIndex(ColorMethod.ByBlock, 0)
-                WrapperCache.bq.AddToBlockTableRecord(DrawingManager.bm.Document, btr, m_Poly)
+                WrapperCache.Instance.AddToBlockTableRecord(DrawingManager.Instance.Document, btr, m_Poly)
 
                 If Not hatch Is Nothing Then
                     HatchPolygon(5)
                     If Not m_Hatch Is Nothing Then
                         m_Hatch.Color = Color.FromColorIndex(ColorMethod.ByBlock, 0)
-                        WrapperCache.bq.AddToBlockTableRecord(DrawingManager.bm.Document, btr, m_Hatch)
+                        WrapperCache.Instance.AddToBlockTableRecord(DrawingManager.Instance.Document, btr, m_Hatch)
                         Dim ol As New ObjectIdCollection
                         If Not m_Poly Is Nothing Then ol.Add(m_Poly.ObjectId)
                         m_Hatch.AppendLoop(HatchLoopTypes.Default, ol)
@@ -438,7 +438,7 @@ Namespace Drawing
 
             btr.Origin = m_SaveStart
 
-            CreateCeilingBlockTableRecord = WrapperCache.bq.CreateBlock(DrawingManager.bm.Document, btr.ObjectId, m_SaveStart)
+            CreateCeilingBlockTableRecord = WrapperCache.Instance.CreateBlock(DrawingManager.Instance.Document, btr.ObjectId, m_SaveStart)
         End Function
 
         ReadOnly Property EdgeCount As Integer
@@ -547,7 +547,7 @@ Namespace Drawing
             m_Poly.TransformBy(Matrix3d.PlaneToWorld(pl))
             m_Poly.Closed = True
 
-            DrawingManager.bm.SetLayer(m_Poly, m_System)
+            DrawingManager.Instance.SetLayer(m_Poly, m_System)
 
             Return True
         End Function
@@ -584,8 +584,8 @@ Namespace Drawing
                         es.EndPoint = r.WEdges(i).EndPoint
                     End If
 
-                    DrawingManager.bm.SetLayer(crv, m_System)
-                    WrapperCache.bq.AddToBlockTable(DrawingManager.bm.Document, crv)
+                    DrawingManager.Instance.SetLayer(crv, m_System)
+                    WrapperCache.Instance.AddToBlockTable(DrawingManager.Instance.Document, crv)
 
                     m_Edges.Add(es)
                     m_Curves.Add(crv)
@@ -609,8 +609,8 @@ Namespace Drawing
                         es.EndPoint = e.EndPoint
                     End If
 
-                    DrawingManager.bm.SetLayer(crv, m_System)
-                    WrapperCache.bq.AddToBlockTable(DrawingManager.bm.Document, crv)
+                    DrawingManager.Instance.SetLayer(crv, m_System)
+                    WrapperCache.Instance.AddToBlockTable(DrawingManager.Instance.Document, crv)
 
                     m_Edges.Add(es)
                     m_Curves.Add(crv)

@@ -75,10 +75,10 @@ Namespace Drawing
                                                                            ed.EndPoint.Y + Abs(vPerpBaseLine.Y),
                                                                            ed.EndPoint.Z + Abs(vPerpBaseLine.Z)))
 
-            DrawingManager.bx.SetLayer(m_IndustrailSoilHeating_BaseLine, 7)
+            DrawingManager.Instance.SetLayer(m_IndustrailSoilHeating_BaseLine, 7)
 
-            WrapperCache.ce.AddToBlockTable(DrawingManager.bx.Document, m_IndustrailSoilHeating_BaseLine)
-            DrawingManager.bx.UpdateLayer(m_IndustrailSoilHeating_BaseLine)
+            WrapperCache.Instance.AddToBlockTable(DrawingManager.Instance.Document, m_IndustrailSoilHeating_BaseLine)
+            DrawingManager.Instance.UpdateLayer(m_IndustrailSoilHeating_BaseLine)
 
 
         End Sub
@@ -273,17 +273,17 @@ Namespace Drawing
 
             'Create left line
             Me.m_ConLLine = New Line(New Point3d(0, 0, 0), New Point3d(0, -150, 0))
-            DrawingManager.bx.SetLayer(Me.m_ConLLine, p_nFloorHeatingSystem_Supply)
+            DrawingManager.Instance.SetLayer(Me.m_ConLLine, p_nFloorHeatingSystem_Supply)
             'Create left circle
             Me.m_ConLCircle = New Circle(New Point3d(0, -150, 0), Vector3d.ZAxis, 75)
-            DrawingManager.bx.SetLayer(Me.m_ConLCircle, p_nFloorHeatingSystem_Supply)
+            DrawingManager.Instance.SetLayer(Me.m_ConLCircle, p_nFloorHeatingSystem_Supply)
 
             'Create right line
             Me.m_ConRLine = New Line(New Point3d(p_dPipeDistance, 0, 0), New Point3d(p_dPipeDistance, -150, 0))
-            DrawingManager.bx.SetLayer(Me.m_ConRLine, p_nFloorHeatingSystem_Return)
+            DrawingManager.Instance.SetLayer(Me.m_ConRLine, p_nFloorHeatingSystem_Return)
             'Create right circle
             Me.m_ConRCircle = New Circle(New Point3d(p_dPipeDistance, -150, 0), Vector3d.ZAxis, 75)
-            DrawingManager.bx.SetLayer(Me.m_ConRCircle, p_nFloorHeatingSystem_Return)
+            DrawingManager.Instance.SetLayer(Me.m_ConRCircle, p_nFloorHeatingSystem_Return)
 
         End Sub
         Public Overrides Sub UpdateConPoint()

@@ -42,7 +42,7 @@ Public Class ObjectsJig
                 Dim id As ObjectId
                 Dim ent As Entity
                 For Each id In m_Objs
-                    ent = DrawingManager.bm.GetDBObject(id)
+                    ent = DrawingManager.Instance.GetDBObject(id)
                     Try
                         ' TransformBy needs the object open for write.
                         ent.UpgradeOpen()
@@ -69,7 +69,7 @@ Public Class ObjectsJig
         Dim ent As Entity
         For Each id In m_Objs
             ' Each object is opened again for every redraw and disposed right after.
-            ent = DrawingManager.bm.GetDBObject(id)
+            ent = DrawingManager.Instance.GetDBObject(id)
             Try
                 draw.Geometry.Draw(ent)
             Finally

@@ -148,7 +148,7 @@ Namespace Drawing
         Public Function GetStartConnection(ByRef cancel As Boolean) As PipeSystemConnection
             cancel = False
             'Csőkönnyvtár + meglévő csőkapcsolatok ellenőrzése
-            Dim l As List(Of PipeSystemConnection) = DrawingManager.bm.GetPipeSystemConnectionsAt(m_StartPoint)
+            Dim l As List(Of PipeSystemConnection) = DrawingManager.Instance.GetPipeSystemConnectionsAt(m_StartPoint)
             If l.Count > 0 Then
                 cancel = True
                 ' This is a probe pipe of the current table type, family, diameter and system.
@@ -158,7 +158,7 @@ Namespace Drawing
                 For Each c As PipeSystemConnection In l
                     'Kapcsolat összeféresemge
                     If c.CanConnect(f, f(0), False, True) Then
-                        Dim sys As Integer = DrawingManager.bm.GetSystemOfConnection(c)
+                        Dim sys As Integer = DrawingManager.Instance.GetSystemOfConnection(c)
 
                         If sys = m_System Then
                             'A kapcsolódási pont megegyezik a csőrsz. rendszer
@@ -224,8 +224,8 @@ Namespace Drawing
                     ' Equipment connections and their subclasses are never offered in the dialog.
                     If c.GetType() Is GetType(EquipmentConnection) Then Continue For
                     If c.GetType.IsSubclassOf(GetType(EquipmentConnection)) Then Continue For
-                    Dim connFamily As Integer = DrawingManager.bm.GetFamilyOfConnection(c)
-                    Dim connSystem As Integer = DrawingManager.bm.GetSystemOfConnection(c)
+                    Dim connFamily As Integer = DrawingManager.Instance.GetFamilyOfConnection(c)
+                    Dim connSystem As Integer = DrawingManager.Instance.GetSystemOfConnection(c)
                     Dim connDiameter As String = c.Diameter
                     ' The connection's family, family with system, and family with diameter must
                     ' all exist in the tables.
@@ -370,7 +370,7 @@ Namespace Drawing
             Protected Overrides Function WorldDraw(ByVal draw As Autodesk.AutoCAD.GraphicsInterface.WorldDraw) As Boolean
                 ' Returning False, either here or by reaching the end of the function, makes
                 ' AutoCAD also call ViewportDraw, which keeps m_Norm current.
-                If Not DrawingManager.bm.IsDrawing() Then Return False
+                If Not DrawingManager.Instance.IsDrawing() Then Return False
                 Dim num As Double = 1
                 If Rotate() Then num = -1 * num
                 Dim l As Line = New Line(m_Point, m_Point + 50 * num * m_Norm * m_Vector / m_Vector.Length)
@@ -461,7 +461,7 @@ Namespace Drawing
                 Dim ec As PipeSystemConnection = EndConnection
                 ' ec must not be Nothing here. EndConnection returns Nothing when the state is
                 ' invalid or nothing was drawn, and ec.Point is read without a check.
-                Dim cons As List(Of PipeSystemConnection) = DrawingManager.bm.GetPipeSystemConnections(ec.Point, ec.Owner, False, True)
+                Dim cons As List(Of PipeSystemConnection) = DrawingManager.Instance.GetPipeSystemConnections(ec.Point, ec.Owner, False, True)
                 If (cons.Count > 0) Then
                     For Each c As PipeSystemConnection In cons
                         Dim p As Double = c.Vector.GetAngleTo(ec.Vector)
@@ -471,8 +471,8 @@ Namespace Drawing
                         ' and π/60 (3°) for flexible pipes.
                         If Math.Abs(p - Math.PI) < ConnectDelta() Then
                             c.Connect(ec)
-                            c.Owner.Modified(DrawingManager.bm.Document)
-                            ec.Owner.Modified(DrawingManager.bm.Document)
+                            c.Owner.Modified(DrawingManager.Instance.Document)
+                            ec.Owner.Modified(DrawingManager.Instance.Document)
                             Return True
                         End If
 
@@ -484,7 +484,7 @@ Namespace Drawing
 
                 'Elemmel próbálkozunk, akinek tee mezője van ott próbálkozunk csak! 
                 If (Not m_Owner.m_Tee.Equals("")) And ec.Owner.GetType.IsSubclassOf(GetType(Pipe)) Then
-                    Dim l As List(Of Pipe) = DrawingManager.bm.GetPipesUnder(DrawingManager.bm.Document, ec.Point)
+                    Dim l As List(Of Pipe) = DrawingManager.Instance.GetPipesUnder(DrawingManager.Instance.Document, ec.Point)
                     If l.Count > 0 Then
                         'Tee hozzákapcsolása.
                         Dim t As New Tee
@@ -503,14 +503,14 @@ Namespace Drawing
                                 If Math.Round((t.Angle * Math.PI / 180 - p1) / p, 0) = 0 Or Math.Round((t.Angle * Math.PI / 180 + p1 - Math.PI) / p) = 0 Then
                                     If Round(t.Angle * Math.PI / 180 - p1) = 0 Or Round(t.Angle * Math.PI / 180 + p1 - Math.PI) = 0 Then
                                         t.Displace(t.Position.GetVectorTo(ec.Point))
-                                        If DrawingManager.bm.CanInsertToPipe(t, pc) Then
-                                            DrawingManager.bm.InsertToPipe(t, pc)
+                                        If DrawingManager.Instance.CanInsertToPipe(t, pc) Then
+                                            DrawingManager.Instance.InsertToPipe(t, pc)
                                             ' A supplementary match means the branch points the
                                             ' other way, so the tee is turned half a turn about
                                             ' its normal before the run-axis alignment below.
                                             If Round(t.Angle * Math.PI / 180 + p1 - Math.PI) = 0 Then
                                                 t.Rotate(Math.PI, t.Normal, t.Position)
-                                                DrawingManager.bm.AlternateConnections(t)
+                                                DrawingManager.Instance.AlternateConnections(t)
                                             End If
                                             ' s1 holds the drawn end and the tee run, s2 holds the
                                             ' tee branch and the run. Turning the tee about its
@@ -526,8 +526,8 @@ Namespace Drawing
                                             ' above.
                                             CutBack(ec, t.Length1)
                                             t(1).Connect(ec)
-                                            t.Modified(DrawingManager.bm.Document)
-                                            p0.Modified(DrawingManager.bm.Document)
+                                            t.Modified(DrawingManager.Instance.Document)
+                                            p0.Modified(DrawingManager.Instance.Document)
                                             Return True
                                         Else
                                             t.Displace(t.Position.GetVectorTo(New Point3d(0, 0, 0)))
@@ -542,7 +542,7 @@ Namespace Drawing
                             e.Initialize(m_Owner.m_Elbow)
                             e.SetSystem(m_Pipe0.System)
                             e.CreateObject(New Point3d(0, 0, 0))
-                            If DrawingManager.bm.CanInsertToConnection(e, t(1)) Then
+                            If DrawingManager.Instance.CanInsertToConnection(e, t(1)) Then
                                 ' Law of sines on the triangle formed by the tee branch, the elbow
                                 ' and the drawn pipe: om2 is its third angle. l0 is the length cut
                                 ' from the drawn pipe and l1 is the tee's offset from ec.Point
@@ -581,7 +581,7 @@ Namespace Drawing
                                                     'Jó irány
                                                     p = ec.Point - l1 * pc(1).Vector
                                                     t.Displace(t.Position.GetVectorTo(p))
-                                                    If Not DrawingManager.bm.CanInsertToPipe(t, pc) Then
+                                                    If Not DrawingManager.Instance.CanInsertToPipe(t, pc) Then
                                                         t.Displace(t.Position.GetVectorTo(New Point3d(0, 0, 0)))
                                                         Continue For
                                                     End If
@@ -589,7 +589,7 @@ Namespace Drawing
                                                     'Rossz irány
                                                     p = ec.Point + l1 * pc(1).Vector
                                                     t.Displace(t.Position.GetVectorTo(p))
-                                                    If DrawingManager.bm.CanInsertToPipe(t, pc) Then
+                                                    If DrawingManager.Instance.CanInsertToPipe(t, pc) Then
                                                         r = Not r
                                                     Else
                                                         t.Displace(t.Position.GetVectorTo(New Point3d(0, 0, 0)))
@@ -598,10 +598,10 @@ Namespace Drawing
                                                 Else
                                                     Dim p2 As Point3d = ec.Point - l1 * pc(1).Vector
                                                     t.Displace(t.Position.GetVectorTo(p2))
-                                                    Dim t1 As Boolean = DrawingManager.bm.CanInsertToPipe(t, pc)
+                                                    Dim t1 As Boolean = DrawingManager.Instance.CanInsertToPipe(t, pc)
                                                     Dim p3 As Point3d = ec.Point + l1 * pc(1).Vector
                                                     t.Displace(t.Position.GetVectorTo(p3))
-                                                    Dim t2 As Boolean = DrawingManager.bm.CanInsertToPipe(t, pc)
+                                                    Dim t2 As Boolean = DrawingManager.Instance.CanInsertToPipe(t, pc)
 
                                                     ' If both sides fit, the user picks one with the
                                                     ' arrow jig; if the drag is not confirmed, p3 is
@@ -632,7 +632,7 @@ Namespace Drawing
                                                     t.Displace(t.Position.GetVectorTo(p))
                                                 End If
 
-                                                DrawingManager.bm.InsertToPipe(t, pc)
+                                                DrawingManager.Instance.InsertToPipe(t, pc)
                                                 ' The elbow is brought to the tee branch point and
                                                 ' pushed out along the branch by the
                                                 ' FittingConnection distance of its end 1. It is
@@ -652,7 +652,7 @@ Namespace Drawing
                                                 If (r) Then
                                                     e.Rotate(Math.PI, t.Normal, t.Position)
                                                     t.Rotate(Math.PI, t.Normal, t.Position)
-                                                    DrawingManager.bm.AlternateConnections(t)
+                                                    DrawingManager.Instance.AlternateConnections(t)
                                                 End If
 
                                                 ' As in the tee-only case, both fittings are turned
@@ -671,10 +671,10 @@ Namespace Drawing
                                                 ' drawn end. Only then is it connected.
                                                 e.Rotate(e(0).Vector.OrthoProjectTo(t(1).Vector).GetAngleTo(-ec.Vector.OrthoProjectTo(t(1).Vector)), t(1).Vector, t(1).Point)
                                                 e(0).Connect(ec)
-                                                DrawingManager.bm.AlternateConnections(e)
-                                                e.Modified(DrawingManager.bm.Document)
-                                                t.Modified(DrawingManager.bm.Document)
-                                                p0.Modified(DrawingManager.bm.Document)
+                                                DrawingManager.Instance.AlternateConnections(e)
+                                                e.Modified(DrawingManager.Instance.Document)
+                                                t.Modified(DrawingManager.Instance.Document)
+                                                p0.Modified(DrawingManager.Instance.Document)
                                                 Return True
                                             End If
                                         Next
@@ -683,10 +683,10 @@ Namespace Drawing
                             End If
                             ' The probe elbow and tee are erased whenever no placement succeeded,
                             ' so no trial fitting is left in the drawing.
-                            e.Erase(DrawingManager.bm.Document)
+                            e.Erase(DrawingManager.Instance.Document)
                         End If
 
-                        t.Erase(DrawingManager.bm.Document)
+                        t.Erase(DrawingManager.Instance.Document)
                     End If
                 End If
                 Return False
@@ -725,40 +725,40 @@ Namespace Drawing
             Public Overridable Sub Store()
                 If Not m_Connection Is Nothing Then
                     If (Not m_Pipe0 Is Nothing AndAlso Not m_Connection.Owner Is m_Pipe0) Or (Not m_PipeReplacer Is Nothing AndAlso Not m_Connection.Owner Is m_PipeReplacer) Then
-                        m_Connection.Owner.Modified(DrawingManager.bm.Document)
+                        m_Connection.Owner.Modified(DrawingManager.Instance.Document)
                     End If
                 End If
                 ' Each piece is saved or erased according to its draw flag, so no preview geometry
                 ' is left behind.
                 If m_Pipe0Draw AndAlso Not m_Pipe0 Is Nothing Then
-                    m_Pipe0.Modified(DrawingManager.bm.Document)
+                    m_Pipe0.Modified(DrawingManager.Instance.Document)
                 End If
                 If Not m_Pipe0Draw AndAlso Not m_Pipe0 Is Nothing Then
-                    m_Pipe0.EraseWithoutConnections(DrawingManager.bm.Document)
+                    m_Pipe0.EraseWithoutConnections(DrawingManager.Instance.Document)
                 End If
                 If m_Pipe1Draw AndAlso Not m_Pipe1 Is Nothing Then
-                    m_Pipe1.Modified(DrawingManager.bm.Document)
+                    m_Pipe1.Modified(DrawingManager.Instance.Document)
                 End If
                 If Not m_Pipe1Draw AndAlso Not m_Pipe1 Is Nothing Then
-                    m_Pipe1.EraseWithoutConnections(DrawingManager.bm.Document)
+                    m_Pipe1.EraseWithoutConnections(DrawingManager.Instance.Document)
                 End If
 
                 'Double flag
                 If m_DualDrawing Then
                     If Not m_ConnectionDual Is Nothing Then
-                        m_ConnectionDual.Owner.Modified(DrawingManager.bm.Document)
+                        m_ConnectionDual.Owner.Modified(DrawingManager.Instance.Document)
                     End If
                     If m_Pipe0Draw AndAlso Not m_Pipe0Dual Is Nothing Then
-                        m_Pipe0Dual.Modified(DrawingManager.bm.Document)
+                        m_Pipe0Dual.Modified(DrawingManager.Instance.Document)
                     End If
                     If Not m_Pipe0Draw AndAlso Not m_Pipe0Dual Is Nothing Then
-                        m_Pipe0Dual.EraseWithoutConnections(DrawingManager.bm.Document)
+                        m_Pipe0Dual.EraseWithoutConnections(DrawingManager.Instance.Document)
                     End If
                     If m_Pipe1Draw AndAlso Not m_Pipe1Dual Is Nothing Then
-                        m_Pipe1Dual.Modified(DrawingManager.bm.Document)
+                        m_Pipe1Dual.Modified(DrawingManager.Instance.Document)
                     End If
                     If Not m_Pipe1Draw AndAlso Not m_Pipe1Dual Is Nothing Then
-                        m_Pipe1Dual.EraseWithoutConnections(DrawingManager.bm.Document)
+                        m_Pipe1Dual.EraseWithoutConnections(DrawingManager.Instance.Document)
                     End If
                 End If
 
@@ -768,12 +768,12 @@ Namespace Drawing
                 If Invalid Then Exit Sub
 
                 If Not m_Pipe0 Is Nothing And m_Pipe0Draw Then
-                    Using dbo As DBObject = WrapperCache.bq.GetDBObject(DrawingManager.bm.Document, m_Pipe0.Handle)
+                    Using dbo As DBObject = WrapperCache.Instance.GetDBObject(DrawingManager.Instance.Document, m_Pipe0.Handle)
                         draw.Geometry.Draw(dbo)
                     End Using
                 End If
                 If Not m_Pipe1 Is Nothing And m_Pipe1Draw Then
-                    Using dbo As DBObject = WrapperCache.bq.GetDBObject(DrawingManager.bm.Document, m_Pipe1.Handle)
+                    Using dbo As DBObject = WrapperCache.Instance.GetDBObject(DrawingManager.Instance.Document, m_Pipe1.Handle)
                         draw.Geometry.Draw(dbo)
                     End Using
                 End If
@@ -781,12 +781,12 @@ Namespace Drawing
                 If (m_DualDrawing) Then
 
                     If Not m_Pipe0Dual Is Nothing And m_Pipe0Draw Then
-                        Using dbo As DBObject = WrapperCache.bq.GetDBObject(DrawingManager.bm.Document, m_Pipe0Dual.Handle)
+                        Using dbo As DBObject = WrapperCache.Instance.GetDBObject(DrawingManager.Instance.Document, m_Pipe0Dual.Handle)
                             draw.Geometry.Draw(dbo)
                         End Using
                     End If
                     If Not m_Pipe1Dual Is Nothing And m_Pipe1Draw Then
-                        Using dbo As DBObject = WrapperCache.bq.GetDBObject(DrawingManager.bm.Document, m_Pipe1Dual.Handle)
+                        Using dbo As DBObject = WrapperCache.Instance.GetDBObject(DrawingManager.Instance.Document, m_Pipe1Dual.Handle)
                             draw.Geometry.Draw(dbo)
                         End Using
                     End If
@@ -887,30 +887,30 @@ Namespace Drawing
                         m_Pipe0(1).SetValue("Connected", p0(1).Connected.Value)
                         m_Pipe0(1).SetValue("ConnectedIndex", p0(1).ConnectedIndex)
                         m_Connection = m_Pipe0(0)
-                        m_Pipe0(0).Disconnect(DrawingManager.bm.Document)
+                        m_Pipe0(0).Disconnect(DrawingManager.Instance.Document)
                         m_ConnNum = 1
                         ' The neighbour at the fixed end is reconnected to the copy before the
                         ' original pipe is erased, so the copy takes over that link.
-                        Dim s As PipeSystem = DirectCast(WrapperCache.bq.Retrieve(DrawingManager.bm.Document, p0(1).Connected, False), PipeSystem)
+                        Dim s As PipeSystem = DirectCast(WrapperCache.Instance.Retrieve(DrawingManager.Instance.Document, p0(1).Connected, False), PipeSystem)
                         If Not s Is Nothing Then
                             s(p0(1).ConnectedIndex).Connect(m_Pipe0(1))
-                            s.Modified(DrawingManager.bm.Document)
+                            s.Modified(DrawingManager.Instance.Document)
                         End If
 
                     Else
                         m_Pipe0(0).SetValue("Connected", p0(0).Connected.Value)
                         m_Pipe0(0).SetValue("ConnectedIndex", p0(0).ConnectedIndex)
                         m_Connection = m_Pipe0(1)
-                        m_Pipe0(1).Disconnect(DrawingManager.bm.Document)
+                        m_Pipe0(1).Disconnect(DrawingManager.Instance.Document)
                         m_ConnNum = 0
-                        Dim s As PipeSystem = DirectCast(WrapperCache.bq.Retrieve(DrawingManager.bm.Document, p0(0).Connected, False), PipeSystem)
+                        Dim s As PipeSystem = DirectCast(WrapperCache.Instance.Retrieve(DrawingManager.Instance.Document, p0(0).Connected, False), PipeSystem)
                         If Not s Is Nothing Then
                             s(p0(0).ConnectedIndex).Connect(m_Pipe0(0))
-                            s.Modified(DrawingManager.bm.Document)
+                            s.Modified(DrawingManager.Instance.Document)
                         End If
                     End If
                     m_Pipe0Draw = True
-                    p0.EraseWithoutConnections(DrawingManager.bm.Document)
+                    p0.EraseWithoutConnections(DrawingManager.Instance.Document)
                 Else
                     m_Pipe0 = TryCast(Activator.CreateInstance(Type.GetType("WeltaVex.Objects." & m_Owner.m_Table)), Pipe)
                     m_Pipe0.SetValue("gradient", m_Owner.m_Gradient)
@@ -988,9 +988,9 @@ Namespace Drawing
                         m_Pipe0Draw = False
                         m_ArcDraw = False
                         m_Pipe1Draw = False
-                        m_Connection.Disconnect(DrawingManager.bm.Document)
+                        m_Connection.Disconnect(DrawingManager.Instance.Document)
                         If m_DualDrawing AndAlso Not m_ConnectionDual Is Nothing Then
-                            m_ConnectionDual.Disconnect(DrawingManager.bm.Document)
+                            m_ConnectionDual.Disconnect(DrawingManager.Instance.Document)
                         End If
                     Else
                         PlaceArc(True)
@@ -999,7 +999,7 @@ Namespace Drawing
                         m_Pipe0.Transform(m_Connection.Point, p0)
                         m_Connection.Connect(m_Pipe0(0))
                         m_ConnNum = 0
-                        m_Pipe0(1).Disconnect(DrawingManager.bm.Document)
+                        m_Pipe0(1).Disconnect(DrawingManager.Instance.Document)
                         m_Pipe1Draw = False
 
                         If m_DualDrawing Then
@@ -1007,7 +1007,7 @@ Namespace Drawing
                             If Not m_ConnectionDual Is Nothing Then
                                 m_ConnectionDual.Connect(m_Pipe0Dual(0))
                             End If
-                            m_Pipe0Dual(1).Disconnect(DrawingManager.bm.Document)
+                            m_Pipe0Dual(1).Disconnect(DrawingManager.Instance.Document)
                         End If
 
                     End If
@@ -1056,24 +1056,24 @@ Namespace Drawing
                         PlaceArc(True)
                         m_ArcDraw = False
                         m_Pipe1Draw = False
-                        m_Pipe1(0).Disconnect(DrawingManager.bm.Document)
-                        m_Pipe1(1).Disconnect(DrawingManager.bm.Document)
+                        m_Pipe1(0).Disconnect(DrawingManager.Instance.Document)
+                        m_Pipe1(1).Disconnect(DrawingManager.Instance.Document)
                         If m_ConnNum = 0 Then
                             m_Pipe0.Transform(m_Pipe0(0).Point, p0)
-                            m_Pipe0(1).Disconnect(DrawingManager.bm.Document)
+                            m_Pipe0(1).Disconnect(DrawingManager.Instance.Document)
                         Else
                             m_Pipe0.Transform(p0, m_Pipe0(1).Point)
-                            m_Pipe0(0).Disconnect(DrawingManager.bm.Document)
+                            m_Pipe0(0).Disconnect(DrawingManager.Instance.Document)
                         End If
                         If (m_DualDrawing) Then
-                            m_Pipe1Dual(0).Disconnect(DrawingManager.bm.Document)
-                            m_Pipe1Dual(1).Disconnect(DrawingManager.bm.Document)
+                            m_Pipe1Dual(0).Disconnect(DrawingManager.Instance.Document)
+                            m_Pipe1Dual(1).Disconnect(DrawingManager.Instance.Document)
                             If m_ConnNum = 0 Then
                                 m_Pipe0Dual.Transform(m_Pipe0Dual(0).Point, p0 + m_DualOffset)
-                                m_Pipe0Dual(1).Disconnect(DrawingManager.bm.Document)
+                                m_Pipe0Dual(1).Disconnect(DrawingManager.Instance.Document)
                             Else
                                 m_Pipe0Dual.Transform(p0 + m_DualOffset, m_Pipe0Dual(1).Point)
-                                m_Pipe0Dual(0).Disconnect(DrawingManager.bm.Document)
+                                m_Pipe0Dual(0).Disconnect(DrawingManager.Instance.Document)
                             End If
                         End If
 
@@ -1090,7 +1090,7 @@ Namespace Drawing
                         PlaceArc(True)
                         m_ArcDraw = False
                         m_Pipe1Draw = False
-                        m_Connection.Disconnect(DrawingManager.bm.Document)
+                        m_Connection.Disconnect(DrawingManager.Instance.Document)
                     End If
                     Return True
 
@@ -1108,9 +1108,9 @@ Namespace Drawing
                         m_Pipe1Draw = False
                         PlaceArc(True)
                         m_ArcDraw = False
-                        m_Connection.Disconnect(DrawingManager.bm.Document)
+                        m_Connection.Disconnect(DrawingManager.Instance.Document)
                         If m_DualDrawing AndAlso Not m_ConnectionDual Is Nothing Then
-                            m_ConnectionDual.Disconnect(DrawingManager.bm.Document)
+                            m_ConnectionDual.Disconnect(DrawingManager.Instance.Document)
                         End If
                     Else
                         ' The previous cut is undone before the new one is applied, so cuts from
@@ -1150,15 +1150,15 @@ Namespace Drawing
 
                             m_Pipe1.Transform(m_Arc(1).Point, P)
                             m_Pipe1(0).Connect(m_Arc(1))
-                            m_Pipe1(1).Disconnect(DrawingManager.bm.Document)
+                            m_Pipe1(1).Disconnect(DrawingManager.Instance.Document)
                             If m_DualDrawing Then
                                 m_Pipe1Dual.Transform(m_ArcDual(1).Point, P + m_DualOffset)
                                 m_Pipe1Dual(0).Connect(m_ArcDual(1))
-                                m_Pipe1Dual(1).Disconnect(DrawingManager.bm.Document)
+                                m_Pipe1Dual(1).Disconnect(DrawingManager.Instance.Document)
                             End If
                         Else
-                            m_Arc(1).Disconnect(DrawingManager.bm.Document)
-                            If (m_DualDrawing) Then m_ArcDual(1).Disconnect(DrawingManager.bm.Document)
+                            m_Arc(1).Disconnect(DrawingManager.Instance.Document)
+                            If (m_DualDrawing) Then m_ArcDual(1).Disconnect(DrawingManager.Instance.Document)
                             m_Pipe1Draw = False
                         End If
                     End If
@@ -1175,26 +1175,26 @@ Namespace Drawing
             Public Overrides Sub Store()
                 MyBase.Store()
                 If m_ArcDraw AndAlso Not m_Arc Is Nothing Then
-                    m_Arc.Modified(DrawingManager.bm.Document)
+                    m_Arc.Modified(DrawingManager.Instance.Document)
                 End If
                 If Not m_ArcDraw AndAlso Not m_Arc Is Nothing Then
-                    m_Arc.EraseWithoutConnections(DrawingManager.bm.Document)
+                    m_Arc.EraseWithoutConnections(DrawingManager.Instance.Document)
                 End If
 
                 If m_DualDrawing Then
                     If m_ArcDraw AndAlso Not m_ArcDual Is Nothing Then
-                        m_ArcDual.Modified(DrawingManager.bm.Document)
+                        m_ArcDual.Modified(DrawingManager.Instance.Document)
                     End If
                     If Not m_ArcDraw AndAlso Not m_ArcDual Is Nothing Then
-                        m_ArcDual.EraseWithoutConnections(DrawingManager.bm.Document)
+                        m_ArcDual.EraseWithoutConnections(DrawingManager.Instance.Document)
                     End If
                 End If
 
                 If Not m_SavedConnection Is Nothing Then
-                    m_SavedConnection.Owner.Modified(DrawingManager.bm.Document)
+                    m_SavedConnection.Owner.Modified(DrawingManager.Instance.Document)
                 End If
                 If Not m_SavedConnectionDual Is Nothing Then
-                    m_SavedConnectionDual.Owner.Modified(DrawingManager.bm.Document)
+                    m_SavedConnectionDual.Owner.Modified(DrawingManager.Instance.Document)
                 End If
             End Sub
 
@@ -1233,12 +1233,12 @@ Namespace Drawing
                 MyBase.WorldDraw(draw)
                 If Not m_Invalid Then
                     If Not m_Arc Is Nothing And m_ArcDraw Then
-                        Using dbo As DBObject = WrapperCache.bq.GetDBObject(DrawingManager.bm.Document, m_Arc.Handle)
+                        Using dbo As DBObject = WrapperCache.Instance.GetDBObject(DrawingManager.Instance.Document, m_Arc.Handle)
                             draw.Geometry.Draw(dbo)
                         End Using
                     End If
                     If m_DualDrawing AndAlso Not m_ArcDual Is Nothing And m_ArcDraw Then
-                        Using dbo As DBObject = WrapperCache.bq.GetDBObject(DrawingManager.bm.Document, m_ArcDual.Handle)
+                        Using dbo As DBObject = WrapperCache.Instance.GetDBObject(DrawingManager.Instance.Document, m_ArcDual.Handle)
                             draw.Geometry.Draw(dbo)
                         End Using
                     End If
@@ -1395,12 +1395,12 @@ Namespace Drawing
                         m_ElbowDraw = False
                         m_Pipe0.Transform(m_Connection.Point, ortP)
                         m_Pipe0(0).Connect(m_Connection)
-                        m_Pipe0(1).Disconnect(DrawingManager.bm.Document)
+                        m_Pipe0(1).Disconnect(DrawingManager.Instance.Document)
 
                         If (m_DualDrawing) Then
                             m_Pipe0Dual.Transform(m_Connection.Point + m_DualOffset, ortP + m_DualOffset)
                             If (Not m_ConnectionDual Is Nothing) Then m_ConnectionDual.Connect(m_Pipe0Dual(0))
-                            m_Pipe0Dual(1).Disconnect(DrawingManager.bm.Document)
+                            m_Pipe0Dual(1).Disconnect(DrawingManager.Instance.Document)
                         End If
                     End If
                     Return True
@@ -1472,16 +1472,16 @@ Namespace Drawing
                     m_Pipe1Draw = True
                     m_Pipe1.Transform(m_Elbow(1).Point, P)
                     m_Pipe1(0).Connect(m_Elbow(1))
-                    m_Pipe1(1).Disconnect(DrawingManager.bm.Document)
+                    m_Pipe1(1).Disconnect(DrawingManager.Instance.Document)
 
                     If m_DualDrawing Then
                         m_Pipe1Dual.Transform(m_Elbow(1).Point + m_DualOffset, P + m_DualOffset)
                         m_Pipe1Dual(0).Connect(m_ElbowDual(1))
-                        m_Pipe1Dual(1).Disconnect(DrawingManager.bm.Document)
+                        m_Pipe1Dual(1).Disconnect(DrawingManager.Instance.Document)
                     End If
                 Else
-                    m_Elbow(1).Disconnect(DrawingManager.bm.Document)
-                    If (m_DualDrawing) Then m_ElbowDual(1).Disconnect(DrawingManager.bm.Document)
+                    m_Elbow(1).Disconnect(DrawingManager.Instance.Document)
+                    If (m_DualDrawing) Then m_ElbowDual(1).Disconnect(DrawingManager.Instance.Document)
                 End If
 
                 Return True
@@ -1490,18 +1490,18 @@ Namespace Drawing
             Public Overrides Sub Store()
                 MyBase.Store()
                 If m_ElbowDraw AndAlso Not (m_Elbow Is Nothing) Then
-                    m_Elbow.Modified(DrawingManager.bm.Document)
+                    m_Elbow.Modified(DrawingManager.Instance.Document)
                 End If
                 If Not m_ElbowDraw AndAlso Not (m_Elbow Is Nothing) Then
-                    m_Elbow.EraseWithoutConnections(DrawingManager.bm.Document)
+                    m_Elbow.EraseWithoutConnections(DrawingManager.Instance.Document)
                 End If
 
                 If m_DualDrawing Then
                     If m_ElbowDraw AndAlso Not (m_ElbowDual Is Nothing) Then
-                        m_ElbowDual.Modified(DrawingManager.bm.Document)
+                        m_ElbowDual.Modified(DrawingManager.Instance.Document)
                     End If
                     If Not m_ElbowDraw AndAlso Not (m_ElbowDual Is Nothing) Then
-                        m_ElbowDual.EraseWithoutConnections(DrawingManager.bm.Document)
+                        m_ElbowDual.EraseWithoutConnections(DrawingManager.Instance.Document)
                     End If
                 End If
             End Sub
@@ -1567,25 +1567,25 @@ Namespace Drawing
                                 m_PipeReplacer(1).SetValue("Connected", p0(1).Connected.Value)
                                 m_PipeReplacer(1).SetValue("ConnectedIndex", p0(1).ConnectedIndex)
                                 m_Connection = m_PipeReplacer(0)
-                                m_PipeReplacer(0).Disconnect(DrawingManager.bm.Document)
-                                Dim s As PipeSystem = DirectCast(WrapperCache.bq.Retrieve(DrawingManager.bm.Document, p0(1).Connected, False), PipeSystem)
+                                m_PipeReplacer(0).Disconnect(DrawingManager.Instance.Document)
+                                Dim s As PipeSystem = DirectCast(WrapperCache.Instance.Retrieve(DrawingManager.Instance.Document, p0(1).Connected, False), PipeSystem)
                                 If Not s Is Nothing Then
                                     s(p0(1).ConnectedIndex).Connect(m_PipeReplacer(1))
-                                    s.Modified(DrawingManager.bm.Document)
+                                    s.Modified(DrawingManager.Instance.Document)
                                 End If
 
                             Else
                                 m_PipeReplacer(0).SetValue("Connected", p0(0).Connected.Value)
                                 m_PipeReplacer(0).SetValue("ConnectedIndex", p0(0).ConnectedIndex)
                                 m_Connection = m_PipeReplacer(1)
-                                m_PipeReplacer(1).Disconnect(DrawingManager.bm.Document)
-                                Dim s As PipeSystem = DirectCast(WrapperCache.bq.Retrieve(DrawingManager.bm.Document, p0(0).Connected, False), PipeSystem)
+                                m_PipeReplacer(1).Disconnect(DrawingManager.Instance.Document)
+                                Dim s As PipeSystem = DirectCast(WrapperCache.Instance.Retrieve(DrawingManager.Instance.Document, p0(0).Connected, False), PipeSystem)
                                 If Not s Is Nothing Then
                                     s(p0(0).ConnectedIndex).Connect(m_PipeReplacer(0))
-                                    s.Modified(DrawingManager.bm.Document)
+                                    s.Modified(DrawingManager.Instance.Document)
                                 End If
                             End If
-                            p0.EraseWithoutConnections(DrawingManager.bm.Document)
+                            p0.EraseWithoutConnections(DrawingManager.Instance.Document)
                             m_Cutted = CutBack(m_Connection, m_Elbow.Length0)
                         End If
                     End If
@@ -1638,14 +1638,14 @@ Namespace Drawing
                 MyBase.WorldDraw(draw)
                 If Not m_Invalid Then
                     If Not m_Elbow Is Nothing And m_ElbowDraw Then
-                        Using dbo As DBObject = WrapperCache.bq.GetDBObject(DrawingManager.bm.Document, m_Elbow.Handle)
+                        Using dbo As DBObject = WrapperCache.Instance.GetDBObject(DrawingManager.Instance.Document, m_Elbow.Handle)
                             draw.Geometry.Draw(dbo)
                         End Using
                     End If
 
                     If (m_DualDrawing) Then
                         If Not m_ElbowDual Is Nothing And m_ElbowDraw Then
-                            Using dbo As DBObject = WrapperCache.bq.GetDBObject(DrawingManager.bm.Document, m_ElbowDual.Handle)
+                            Using dbo As DBObject = WrapperCache.Instance.GetDBObject(DrawingManager.Instance.Document, m_ElbowDual.Handle)
                                 draw.Geometry.Draw(dbo)
                             End Using
                         End If
@@ -1691,8 +1691,8 @@ Namespace Drawing
                         e.Displace(cb * c.Vector)
                         e(0).Connect(c)
                         e(1).Connect(endc)
-                        c.Owner.Modified(DrawingManager.bm.Document)
-                        e.Modified(DrawingManager.bm.Document)
+                        c.Owner.Modified(DrawingManager.Instance.Document)
+                        e.Modified(DrawingManager.Instance.Document)
                         ' Store is called here so the drawn pieces are saved together with the
                         ' inserted elbow.
                         Store()
@@ -1803,12 +1803,12 @@ Namespace Drawing
                         m_ElbowDraw = False
                         m_Pipe0.Transform(m_Connection.Point, ortP)
                         m_Pipe0(0).Connect(m_Connection)
-                        m_Pipe0(1).Disconnect(DrawingManager.bm.Document)
+                        m_Pipe0(1).Disconnect(DrawingManager.Instance.Document)
 
                         If (m_DualDrawing) Then
                             m_Pipe0Dual.Transform(m_Connection.Point + m_DualOffset, ortP + m_DualOffset)
                             If (Not m_ConnectionDual Is Nothing) Then m_ConnectionDual.Connect(m_Pipe0Dual(0))
-                            m_Pipe0Dual(1).Disconnect(DrawingManager.bm.Document)
+                            m_Pipe0Dual(1).Disconnect(DrawingManager.Instance.Document)
                         End If
                     End If
                     Return True
@@ -1867,16 +1867,16 @@ Namespace Drawing
                     m_Pipe1Draw = True
                     m_Pipe1.Transform(m_Elbow1(1).Point, P)
                     m_Pipe1(0).Connect(m_Elbow1(1))
-                    m_Pipe1(1).Disconnect(DrawingManager.bm.Document)
+                    m_Pipe1(1).Disconnect(DrawingManager.Instance.Document)
 
                     If m_DualDrawing Then
                         m_Pipe1Dual.Transform(m_Elbow1(1).Point + m_DualOffset, P + m_DualOffset)
                         m_Pipe1Dual(0).Connect(m_Elbow1Dual(1))
-                        m_Pipe1Dual(1).Disconnect(DrawingManager.bm.Document)
+                        m_Pipe1Dual(1).Disconnect(DrawingManager.Instance.Document)
                     End If
                 Else
-                    m_Elbow1(1).Disconnect(DrawingManager.bm.Document)
-                    If (m_DualDrawing) Then m_Elbow1Dual(1).Disconnect(DrawingManager.bm.Document)
+                    m_Elbow1(1).Disconnect(DrawingManager.Instance.Document)
+                    If (m_DualDrawing) Then m_Elbow1Dual(1).Disconnect(DrawingManager.Instance.Document)
                 End If
 
                 Return True
@@ -1885,30 +1885,30 @@ Namespace Drawing
             Public Overrides Sub Store()
                 MyBase.Store()
                 If m_ElbowDraw AndAlso Not (m_Elbow0 Is Nothing) Then
-                    m_Elbow0.Modified(DrawingManager.bm.Document)
+                    m_Elbow0.Modified(DrawingManager.Instance.Document)
                 End If
                 If m_ElbowDraw AndAlso Not (m_Elbow1 Is Nothing) Then
-                    m_Elbow1.Modified(DrawingManager.bm.Document)
+                    m_Elbow1.Modified(DrawingManager.Instance.Document)
                 End If
                 If Not m_ElbowDraw AndAlso Not (m_Elbow0 Is Nothing) Then
-                    m_Elbow0.EraseWithoutConnections(DrawingManager.bm.Document)
+                    m_Elbow0.EraseWithoutConnections(DrawingManager.Instance.Document)
                 End If
                 If Not m_ElbowDraw AndAlso Not (m_Elbow1 Is Nothing) Then
-                    m_Elbow1.EraseWithoutConnections(DrawingManager.bm.Document)
+                    m_Elbow1.EraseWithoutConnections(DrawingManager.Instance.Document)
                 End If
 
                 If m_DualDrawing Then
                     If m_ElbowDraw AndAlso Not (m_Elbow0Dual Is Nothing) Then
-                        m_Elbow0Dual.Modified(DrawingManager.bm.Document)
+                        m_Elbow0Dual.Modified(DrawingManager.Instance.Document)
                     End If
                     If m_ElbowDraw AndAlso Not (m_Elbow1Dual Is Nothing) Then
-                        m_Elbow1Dual.Modified(DrawingManager.bm.Document)
+                        m_Elbow1Dual.Modified(DrawingManager.Instance.Document)
                     End If
                     If Not m_ElbowDraw AndAlso Not (m_Elbow0Dual Is Nothing) Then
-                        m_Elbow0Dual.EraseWithoutConnections(DrawingManager.bm.Document)
+                        m_Elbow0Dual.EraseWithoutConnections(DrawingManager.Instance.Document)
                     End If
                     If Not m_ElbowDraw AndAlso Not (m_Elbow1Dual Is Nothing) Then
-                        m_Elbow1Dual.EraseWithoutConnections(DrawingManager.bm.Document)
+                        m_Elbow1Dual.EraseWithoutConnections(DrawingManager.Instance.Document)
                     End If
                 End If
             End Sub
@@ -2008,25 +2008,25 @@ Namespace Drawing
                                 m_PipeReplacer(1).SetValue("Connected", p0(1).Connected.Value)
                                 m_PipeReplacer(1).SetValue("ConnectedIndex", p0(1).ConnectedIndex)
                                 m_Connection = m_PipeReplacer(0)
-                                m_PipeReplacer(0).Disconnect(DrawingManager.bm.Document)
-                                Dim s As PipeSystem = DirectCast(WrapperCache.bq.Retrieve(DrawingManager.bm.Document, p0(1).Connected, False), PipeSystem)
+                                m_PipeReplacer(0).Disconnect(DrawingManager.Instance.Document)
+                                Dim s As PipeSystem = DirectCast(WrapperCache.Instance.Retrieve(DrawingManager.Instance.Document, p0(1).Connected, False), PipeSystem)
                                 If Not s Is Nothing Then
                                     s(p0(1).ConnectedIndex).Connect(m_PipeReplacer(1))
-                                    s.Modified(DrawingManager.bm.Document)
+                                    s.Modified(DrawingManager.Instance.Document)
                                 End If
 
                             Else
                                 m_PipeReplacer(0).SetValue("Connected", p0(0).Connected.Value)
                                 m_PipeReplacer(0).SetValue("ConnectedIndex", p0(0).ConnectedIndex)
                                 m_Connection = m_PipeReplacer(1)
-                                m_PipeReplacer(1).Disconnect(DrawingManager.bm.Document)
-                                Dim s As PipeSystem = DirectCast(WrapperCache.bq.Retrieve(DrawingManager.bm.Document, p0(0).Connected, False), PipeSystem)
+                                m_PipeReplacer(1).Disconnect(DrawingManager.Instance.Document)
+                                Dim s As PipeSystem = DirectCast(WrapperCache.Instance.Retrieve(DrawingManager.Instance.Document, p0(0).Connected, False), PipeSystem)
                                 If Not s Is Nothing Then
                                     s(p0(0).ConnectedIndex).Connect(m_PipeReplacer(0))
-                                    s.Modified(DrawingManager.bm.Document)
+                                    s.Modified(DrawingManager.Instance.Document)
                                 End If
                             End If
-                            p0.EraseWithoutConnections(DrawingManager.bm.Document)
+                            p0.EraseWithoutConnections(DrawingManager.Instance.Document)
                             m_Cutted = CutBack(m_Connection, m_Length)
                         End If
                     End If
@@ -2096,20 +2096,20 @@ Namespace Drawing
                 MyBase.WorldDraw(draw)
                 If Not m_Invalid Then
                     If Not m_Elbow0 Is Nothing And m_ElbowDraw Then
-                        Using dbo As DBObject = WrapperCache.bq.GetDBObject(DrawingManager.bm.Document, m_Elbow0.Handle)
+                        Using dbo As DBObject = WrapperCache.Instance.GetDBObject(DrawingManager.Instance.Document, m_Elbow0.Handle)
                             draw.Geometry.Draw(dbo)
                         End Using
-                        Using dbo As DBObject = WrapperCache.bq.GetDBObject(DrawingManager.bm.Document, m_Elbow1.Handle)
+                        Using dbo As DBObject = WrapperCache.Instance.GetDBObject(DrawingManager.Instance.Document, m_Elbow1.Handle)
                             draw.Geometry.Draw(dbo)
                         End Using
                     End If
 
                     If (m_DualDrawing) Then
                         If Not m_Elbow0Dual Is Nothing And m_ElbowDraw Then
-                            Using dbo As DBObject = WrapperCache.bq.GetDBObject(DrawingManager.bm.Document, m_Elbow0Dual.Handle)
+                            Using dbo As DBObject = WrapperCache.Instance.GetDBObject(DrawingManager.Instance.Document, m_Elbow0Dual.Handle)
                                 draw.Geometry.Draw(dbo)
                             End Using
-                            Using dbo As DBObject = WrapperCache.bq.GetDBObject(DrawingManager.bm.Document, m_Elbow1Dual.Handle)
+                            Using dbo As DBObject = WrapperCache.Instance.GetDBObject(DrawingManager.Instance.Document, m_Elbow1Dual.Handle)
                                 draw.Geometry.Draw(dbo)
                             End Using
                         End If
@@ -2153,8 +2153,8 @@ Namespace Drawing
                         e.Displace(cb * c.Vector)
                         e(0).Connect(c)
                         e(1).Connect(endc)
-                        c.Owner.Modified(DrawingManager.bm.Document)
-                        e.Modified(DrawingManager.bm.Document)
+                        c.Owner.Modified(DrawingManager.Instance.Document)
+                        e.Modified(DrawingManager.Instance.Document)
                         Store()
                         Return True
                     End If

@@ -17,7 +17,7 @@ Public Class Commands
             _Isometric.Generate()
         Catch ex As Exception
             ' Errors go to a message box instead of reaching AutoCAD.
-            ErrorHandler.bn.ErrorMessage(ex, MsgBoxStyle.OkOnly)
+            ErrorHandler.Instance.ErrorMessage(ex, MsgBoxStyle.OkOnly)
         End Try
     End Sub
     <CommandMethod("HCAD_ISOMETRICGROUND", CommandFlags.Session)>
@@ -27,7 +27,7 @@ Public Class Commands
             Dim _Isometric As New IsometricPlan(Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Editor, True)
             _Isometric.Generate()
         Catch ex As Exception
-            ErrorHandler.bn.ErrorMessage(ex, MsgBoxStyle.OkOnly)
+            ErrorHandler.Instance.ErrorMessage(ex, MsgBoxStyle.OkOnly)
         End Try
     End Sub
 End Class

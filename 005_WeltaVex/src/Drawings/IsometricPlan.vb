@@ -37,13 +37,13 @@ Partial Public Class IsometricPlan
         If m_Editor Is Nothing Then Exit Sub
         If m_Document Is Nothing Then Exit Sub
         'Ha nincs egyelre projekt nem folytatjuk.
-        If Not ProjectManager.bp.CheckProject Then Exit Sub
+        If Not ProjectManager.Instance.CheckProject Then Exit Sub
         Dim c As Cursor = Cursor.Current
         Try
             'Legyen ora kurzor
             Cursor.Current = Cursors.WaitCursor
             'Lekerdezzuk a projektet
-            m_Project = ProjectManager.bp.Project
+            m_Project = ProjectManager.Instance.Project
             m_Project.Lock()
             Try
                 Form = New IsometricPlanForm

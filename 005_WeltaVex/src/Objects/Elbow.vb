@@ -90,13 +90,13 @@ Public Class Elbow
         Dim ab As New Arc(New Point3d(t, r, 0), r, ((Math.PI * (270 - Angle) / 180)), 3 * Math.PI / 2)
         ' Colour ByBlock, so the geometry takes the colour of the block reference.
         ab.Color = Color.FromColorIndex(ColorMethod.ByBlock, 0)
-        WrapperCache.bq.AddToBlockTableRecord(doc, btr, ab)
+        WrapperCache.Instance.AddToBlockTableRecord(doc, btr, ab)
         ' Since t is the shorter length, at most one straight piece is drawn, and none when both
         ' lengths are equal.
         If Length0 > t Then
             Dim b1 As New Line(New Point3d(t, 0, 0), New Point3d(Length0, 0, 0))
             b1.Color = Color.FromColorIndex(ColorMethod.ByBlock, 0)
-            WrapperCache.bq.AddToBlockTableRecord(doc, btr, b1)
+            WrapperCache.Instance.AddToBlockTableRecord(doc, btr, b1)
         End If
         If Length1 > t Then
             Dim fi As Double = (Math.PI * (180 - Angle) / 180)
@@ -104,7 +104,7 @@ Public Class Elbow
             ' arc ends.
             Dim b As New Line(New Point3d(Length0 * System.Math.Cos(fi), Length0 * System.Math.Sin(fi), 0), New Point3d(Length1 * System.Math.Cos(fi), Length1 * System.Math.Sin(fi), 0))
             b.Color = Color.FromColorIndex(ColorMethod.ByBlock, 0)
-            WrapperCache.bq.AddToBlockTableRecord(doc, btr, b)
+            WrapperCache.Instance.AddToBlockTableRecord(doc, btr, b)
         End If
     End Sub
 

@@ -137,9 +137,9 @@ Namespace Objects
         ''' </summary>
         Protected Overrides Sub ObjectCreated(ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document)
             MyBase.ObjectCreated(doc)
-            Using dbo As DBObject = WrapperCache.DatabaseOperation.GetDBObject(doc, Me.Handle)
+            Using dbo As DBObject = WrapperCache.Instance.GetDBObject(doc, Me.Handle)
                 If (TypeOf dbo Is Entity) Then
-                    WrapperCache.DatabaseOperation.SetLayer(doc, DirectCast(dbo, Entity), Me.System)
+                    WrapperCache.Instance.SetLayer(doc, DirectCast(dbo, Entity), Me.System)
                 End If
             End Using
         End Sub
@@ -164,7 +164,7 @@ Namespace Objects
                 Dim p1 As Geometry.Point3d = New Geometry.Point3d(0, 0, 0)
                 Dim l As Line = New Line(p1, connection.Point)
                 l.Color = Autodesk.AutoCAD.Colors.Color.FromColorIndex(Autodesk.AutoCAD.Colors.ColorMethod.ByBlock, 0)
-                WrapperCache.DatabaseOperation.AddToBlockTableRecord(doc, btr, l)
+                WrapperCache.Instance.AddToBlockTableRecord(doc, btr, l)
             Next
         End Sub
         ''' <summary>
@@ -179,7 +179,7 @@ Namespace Objects
                 Dim hl As Integer = 8
                 Dim c As Circle = New Circle(connection.Point, connection.Vector, connection.DiameterNum / 2.0)
                 c.Color = Autodesk.AutoCAD.Colors.Color.FromColorIndex(Autodesk.AutoCAD.Colors.ColorMethod.ByBlock, 0)
-                WrapperCache.DatabaseOperation.AddToBlockTableRecord(doc, btr, c)
+                WrapperCache.Instance.AddToBlockTableRecord(doc, btr, c)
                 ' Connection types other than male and female get only the outer circle.
                 Select Case connection.ConnectionType
                     Case Objects.PipeObjectConnection.PipeObjectConnectionType._male
@@ -229,10 +229,10 @@ Namespace Objects
                         l1.TransformBy(m)
                         l2.TransformBy(m)
 
-                        WrapperCache.DatabaseOperation.AddToBlockTableRecord(doc, btr, lc)
-                        WrapperCache.DatabaseOperation.AddToBlockTableRecord(doc, btr, rc)
-                        WrapperCache.DatabaseOperation.AddToBlockTableRecord(doc, btr, l1)
-                        WrapperCache.DatabaseOperation.AddToBlockTableRecord(doc, btr, l2)
+                        WrapperCache.Instance.AddToBlockTableRecord(doc, btr, lc)
+                        WrapperCache.Instance.AddToBlockTableRecord(doc, btr, rc)
+                        WrapperCache.Instance.AddToBlockTableRecord(doc, btr, l1)
+                        WrapperCache.Instance.AddToBlockTableRecord(doc, btr, l2)
                     Case Objects.PipeObjectConnection.PipeObjectConnectionType._female
                         ' Female symbol: one full-radius circle 8 units inward from the point,
                         ' with two crossing lines across the full diameter.
@@ -266,9 +266,9 @@ Namespace Objects
                         c2.TransformBy(m)
                         l1.TransformBy(m)
                         l2.TransformBy(m)
-                        WrapperCache.DatabaseOperation.AddToBlockTableRecord(doc, btr, c2)
-                        WrapperCache.DatabaseOperation.AddToBlockTableRecord(doc, btr, l1)
-                        WrapperCache.DatabaseOperation.AddToBlockTableRecord(doc, btr, l2)
+                        WrapperCache.Instance.AddToBlockTableRecord(doc, btr, c2)
+                        WrapperCache.Instance.AddToBlockTableRecord(doc, btr, l1)
+                        WrapperCache.Instance.AddToBlockTableRecord(doc, btr, l2)
                 End Select
 
 

@@ -922,7 +922,7 @@ Namespace Objects
         Public Shared Function GetSupplyTemperature() As Double
             Dim supplyTemp As Double = 0.0
 
-            Dim project As ProjectMan.Project = ProjectMan.ProjectManager.cc.Project
+            Dim project As ProjectMan.Project = ProjectMan.ProjectManager.Instance.Project
             If (Not project Is Nothing) Then
                 Dim o = project.GetProperty("FH_Forw")
                 If Not o Is Nothing Then
@@ -940,7 +940,7 @@ Namespace Objects
         Public Shared Function GetReturnTemperature() As Double
             Dim returnTemp As Double = 0.0
 
-            Dim project As ProjectMan.Project = ProjectMan.ProjectManager.cc.Project
+            Dim project As ProjectMan.Project = ProjectMan.ProjectManager.Instance.Project
             If (Not project Is Nothing) Then
                 Dim o = project.GetProperty("FH_Bacw")
                 If Not o Is Nothing Then
@@ -958,7 +958,7 @@ Namespace Objects
         Public Shared Function GetWinterTemperature() As Double
             Dim winterTemp As Double = 0.0
 
-            Dim project As ProjectMan.Project = ProjectMan.ProjectManager.cc.Project
+            Dim project As ProjectMan.Project = ProjectMan.ProjectManager.Instance.Project
             If (Not project Is Nothing) Then
                 Dim o = project.GetProperty("WinterTemperature")
                 If Not o Is Nothing Then

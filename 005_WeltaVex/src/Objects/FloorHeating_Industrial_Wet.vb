@@ -65,7 +65,7 @@ Namespace Objects
         Public Overrides Sub UpdateHeatingPower()
             m_PipeLength = CalculatePipeLength(Area, PipeDistance, DryField.PanelTypeEnum.NotSet)
 
-            Dim oRoom = TryCast(WrapperCache.ce.Retrieve(DrawingManager.bx.Document, Me.Room, False), Room)
+            Dim oRoom = TryCast(WrapperCache.Instance.Retrieve(DrawingManager.Instance.Document, Me.Room, False), Room)
             If Not oRoom Is Nothing Then
                 m_HeatingPower = 0
                 ' FlooringType is cast by number, so stored values 1 to 3 must stay in the

@@ -36,14 +36,14 @@ Public MustInherit Class NonPipe
                             ByVal doc As Document, _
                             Optional ByVal layer As String = "0")
 
-        Dim btr As BlockTableRecord = CadHelper.GetBlockTableRecord(doc, _
+        Dim btr As BlockTableRecord = WrapperCache.Instance.GetBlockTableRecord(doc, _
                                                                     m_TypeId)
 
         'ha az új adatbázis futás után
         If btr Is Nothing OrElse btr.IsErased Then
-            CadHelper.CloneBlockFromTemplate(doc, _
+            WrapperCache.Instance.CloneBlockFromTemplate(doc, _
                                              m_TypeId)
-            btr = CadHelper.GetBlockTableRecord(doc, m_TypeId)
+            btr = WrapperCache.Instance.GetBlockTableRecord(doc, m_TypeId)
         End If
 
         'ha nincs btr, akkor létre kell hozni
@@ -51,7 +51,7 @@ Public MustInherit Class NonPipe
             ' An empty name makes CreateBTR fall back to m_TypeId. That is the same name the
             ' lookup on the next line uses.
             CreateBTR(doc, "")
-            btr = CadHelper.GetBlockTableRecord(doc, m_TypeId)
+            btr = WrapperCache.Instance.GetBlockTableRecord(doc, m_TypeId)
         End If
 
         'ha még mindig nincs, akkor gond van
@@ -62,7 +62,7 @@ Public MustInherit Class NonPipe
         ' btr and the new reference are disposed when these blocks end, so neither may be kept
         ' past them.
         Using btr
-            Using blockRef As BlockReference = CadHelper.CreateBlock(doc, btr.ObjectId, p)
+            Using blockRef As BlockReference = WrapperCache.Instance.CreateBlock(doc, btr.ObjectId, p)
                 blockRef.Layer = layer
                 BlockCreating(blockRef, doc)
                 ' The handle is stored before connections are moved, so it identifies the
@@ -97,17 +97,17 @@ Public MustInherit Class NonPipe
                                   ByVal blockName As String, _
                                   Optional ByVal layer As String = "0")
 
-        Dim btr As BlockTableRecord = CadHelper.GetBlockTableRecord(doc, blockName)
+        Dim btr As BlockTableRecord = WrapperCache.Instance.GetBlockTableRecord(doc, blockName)
 
         If btr Is Nothing OrElse btr.IsErased Then 'ha az új adatbázisban futunk, akkor ez fordulhat elő
-            CadHelper.CloneBlockFromTemplate(doc, blockName)
-            btr = CadHelper.GetBlockTableRecord(doc, blockName)
+            WrapperCache.Instance.CloneBlockFromTemplate(doc, blockName)
+            btr = WrapperCache.Instance.GetBlockTableRecord(doc, blockName)
         End If
 
         'ha nincs btr, akkor létre kell hozni
         If btr Is Nothing Then
             CreateBTR(doc, blockName)
-            btr = CadHelper.GetBlockTableRecord(doc, blockName)
+            btr = WrapperCache.Instance.GetBlockTableRecord(doc, blockName)
         End If
 
         'ha még mindig nincs, akkor gond van
@@ -116,7 +116,7 @@ Public MustInherit Class NonPipe
         End If
 
         Using btr
-            Using blockRef As BlockReference = CadHelper.CreateBlock(doc, btr.ObjectId, p)
+            Using blockRef As BlockReference = WrapperCache.Instance.CreateBlock(doc, btr.ObjectId, p)
                 blockRef.Layer = layer
                 BlockCreating(blockRef, doc)
                 m_Handle = blockRef.Handle
@@ -334,7 +334,7 @@ Public MustInherit Class NonPipe
             tableName = m_TypeId
         End If
 
-        btr = CadHelper.GetBlockTableRecord(doc, tableName)
+        btr = WrapperCache.Instance.GetBlockTableRecord(doc, tableName)
 
         If btr IsNot Nothing Then
             Throw New System.Exception("BlokkTáblaRekord már létezik!")
@@ -344,7 +344,7 @@ Public MustInherit Class NonPipe
         btr.Name = ConvertToSystemString(tableName)
 
         ' The record is added to the block table before its content is drawn.
-        CadHelper.AddToBlockTable(doc, btr)
+        WrapperCache.Instance.AddToBlockTable(doc, btr)
         CreateBlockTableRecord(btr, doc)
     End Sub
 
@@ -362,18 +362,18 @@ Public MustInherit Class NonPipe
 
         DrawingManager.Instance.IsDrawing()
 
-        btr1 = CadHelper.CreateBlockTableRecord(doc, "__BLOCK_NOT_FOUND")
+        btr1 = WrapperCache.Instance.CreateBlockTableRecord(doc, "__BLOCK_NOT_FOUND")
 
         If btr1 Is Nothing Then
             'ha nincs ilyen blokk, akkor be kell szúrni az acad-ből
-            CadHelper.CloneBlockFromTemplate(doc, "__BLOCK_NOT_FOUND")
-            btr1 = CadHelper.CreateBlockTableRecord(doc, "__BLOCK_NOT_FOUND")
+            WrapperCache.Instance.CloneBlockFromTemplate(doc, "__BLOCK_NOT_FOUND")
+            btr1 = WrapperCache.Instance.CreateBlockTableRecord(doc, "__BLOCK_NOT_FOUND")
         End If
 
         If btr1 IsNot Nothing Then 'bizonyos esetekben lehet, hogy nincs ilyen elem a rajzban
             extents = New Point3d(0, 0, 0)
             blockRef = New BlockReference(extents, btr1.ObjectId)
-            CadHelper.AddToBlockTableRecord(doc, btr, blockRef)
+            WrapperCache.Instance.AddToBlockTableRecord(doc, btr, blockRef)
             blockRef.Dispose()
             btr1.Dispose()
         End If

@@ -20,18 +20,18 @@ Public Class Pipe
 	Public Shared Sub JoinPipes(ByVal doc As Document)
 		Dim processedPipes As New List(Of Handle)
 
-		Using bt As BlockTable = TryCast(WrapperCache.DatabaseEngine.GetDBObject(doc, doc.Database.BlockTableId), BlockTable)
-			Using btr As BlockTableRecord = TryCast(WrapperCache.DatabaseEngine.GetDBObject(doc, bt.Item(BlockTableRecord.ModelSpace)), BlockTableRecord)
+		Using bt As BlockTable = TryCast(WrapperCache.Instance.GetDBObject(doc, doc.Database.BlockTableId), BlockTable)
+			Using btr As BlockTableRecord = TryCast(WrapperCache.Instance.GetDBObject(doc, bt.Item(BlockTableRecord.ModelSpace)), BlockTableRecord)
 				For Each id As ObjectId In btr
 					Dim h As Handle
-					Using dbo As DBObject = WrapperCache.DatabaseEngine.GetDBObject(doc, id)
+					Using dbo As DBObject = WrapperCache.Instance.GetDBObject(doc, id)
 						h = dbo.Handle
 					End Using
 
 					If processedPipes.Contains(h) Then Continue For
 					processedPipes.Add(h)
 
-					Dim ent1 As Wrapper = WrapperCache.DatabaseEngine.Retrieve(doc, h, False)
+					Dim ent1 As Wrapper = WrapperCache.Instance.Retrieve(doc, h, False)
 					If ent1 Is Nothing Then Continue For
 					' IsSubclassOf is false for Pipe itself, so only wrappers of types derived
 					' from Pipe are joined.
@@ -63,7 +63,7 @@ Public Class Pipe
 						' A zero handle means this end is not connected.
 						If conns(i).Value.Equals(0L) Then Continue For
 
-						Dim ent2 As Wrapper = WrapperCache.DatabaseEngine.Retrieve(doc, conns(i), False)
+						Dim ent2 As Wrapper = WrapperCache.Instance.Retrieve(doc, conns(i), False)
 
 						If ent2 IsNot Nothing AndAlso ent2.GetType.IsSubclassOf(GetType(Pipe)) AndAlso Not CType(ent2, Pipe).Arc Then
 							connend = CType(ent2, Pipe)
@@ -94,7 +94,7 @@ Public Class Pipe
 
 							connend = Nothing
 							If conns(i).Value <> 0 Then
-								Dim ent3 As Wrapper = WrapperCache.DatabaseEngine.Retrieve(doc, conns(i), False)
+								Dim ent3 As Wrapper = WrapperCache.Instance.Retrieve(doc, conns(i), False)
 
 								If ent3 IsNot Nothing AndAlso ent3.GetType.IsSubclassOf(GetType(Pipe)) AndAlso Not CType(ent3, Pipe).Arc Then
 									connend = CType(ent3, Pipe)
@@ -122,7 +122,7 @@ Public Class Pipe
 							p2(i).Point = pts(i)
 							p2(i).Vector = vec(i)
 
-							Using ln As Line = TryCast(WrapperCache.DatabaseEngine.GetDBObject(doc, p2.Handle), Line)
+							Using ln As Line = TryCast(WrapperCache.Instance.GetDBObject(doc, p2.Handle), Line)
 								ln.UpgradeOpen()
 								ln.StartPoint = p2(0).Point
 								ln.EndPoint = p2(1).Point
@@ -130,7 +130,7 @@ Public Class Pipe
 								' line and recomputes their vectors, replacing the values copied
 								' just above.
 								p2.ApplyPlaceAndRotation(ln, doc)
-								Dim e2 As Wrapper = WrapperCache.DatabaseEngine.Retrieve(doc, p2(i).Connected, False)
+								Dim e2 As Wrapper = WrapperCache.Instance.Retrieve(doc, p2(i).Connected, False)
 								If e2 IsNot Nothing AndAlso e2.GetType.IsSubclassOf(GetType(PipeSystem)) Then
 									Dim ps2 As PipeSystem = CType(e2, PipeSystem)
 									Dim pc As PipeSystemConnection = ps2(p2(i).ConnectedIndex)
@@ -434,11 +434,11 @@ Public Class Pipe
 		' marked as an arc.
 		m_Arc = False
 		Dim ln As New Line(Start, [End])
-		WrapperCache.DatabaseEngine.AddToBlockTable(doc, ln)
+		WrapperCache.Instance.AddToBlockTable(doc, ln)
 		' The handle is read only after the line has been added to the database.
 		m_Handle = ln.Handle
 		ApplyPlaceAndRotation(ln, doc)
-		WrapperCache.DatabaseEngine.SetLayer(doc, ln, Me.System)
+		WrapperCache.Instance.SetLayer(doc, ln, Me.System)
 	End Sub
 
 	Public Sub Transform(ByVal Start As Geometry.Point3d, ByVal [End] As Geometry.Point3d)
@@ -449,7 +449,7 @@ Public Class Pipe
 	Public Sub Transform(ByVal Start As Geometry.Point3d, ByVal [End] As Geometry.Point3d, ByVal doc As Document)
 		' Transform moves only straight pipes; arcs are moved with DisplaceArc and RotateArc.
 		If m_Arc Then Exit Sub
-		Using ln As Line = TryCast(WrapperCache.DatabaseEngine.GetDBObject(doc, Handle), Line)
+		Using ln As Line = TryCast(WrapperCache.Instance.GetDBObject(doc, Handle), Line)
 			ln.UpgradeOpen()
 			ln.StartPoint = Start
 			ln.EndPoint = [End]
@@ -474,20 +474,20 @@ Public Class Pipe
 		' The sweep runs from -π/2 - angle to -π/2, so it always equals angle and ends at the
 		' bottom of the circle.
 		Dim a As New Arc(center + vec, radius, (-1.5707963267948966 - angle), -1.5707963267948966)
-		WrapperCache.DatabaseEngine.AddToBlockTable(DrawingManager.Instance.Document, a)
+		WrapperCache.Instance.AddToBlockTable(DrawingManager.Instance.Document, a)
 		m_Handle = a.Handle
 
 		m_Length = GetArcLength(a)
 
 		ApplyPlaceAndRotation(a, DrawingManager.Instance.Document)
-		WrapperCache.DatabaseEngine.SetLayer(DrawingManager.Instance.Document, a, Me.System)
+		WrapperCache.Instance.SetLayer(DrawingManager.Instance.Document, a, Me.System)
 	End Sub
 
 	Public Sub DisplaceArc(ByVal v As Geometry.Vector3d)
 		DrawingManager.Instance.CheckDrawing()
 		If Not m_Arc Then Exit Sub
 
-		Using a As Arc = TryCast(WrapperCache.DatabaseEngine.GetDBObject(DrawingManager.Instance.Document, Handle), Arc)
+		Using a As Arc = TryCast(WrapperCache.Instance.GetDBObject(DrawingManager.Instance.Document, Handle), Arc)
 			a.UpgradeOpen()
 			a.TransformBy(Geometry.Matrix3d.Displacement(v))
 			ApplyPlaceAndRotation(a, DrawingManager.Instance.Document)
@@ -497,7 +497,7 @@ Public Class Pipe
 	Public Sub RotateArc(ByVal angle As Double, ByVal axis As Geometry.Vector3d, ByVal position As Geometry.Point3d)
 		DrawingManager.Instance.CheckDrawing()
 		If Not m_Arc Then Exit Sub
-		Using a As Arc = TryCast(WrapperCache.DatabaseEngine.GetDBObject(DrawingManager.Instance.Document, Handle), Arc)
+		Using a As Arc = TryCast(WrapperCache.Instance.GetDBObject(DrawingManager.Instance.Document, Handle), Arc)
 			a.UpgradeOpen()
 			a.TransformBy(Geometry.Matrix3d.Rotation(angle, axis, position))
 			ApplyPlaceAndRotation(a, DrawingManager.Instance.Document)
@@ -507,7 +507,7 @@ Public Class Pipe
 	Public Sub ModifyArc(ByVal angle As Double)
 		DrawingManager.Instance.CheckDrawing()
 		If Not m_Arc Then Exit Sub
-		Using a As Arc = TryCast(WrapperCache.DatabaseEngine.GetDBObject(DrawingManager.Instance.Document, Handle), Arc)
+		Using a As Arc = TryCast(WrapperCache.Instance.GetDBObject(DrawingManager.Instance.Document, Handle), Arc)
 			a.UpgradeOpen()
 			' EndAngle is kept, so connection 0 stays in place, and StartAngle moves so the sweep
 			' becomes angle. Example: EndAngle = -π/2 and angle = π/3 give StartAngle = -5π/6.
@@ -529,11 +529,11 @@ Public Class Pipe
 		Try
 			Dim id As ObjectId = DrawingManager.Instance.Document.Database.GetObjectId(False, Handle, 0)
 			If m_Arc Then
-				Using a As Arc = TryCast(WrapperCache.DatabaseEngine.GetDBObject(DrawingManager.Instance.Document, Handle), Arc)
+				Using a As Arc = TryCast(WrapperCache.Instance.GetDBObject(DrawingManager.Instance.Document, Handle), Arc)
 					a.Draw()
 				End Using
 			Else
-				Using pl As Line = TryCast(WrapperCache.DatabaseEngine.GetDBObject(DrawingManager.Instance.Document, Handle), Line)
+				Using pl As Line = TryCast(WrapperCache.Instance.GetDBObject(DrawingManager.Instance.Document, Handle), Line)
 					pl.Draw()
 				End Using
 			End If

@@ -147,15 +147,15 @@ Public Class RoofDrain
       Get
          ' Retrieve runs inside a cache bracket. Finally ends the cache even if Retrieve throws.
          ' Returns Nothing when the handle does not resolve to a Roof.
-         Database.StartCache(WeltaVex.Drawing.DrawingManager.Document)
+         WrapperCache.Instance.StartCache(WeltaVex.Drawing.DrawingManager.Document)
          Try
-            Dim roofObj As Roof = TryCast(Database.Retrieve(WeltaVex.Drawing.DrawingManager.Document, Me.Roof, False), Roof)
+            Dim roofObj As Roof = TryCast(WrapperCache.Instance.Retrieve(WeltaVex.Drawing.DrawingManager.Document, Me.Roof, False), Roof)
             If roofObj IsNot Nothing Then
                Return roofObj
             End If
             Return Nothing
          Finally
-            Database.EndCache(WeltaVex.Drawing.DrawingManager.Document)
+            WrapperCache.Instance.EndCache(WeltaVex.Drawing.DrawingManager.Document)
          End Try
       End Get
    End Property
@@ -181,7 +181,7 @@ Public Class RoofDrain
    Public Sub Unregister(ByVal doc As autodesk.autocad.ApplicationServices.Document)
       Dim roofObj As Roof
 
-      roofObj = TryCast(Database.Retrieve(doc, Me.Roof, False), Roof)
+      roofObj = TryCast(WrapperCache.Instance.Retrieve(doc, Me.Roof, False), Roof)
       If roofObj IsNot Nothing Then
 
          roofObj.EraseRoofDrain(Me)
@@ -197,7 +197,7 @@ Public Class RoofDrain
       MyBase.Correct(doc)
       ' A handle value of 0 means no roof, so no lookup is made.
       If Me.Roof.Value <> 0 Then
-         roofObj = TryCast(Database.Retrieve(doc, Me.Roof, False), Roof)
+         roofObj = TryCast(WrapperCache.Instance.Retrieve(doc, Me.Roof, False), Roof)
          If roofObj IsNot Nothing Then
             ' Re-registers the drain with its roof on every correction, so the roof's list stays
             ' in step with this link.

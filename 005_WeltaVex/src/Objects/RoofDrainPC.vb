@@ -164,11 +164,11 @@ Public Class RoofDrainPC
       ' If the definition is missing or erased, it is cloned from the template and looked up
       ' again. If it is still unavailable, no reference is added, but the connection markers are
       ' still drawn.
-      bd = Database.GetBlockTableRecord(doc, m_MainTypeId)
+      bd = WrapperCache.Instance.GetBlockTableRecord(doc, m_MainTypeId)
       'Ha nem létezik a blokk definíció, "lemásoljuk" a template blokk defnícióból
       If bd Is Nothing OrElse bd.IsErased Then
-         Database.CloneBlockFromTemplate(doc, m_MainTypeId)
-         bd = Database.GetBlockTableRecord(doc, m_MainTypeId)
+         WrapperCache.Instance.CloneBlockFromTemplate(doc, m_MainTypeId)
+         bd = WrapperCache.Instance.GetBlockTableRecord(doc, m_MainTypeId)
       End If
       If bd IsNot Nothing AndAlso Not bd.IsErased Then
          'Blokk referencia definiálása
@@ -177,7 +177,7 @@ Public Class RoofDrainPC
          ' been added.
          h = New BlockReference(pos, bd.ObjectId)
          Using h
-            Database.AddToBlockTableRecord(doc, btr, h)
+            WrapperCache.Instance.AddToBlockTableRecord(doc, btr, h)
          End Using
       End If
       ' Each connection gets a circle of radius 45 and a 90 long line drawn against its vector.
@@ -186,11 +186,11 @@ Public Class RoofDrainPC
          ' rajzolunk egy kört a cső kezdete felé
          Using ci As Circle = New Circle(Me(ix).Point, Vector3d.ZAxis, 45)
             WeltaVex.Drawing.DrawingManager.SetLayer(ci, WeltaVex.Database.LayerEnum.HydraulicNodeBlock)
-            Database.AddToBlockTableRecord(doc, btr, ci)
+            WrapperCache.Instance.AddToBlockTableRecord(doc, btr, ci)
          End Using
          Using Li As Line = New Line(Me(ix).Point, Me(ix).Point - 90 * Me(ix).Vector)
             WeltaVex.Drawing.DrawingManager.SetLayer(Li, WeltaVex.Database.LayerEnum.HydraulicNodeBlock)
-            Database.AddToBlockTableRecord(doc, btr, Li)
+            WrapperCache.Instance.AddToBlockTableRecord(doc, btr, Li)
          End Using
       Next
 

@@ -756,12 +756,12 @@ Namespace Objects
 
                 ' The cache is opened once for all lookups and always closed in Finally, even if a
                 ' lookup throws.
-                WrapperCache.Instance.StartCache(WeltaVex.Drawing.DrawingManager.CurrentDrawing.Document)
+                WrapperCache.Instance.StartCache(WeltaVex.Drawing.DrawingManager.Instance.Document)
 
                 Try
                     For Each hi As HeaterItem In m_Heaters
 
-                        Dim o As Objects.Wrapper = WrapperCache.Instance.Retrieve(WeltaVex.Drawing.DrawingManager.CurrentDrawing.Document, hi.Handle, False)
+                        Dim o As Objects.Wrapper = WrapperCache.Instance.Retrieve(WeltaVex.Drawing.DrawingManager.Instance.Document, hi.Handle, False)
                         Dim np As NonPipe = TryCast(o, NonPipe)
                         If np IsNot Nothing Then
                             ' Only NonPipe heaters get a type name prefix. The other heaters show
@@ -774,7 +774,7 @@ Namespace Objects
 
                     Next
                 Finally
-                    WrapperCache.Instance.EndCache(WeltaVex.Drawing.DrawingManager.CurrentDrawing.Document)
+                    WrapperCache.Instance.EndCache(WeltaVex.Drawing.DrawingManager.Instance.Document)
                 End Try
 
                 Return v

@@ -143,16 +143,16 @@ Public Class StrangValve
       flange0 = New Line(p00, p12)
       ' Colour index 0 with ByBlock makes the entity take the colour of the block reference.
       flange0.Color = Color.FromColorIndex(ColorMethod.ByBlock, 0)
-      Database.AddToBlockTableRecord(doc, btr, flange0)
+      WrapperCache.Instance.AddToBlockTableRecord(doc, btr, flange0)
       flange1 = New Line(p01, p13)
       flange1.Color = Color.FromColorIndex(ColorMethod.ByBlock, 0)
-      Database.AddToBlockTableRecord(doc, btr, flange1)
+      WrapperCache.Instance.AddToBlockTableRecord(doc, btr, flange1)
       drawing0 = New Line(p02, p10)
       drawing0.Color = Color.FromColorIndex(ColorMethod.ByBlock, 0)
-      Database.AddToBlockTableRecord(doc, btr, drawing0)
+      WrapperCache.Instance.AddToBlockTableRecord(doc, btr, drawing0)
       drawing1 = New Line(p03, p11)
       drawing1.Color = Color.FromColorIndex(ColorMethod.ByBlock, 0)
-      Database.AddToBlockTableRecord(doc, btr, drawing1)
+      WrapperCache.Instance.AddToBlockTableRecord(doc, btr, drawing1)
 
       T0 = New Point3d(-m_L0, 0, 0)
       T1 = T0
@@ -160,16 +160,16 @@ Public Class StrangValve
 
       centerline = New Line(T0, T2)
       centerline.Color = Color.FromColorIndex(ColorMethod.ByBlock, 0)
-      Database.AddToBlockTableRecord(doc, btr, centerline)
+      WrapperCache.Instance.AddToBlockTableRecord(doc, btr, centerline)
       T1 = New Point3d(-m_L0, 0, 0)
       ' End circles lie in planes normal to X, each with the radius of its own end.
       C1 = New Circle(T1, Vector3d.XAxis, R0)
       C1.Color = Color.FromColorIndex(ColorMethod.ByBlock, 0)
-      Database.AddToBlockTableRecord(doc, btr, C1)
+      WrapperCache.Instance.AddToBlockTableRecord(doc, btr, C1)
       T3 = New Point3d(m_L1, 0, 0)
       C2 = New Circle(T3, -Vector3d.XAxis, R1)
       C2.Color = Color.FromColorIndex(ColorMethod.ByBlock, 0)
-      Database.AddToBlockTableRecord(doc, btr, C2)
+      WrapperCache.Instance.AddToBlockTableRecord(doc, btr, C2)
    End Sub
 
 #End Region

@@ -176,7 +176,7 @@ Public Class Valve
         line00.TransformBy(m0)
         line00.TransformBy(m1)
 
-        CadHelper.AddToBlockTableRecord(doc, btr, line00)
+        WrapperCache.Instance.AddToBlockTableRecord(doc, btr, line00)
 
         line01 = New Line(ie100, _
                           ie00)
@@ -185,7 +185,7 @@ Public Class Valve
         line01.TransformBy(m0)
         line01.TransformBy(m1)
 
-        CadHelper.AddToBlockTableRecord(doc, btr, line01)
+        WrapperCache.Instance.AddToBlockTableRecord(doc, btr, line01)
 
         line10 = New Line(ie11, _
                           ie001)
@@ -194,7 +194,7 @@ Public Class Valve
         line10.TransformBy(m0)
         line10.TransformBy(m1)
 
-        CadHelper.AddToBlockTableRecord(doc, btr, line10)
+        WrapperCache.Instance.AddToBlockTableRecord(doc, btr, line10)
 
         line11 = New Line(ie10, _
                           ie000)
@@ -203,7 +203,7 @@ Public Class Valve
         line11.TransformBy(m0)
         line11.TransformBy(m1)
 
-        CadHelper.AddToBlockTableRecord(doc, btr, line11)
+        WrapperCache.Instance.AddToBlockTableRecord(doc, btr, line11)
 
     End Sub
 

@@ -58,8 +58,8 @@ Public Class WallPiece
 
         line.Color = Color.FromColorIndex(ColorMethod.ByBlock, 0)
 
-        CadHelper.AddToBlockTableRecord(doc, btr, fl)
-        CadHelper.AddToBlockTableRecord(doc, btr, line)
+        WrapperCache.Instance.AddToBlockTableRecord(doc, btr, fl)
+        WrapperCache.Instance.AddToBlockTableRecord(doc, btr, line)
     End Sub
 
 #End Region

@@ -64,10 +64,10 @@ Namespace Objects
     ''' </summary>
     Public Shared Sub CorrectAll(ByVal doc As Document)
       ' Minden elemen végigiterálunk
-      Using bt As BlockTable = TryCast(WrapperCache.bq.GetDBObject(doc, doc.Database.BlockTableId), BlockTable)
-        Using btr As BlockTableRecord = TryCast(WrapperCache.bq.GetDBObject(doc, bt(BlockTableRecord.ModelSpace)), BlockTableRecord)
+      Using bt As BlockTable = TryCast(WrapperCache.Instance.GetDBObject(doc, doc.Database.BlockTableId), BlockTable)
+        Using btr As BlockTableRecord = TryCast(WrapperCache.Instance.GetDBObject(doc, bt(BlockTableRecord.ModelSpace)), BlockTableRecord)
           For Each obid As ObjectId In btr
-            Dim w As Wrapper = WrapperCache.bq.Retrieve(doc, obid, False)
+            Dim w As Wrapper = WrapperCache.Instance.Retrieve(doc, obid, False)
             If w IsNot Nothing Then w.Correct(doc)
           Next
         End Using
@@ -91,7 +91,7 @@ Namespace Objects
       ' Refusal happens before any entity is opened, so a rejected rotation leaves the drawing as
       ' it was.
       If Not CanRotate(axis) Then Throw New Exception("Az objektumok nem forgathatók!")
-      Using e As Entity = TryCast(WrapperCache.bq.GetDBObject(doc, Me.Handle), Entity)
+      Using e As Entity = TryCast(WrapperCache.Instance.GetDBObject(doc, Me.Handle), Entity)
         If e Is Nothing Then Exit Sub
         ' TransformBy needs the object open for write.
         e.UpgradeOpen()
@@ -107,8 +107,8 @@ Namespace Objects
     ''' </summary>
     Public Sub Rotate(ByVal angle As Double, ByVal axis As Vector3d, ByVal center As Point3d)
       ' Így szélesebb körben minden AutoCAD parancs kompatibilis
-      DrawingManager.bm.CheckDrawing()
-      Rotate(angle, axis, center, DrawingManager.bm.Document)
+      DrawingManager.Instance.CheckDrawing()
+      Rotate(angle, axis, center, DrawingManager.Instance.Document)
     End Sub
 
     Public Overridable Function CanMirror(ByVal plane As Plane) As Boolean
@@ -117,7 +117,7 @@ Namespace Objects
 
     Public Sub Mirror(ByVal plane As Plane, ByVal doc As Document)
       If Not CanMirror(plane) Then Throw New Exception("Az objektumok nem tükröthetők!")
-      Using e As Entity = TryCast(WrapperCache.bq.GetDBObject(doc, Me.Handle), Entity)
+      Using e As Entity = TryCast(WrapperCache.Instance.GetDBObject(doc, Me.Handle), Entity)
         If e Is Nothing Then Exit Sub
         e.UpgradeOpen()
         e.TransformBy(Matrix3d.Mirroring(plane))
@@ -129,8 +129,8 @@ Namespace Objects
 
     Public Sub Mirror(ByVal plane As Plane)
       ' Így szélesebb körben minden AutoCAD parancs kompatibilis
-      DrawingManager.bm.CheckDrawing()
-      Mirror(plane, DrawingManager.bm.Document)
+      DrawingManager.Instance.CheckDrawing()
+      Mirror(plane, DrawingManager.Instance.Document)
     End Sub
 
     ''' <summary>
@@ -139,16 +139,16 @@ Namespace Objects
     ''' </summary>
     Public Overridable Sub [Erase](ByVal doc As Document)
       ' Kiveszi az elemet az adatbázisból, de a dokumentáció miatt ezt külső egységben kell megtenni
-      WrapperCache.bq.Erased(doc, Me.Handle)
+      WrapperCache.Instance.Erased(doc, Me.Handle)
     End Sub
 
     Public Sub EraseOnly(ByVal doc As Document)
       ' Csak törli a cache-ből
-      WrapperCache.bq.Erased(doc, Me.Handle)
+      WrapperCache.Instance.Erased(doc, Me.Handle)
     End Sub
     
     Public Sub Modified(ByVal doc As Document)
-      WrapperCache.bq.Modified(doc, Me)
+      WrapperCache.Instance.Modified(doc, Me)
     End Sub
 
     ''' <summary>
@@ -156,34 +156,34 @@ Namespace Objects
     ''' runs only when this call opens its own session.
     ''' </summary>
     Public Sub innerModified()
-      If DrawingManager.bm.IsDrawing Then
-        WrapperCache.bq.Modified(DrawingManager.bm.Document, Me)
+      If DrawingManager.Instance.IsDrawing Then
+        WrapperCache.Instance.Modified(DrawingManager.Instance.Document, Me)
       Else
-        DrawingManager.bm.StartDrawing()
+        DrawingManager.Instance.StartDrawing()
         Try
-          WrapperCache.bq.Modified(DrawingManager.bm.Document, Me)
+          WrapperCache.Instance.Modified(DrawingManager.Instance.Document, Me)
           ' Egyedi kiegészítések
           If TypeOf Me Is RoofDrain Then
-            WrapperCache.bq.CreateLayer(DrawingManager.bm.Document, "_PL_LABEL_RDMAIN", System.Drawing.Color.Red)
+            WrapperCache.Instance.CreateLayer(DrawingManager.Instance.Document, "_PL_LABEL_RDMAIN", System.Drawing.Color.Red)
             ' Ha módosul, törölni kell az összes címkét
-            AcadHelper.RemoveEntities(DrawingManager.bm.Document, "_PL_LABEL_RDMAIN")
+            AcadHelper.RemoveEntities(DrawingManager.Instance.Document, "_PL_LABEL_RDMAIN")
             ' Only roof drains whose entities are on layer "0" get a new label.
-            Dim oids As ObjectIdCollection = AcadHelper.GetEntities(DrawingManager.bm.Document, "0")
+            Dim oids As ObjectIdCollection = AcadHelper.GetEntities(DrawingManager.Instance.Document, "0")
             For Each id As ObjectId In oids
               Dim oid As ObjectId = id
-              Dim o As Wrapper = WrapperCache.bq.Retrieve(DrawingManager.bm.Document, oid, False)
+              Dim o As Wrapper = WrapperCache.Instance.Retrieve(DrawingManager.Instance.Document, oid, False)
               If TypeOf o Is RoofDrain Then
                 Dim rd As RoofDrain = CType(o, RoofDrain)
                 Dim txt As String = String.Empty
                 txt = txt & rd.RoofDrainName
-                AcadHelper.AddText(rd.Position, txt, 125, PipeSys.RainDrain, DrawingManager.bm.Document, "_PL_LABEL_RDMAIN")
+                AcadHelper.AddText(rd.Position, txt, 125, PipeSys.RainDrain, DrawingManager.Instance.Document, "_PL_LABEL_RDMAIN")
               End If
             Next 'id
 
           End If
-          DrawingManager.bm.EndDrawing()
+          DrawingManager.Instance.EndDrawing()
         Catch
-          DrawingManager.bm.CancelDrawing()
+          DrawingManager.Instance.CancelDrawing()
         End Try
       End If
     End Sub
@@ -200,7 +200,7 @@ Namespace Objects
       ' And does not short-circuit, so CanDisplace is still called when ThrowError is False. Its
       ' result is then ignored.
       If ThrowError And Not CanDisplace(v) Then Throw New Exception("Az objektumok nem mozgathatók!")
-      Using e As Entity = TryCast(WrapperCache.bq.GetDBObject(doc, Me.Handle), Entity)
+      Using e As Entity = TryCast(WrapperCache.Instance.GetDBObject(doc, Me.Handle), Entity)
         If e Is Nothing Then Exit Sub
         ' The check above saw the requested vector. The entity and the subclass hook get the
         ' adjusted one.
@@ -219,8 +219,8 @@ Namespace Objects
 
     Public Sub Displace(ByVal v As Vector3d)
       ' Így szélesebb körben minden AutoCAD parancs kompatibilis
-      DrawingManager.bm.CheckDrawing()
-      Displace(v, DrawingManager.bm.Document)
+      DrawingManager.Instance.CheckDrawing()
+      Displace(v, DrawingManager.Instance.Document)
     End Sub
 
     ''' <summary>

@@ -769,7 +769,7 @@ cont:
     End Function
 
     Public Sub RefreshTree()
-        ProjectMan.ProjectManager.bp.RefreshTree()
+        ProjectMan.ProjectManager.Instance.RefreshTree()
     End Sub
 End Class
 

@@ -98,14 +98,14 @@ Public NotInheritable Class ProjectManager
             For Each d As String In m_Docs.Keys
                 Dim doc As Autodesk.AutoCAD.ApplicationServices.Document = m_Docs(d)
                 m_Locks.Add(d, doc.LockDocument)
-                WeltaVex.Objects.WrapperCache.bq.StartCache(doc)
+                WeltaVex.Objects.WrapperCache.Instance.StartCache(doc)
             Next
 
         End Sub
         Public Sub Cancel()
 
             For Each doc In m_Docs.Values
-                WeltaVex.Objects.WrapperCache.bq.AbortCache(doc)
+                WeltaVex.Objects.WrapperCache.Instance.AbortCache(doc)
             Next
             Free()
 
@@ -114,7 +114,7 @@ Public NotInheritable Class ProjectManager
             ' Caches are ended while the locks are still held; only then are the locks released
             ' and the screen redrawn.
             For Each doc In m_Docs.Values
-                WeltaVex.Objects.WrapperCache.bq.EndCache(doc)
+                WeltaVex.Objects.WrapperCache.Instance.EndCache(doc)
             Next
             Free()
             Autodesk.AutoCAD.ApplicationServices.Core.Application.UpdateScreen()
@@ -372,8 +372,8 @@ Public NotInheritable Class ProjectManager
         End If
     End Sub
     Public Shared Sub Close()
-        ' Uses instance rather than bp, so closing never creates the singleton.
-        If Not instance Is Nothing Then instance.CloseInstance()
+        ' Uses m_Instance rather than Instance, so closing never creates the singleton.
+        If Not m_Instance Is Nothing Then m_Instance.CloseInstance()
     End Sub
     Private Sub CloseInstance()
         If Not pManager Is Nothing Then
@@ -383,16 +383,16 @@ Public NotInheritable Class ProjectManager
     Private Sub New()
 
     End Sub
-    Private Shared instance As ProjectManager = Nothing
+    Private Shared m_Instance As ProjectManager = Nothing
     ''' <summary>
     ''' Created on first access; the private New leaves this as the only way to get an instance.
     ''' </summary>
-    Public Shared ReadOnly Property bp() As ProjectManager
+    Public Shared ReadOnly Property Instance() As ProjectManager
         Get
-            If (instance Is Nothing) Then
-                instance = New ProjectManager()
+            If (m_Instance Is Nothing) Then
+                m_Instance = New ProjectManager()
             End If
-            Return instance
+            Return m_Instance
         End Get
     End Property
 End Class

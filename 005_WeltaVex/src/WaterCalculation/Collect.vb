@@ -139,7 +139,7 @@ Friend Class Collect
 
 				Select Case selres.Status
 					Case PromptStatus.OK
-						selectedraindrainitem = WrapperCache.bq.Retrieve(Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument, selres.ObjectId, False)
+						selectedraindrainitem = WrapperCache.Instance.Retrieve(Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument, selres.ObjectId, False)
 
 						Dim is_raindrain_selected As Boolean = False
 						If Not selectedraindrainitem Is Nothing Then

@@ -526,7 +526,7 @@ Namespace WaterCalculation
 
                     ' A VacuumRoofFixMode of 2 leaves out all threaded rods and the clips, nuts,
                     ' washers and anchors that go with them.
-                    If CInt(WeltaVex.ProjectMan.ProjectManager.bp.Project.GetProperty("VacuumRoofFixMode")) <> 2 Then
+                    If CInt(WeltaVex.ProjectMan.ProjectManager.Instance.Project.GetProperty("VacuumRoofFixMode")) <> 2 Then
 
                         Dim threaded_rods_count As Integer = 0
                         ' Rods per band are ceil(metres / 2), ceil(metres / 1.5) and ceil(metres).
@@ -630,7 +630,7 @@ Namespace WaterCalculation
 
             ' Project name, then "_anyaglista", then the enum name for the system. An undefined
             ' value adds nothing.
-            Dim filename As String = String.Format("{0}_anyaglista{1}", ProjectManager.bp.Project.Name, _
+            Dim filename As String = String.Format("{0}_anyaglista{1}", ProjectManager.Instance.Project.Name, _
                                                    [Enum].GetName(GetType(Global.Localization.Localization_Watercalculation.NameBySystemProp), _
                                                                   CType(system__1, Global.Localization.Localization_Watercalculation.NameBySystemProp)))
 

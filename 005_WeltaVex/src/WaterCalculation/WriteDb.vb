@@ -89,7 +89,7 @@ Public Class WriteDb
                             Dim _thisconnection As PipeSystemConnection = entity.Connections(0).Connection
                             If Not _thisconnection.Diameter.Equals(_connconnection.Diameter) Then
                                 _thisconnection.SetValue("Diameter", _connconnection.Diameter)
-                                WrapperCache.bq.Modified(entity.Doc, _thisconnection.Owner)
+                                WrapperCache.Instance.Modified(entity.Doc, _thisconnection.Owner)
                             End If
                         End If
                     End If
@@ -1299,7 +1299,7 @@ Public Class WriteDb
                         Dim fittingconnection As PipeSystemConnection = fittingpsr.Get_Conns(ec.ConnectedIndex)
                         If Not fittingconnection Is Nothing AndAlso Not fittingconnection.Diameter = ec.Diameter Then
                             ec.SetValue("Diameter", fittingconnection.Diameter)
-                            WrapperCache.bq.Modified(pconn.Doc, ec.Owner)
+                            WrapperCache.Instance.Modified(pconn.Doc, ec.Owner)
                         End If
                     End If
                 End If
