@@ -244,7 +244,7 @@ Public Class DocumentReplacer
     ''' idx gives 0, so psr needs at least two connections. oc is psr's neighbour at that other
     ''' end.
     ''' </summary>
-    Public Sub InsertPipeSystems(ByVal psr As PipeSystemReplacer, ByVal idx As Integer, ByVal pipesystems() As Objects.PipeSystem)
+    Public Sub InsertPipeSystems(ByVal psr As PipeSystemReplacer, ByVal idx As Integer, ByVal ParamArray pipesystems() As Objects.PipeSystem)
         Dim Index As Integer = 0
         If idx = 0 Then
             Index = 1

@@ -9,7 +9,7 @@ Public Class ListOfResources_UtilityFunc
     ''' key2 Nothing it stops at the second level. Existing values on the path must already be
     ''' Hashtables.
     ''' </summary>
-    Public Shared Function checkAndCreateHashtable(ByVal ht0 As Hashtable, ByVal key0 As String, ByVal key1 As String, ByVal key2 As String) As Hashtable
+    Public Shared Function checkAndCreateHashtable(ByVal ht0 As Hashtable, ByVal key0 As String, ByVal key1 As String, Optional ByVal key2 As String = Nothing) As Hashtable
         '3 szintu hash struktura attekintese, letrehozasa
         Dim ht1 As Hashtable
         If Not ht0.ContainsKey(key0) Then

@@ -109,7 +109,7 @@ Namespace Database
         ''' from the lookup table. Keys that do not match fall back to the key itself.
         ''' </summary>
         Public Function LookupDataSet(ByVal baseDS As DataSetBase, ByVal fieldName As String, _
-                                    ByVal lookUpTable As DataSetBase, ByVal keyFieldName As String, ByVal valueFieldName As String) As DataSet
+                                    ByVal lookUpTable As DataSetBase, Optional ByVal keyFieldName As String = "id", Optional ByVal valueFieldName As String = "name") As DataSet
             'Meg kell találni a hivatkozási mezőt
             Dim refField As Field = baseDS.Fields.FieldByName(fieldName)
             ' The reference field tries the exact name first, while the value field below tries

@@ -30,8 +30,8 @@ Public Class Project
     Public Sub CheckProject()
         ' Every public operation calls this first, so a closed or never-opened project fails here
         ' with a message rather than with a null reference deeper in the COM calls.
-        If (m_SheetSetMgr Is Nothing) Then Throw New Exception("Lapkészlet kezelő nincs beálítva!")
-        If (m_SheetDb Is Nothing) Then Throw New Exception("Lapkészlet adatbázis nincs beállítva!")
+        If (m_SheetSetMgr Is Nothing) Then Throw New System.Exception("Lapkészlet kezelő nincs beálítva!")
+        If (m_SheetDb Is Nothing) Then Throw New System.Exception("Lapkészlet adatbázis nincs beállítva!")
     End Sub
 
 
@@ -45,8 +45,8 @@ Public Class Project
             ' m_FileName is set only after the open succeeds, so a failed open keeps the previous
             ' file name for ReloadProject and CheckIsFilename.
             m_SheetDb = m_SheetSetMgr.OpenDatabase(filename, False)
-        Catch ex As Exception
-            Throw New Exception("Nem tudok projektet megnyitni!" & ex.Message)
+        Catch ex As System.Exception
+            Throw New System.Exception("Nem tudok projektet megnyitni!" & ex.Message)
         End Try
         m_FileName = filename
     End Sub
@@ -166,7 +166,7 @@ Public Class Project
             Dim sheets As IAcSmSheetSet = SheetSet
             ' An empty title falls back to the sheet name.
             If title.Equals("") Then title = name
-            If (sheets.GetNewSheetLocation() Is Nothing) Then Throw New Exception("Nem tudok lapot hozzáadni!")
+            If (sheets.GetNewSheetLocation() Is Nothing) Then Throw New System.Exception("Nem tudok lapot hozzáadni!")
             Dim sheet As AcSmSheet
             ' The sheet set's default DWT layout is swapped for the template only while the sheet
             ' is created. The Finally below restores the previous one, or Nothing, even when
@@ -515,7 +515,7 @@ cont:
         Dim status As AcSmLockStatus = m_SheetDb.GetLockStatus
 
         If status <> AcSmLockStatus.AcSmLockStatus_UnLocked Then
-            Throw New Exception("Nem tudom rögzíteni a projektet%!")
+            Throw New System.Exception("Nem tudom rögzíteni a projektet%!")
         End If
         m_SheetDb.LockDb(m_SheetDb)
         m_LockCount += 1
@@ -525,7 +525,7 @@ cont:
         ' Each Unlock must pair with a Lock. An extra Unlock throws instead of driving the counter
         ' negative.
         If m_LockCount = 0 Then
-            Throw New Exception("Nem tudom a feloldani a projektet%!")
+            Throw New System.Exception("Nem tudom a feloldani a projektet%!")
         End If
         m_LockCount -= 1
         ' The database is released, with its changes committed, only when the outermost lock ends.
@@ -735,7 +735,7 @@ cont:
                     Case 177 'lel kell vegyem az els karaktert!
                         Try
                             Return CDbl(CType(value, String).Substring(1))
-                        Catch notype As Exception
+                        Catch notype As System.Exception
                             Return FormSupport.ToDouble(CType(value, String).Substring(1))
                         End Try
 
@@ -749,7 +749,7 @@ cont:
                         ElseIf st.Length > 1 AndAlso st.Substring(0, 2) = "_d" Then
                             Try
                                 Return CDbl(CType(value, String).Substring(2))
-                            Catch notype As Exception
+                            Catch notype As System.Exception
                                 Return FormSupport.ToDouble(CType(value, String).Substring(2))
                             End Try
                         Else
