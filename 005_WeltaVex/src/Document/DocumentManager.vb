@@ -214,7 +214,7 @@ Partial Public NotInheritable Class DocumentManager
 
         If Not licenceValid _
            AndAlso e.GlobalCommandName.Length > 5 _
-           AndAlso e.GlobalCommandName.Substring(0, 5).ToLower.Equals("lordevex_") Then
+           AndAlso e.GlobalCommandName.Substring(0, 5).ToLower.Equals("hcad_") Then
             ' licenceValid becomes True only if Check returns without throwing. A throwing Check
             ' shows the alert and vetoes the lock change, so the command does not get the
             ' document.

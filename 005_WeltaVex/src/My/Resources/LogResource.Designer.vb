@@ -1,0 +1,77 @@
+Option Strict On
+Option Explicit On
+
+Namespace My.Resources
+
+    '''<summary>
+    '''  A strongly-typed resource class, for looking up localized strings, etc.
+    '''</summary>
+    <Global.System.CodeDom.Compiler.GeneratedCodeAttribute("System.Resources.Tools.StronglyTypedResourceBuilder", "17.0.0.0"),  _
+     Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+     Global.System.Runtime.CompilerServices.CompilerGeneratedAttribute()>  _
+    Friend Class LogResource
+
+        Private Shared resourceMan As Global.System.Resources.ResourceManager
+
+        Private Shared resourceCulture As Global.System.Globalization.CultureInfo
+
+        '''<summary>
+        '''  Returns the cached ResourceManager instance used by this class.
+        '''</summary>
+        <Global.System.ComponentModel.EditorBrowsableAttribute(Global.System.ComponentModel.EditorBrowsableState.Advanced)>  _
+        Friend Shared ReadOnly Property ResourceManager() As Global.System.Resources.ResourceManager
+            Get
+                If Object.ReferenceEquals(resourceMan, Nothing) Then
+                    Dim temp As Global.System.Resources.ResourceManager = New Global.System.Resources.ResourceManager("WeltaVex.LogResource", GetType(LogResource).Assembly)
+                    resourceMan = temp
+                End If
+                Return resourceMan
+            End Get
+        End Property
+
+        Friend Shared Property Culture() As Global.System.Globalization.CultureInfo
+            Get
+                Return resourceCulture
+            End Get
+            Set
+                resourceCulture = value
+            End Set
+        End Property
+
+        Friend Shared ReadOnly Property LogSeverityAlways() As String
+            Get
+                Return ResourceManager.GetString("LogSeverityAlways", resourceCulture)
+            End Get
+        End Property
+
+        Friend Shared ReadOnly Property LogSeverityError() As String
+            Get
+                Return ResourceManager.GetString("LogSeverityError", resourceCulture)
+            End Get
+        End Property
+
+        Friend Shared ReadOnly Property LogSeverityMessage() As String
+            Get
+                Return ResourceManager.GetString("LogSeverityMessage", resourceCulture)
+            End Get
+        End Property
+
+        Friend Shared ReadOnly Property LogSeverityNone() As String
+            Get
+                Return ResourceManager.GetString("LogSeverityNone", resourceCulture)
+            End Get
+        End Property
+
+        Friend Shared ReadOnly Property LogSeverityWarning() As String
+            Get
+                Return ResourceManager.GetString("LogSeverityWarning", resourceCulture)
+            End Get
+        End Property
+
+        Friend Shared ReadOnly Property SelectLogSeverity() As String
+            Get
+                Return ResourceManager.GetString("SelectLogSeverity", resourceCulture)
+            End Get
+        End Property
+    End Class
+End Namespace
