@@ -60,7 +60,7 @@ Public Class LicenceForm
         AddressTextBox.Text = m_Record.Address
         EmailTextBox.Text = m_Record.Email
         PhoneTextBox.Text = m_Record.Phone
-        StateTextBox.Text = Licencing.LicenceFile.GetDescription(m_Record)
+        StateTextBox.Text = Licencing.LicenceFile.Current.GetDescription(m_Record)
 
         ' DemoExpired and Expired share one label text. Any state not listed shows Unknown.
         Select Case m_Record.State
@@ -174,7 +174,7 @@ Public Class LicenceForm
             Exit Sub
         End If
 
-        Licencing.LicenceFile.Register(m_Record, NameTextBox.Text, CompanyTextBox.Text, AddressTextBox.Text, EmailTextBox.Text, PhoneTextBox.Text)
+        Licencing.LicenceFile.Current.Register(m_Record, NameTextBox.Text, CompanyTextBox.Text, AddressTextBox.Text, EmailTextBox.Text, PhoneTextBox.Text)
         ApplyChanges()
     End Sub
 
@@ -184,18 +184,18 @@ Public Class LicenceForm
         End If
 
         ' The registration key is built after Register, so it reflects the details just entered.
-        Licencing.LicenceFile.Register(m_Record, NameTextBox.Text, CompanyTextBox.Text, AddressTextBox.Text, EmailTextBox.Text, PhoneTextBox.Text)
-        Dim key As String = Licencing.LicenceFile.GetRegistrationKey(m_Record)
+        Licencing.LicenceFile.Current.Register(m_Record, NameTextBox.Text, CompanyTextBox.Text, AddressTextBox.Text, EmailTextBox.Text, PhoneTextBox.Text)
+        Dim key As String = Licencing.LicenceFile.Current.GetRegistrationKey(m_Record)
         Dim Form As New SendForm
         Form.SendTextBox.Text = key
         Form.ShowDialog()
         ' This runs once SendForm closes, so the state shown afterwards reflects the recheck.
-        Licencing.LicenceFile.CheckLicence(m_Record, True, False)
+        Licencing.LicenceFile.Current.CheckLicence(m_Record, True, False)
         ApplyChanges()
     End Sub
 
     Private Sub SendProvisionButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SendProvisionButton.Click
-        Dim key As String = Licencing.LicenceFile.GetProvision(m_Record)
+        Dim key As String = Licencing.LicenceFile.Current.GetProvision(m_Record)
         Dim Form As New SendForm
         Form.SendTextBox.Text = key
         Form.ShowDialog()
@@ -206,7 +206,7 @@ Public Class LicenceForm
         Dim Form As New AddKeyForm
         If Form.ShowDialog() = Windows.Forms.DialogResult.OK Then
             ' The message shows the text ApplyKey returns, and only when the dialog returns OK.
-            MsgBox(Licencing.LicenceFile.ApplyKey(m_Record, Form.KeyTextBox.Text))
+            MsgBox(Licencing.LicenceFile.Current.ApplyKey(m_Record, Form.KeyTextBox.Text))
         End If
     End Sub
 
@@ -234,7 +234,7 @@ Public Class LicenceForm
 
     Private Sub Button1_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CheckButton.Click
         If m_Record IsNot Nothing AndAlso Not progEdit Then
-            Licencing.LicenceFile.CheckLicence(m_Record, True, False)
+            Licencing.LicenceFile.Current.CheckLicence(m_Record, True, False)
             ApplyChanges()
         End If
     End Sub

@@ -24,6 +24,25 @@ Namespace ServiceReference1
         Function List(ByVal request As ListRequest) As ListResponse
     End Interface
 
+    <Global.System.Diagnostics.DebuggerStepThroughAttribute(), _
+     Global.System.ServiceModel.MessageContractAttribute(IsWrapped:=False), _
+     Global.System.ComponentModel.EditorBrowsableAttribute(Global.System.ComponentModel.EditorBrowsableState.Advanced), _
+     Global.System.CodeDom.Compiler.GeneratedCodeAttribute("System.ServiceModel", "4.0.0.0")> _
+    Public Class RegisterRequest
+
+        <Global.System.ServiceModel.MessageBodyMemberAttribute(Name:="Register", [Namespace]:="http://tempuri.org/", Order:=0)> _
+        Public Body As RegisterRequestBody
+
+        Public Sub New()
+            MyBase.New()
+        End Sub
+
+        Public Sub New(ByVal Body As RegisterRequestBody)
+            MyBase.New()
+            Me.Body = Body
+        End Sub
+    End Class
+
     ''' <summary>
     ''' Element names come from the namespace and the field name, so renaming req or changing the
     ''' namespace changes the wire format the service expects.
@@ -76,6 +95,25 @@ Namespace ServiceReference1
         Public Sub New(ByVal Body As RegisterResponseBody)
             MyBase.New()
             Me.Body = Body
+        End Sub
+    End Class
+
+    <Global.System.Runtime.Serialization.DataContractAttribute([Namespace]:="http://tempuri.org/"), _
+     Global.System.Diagnostics.DebuggerStepThroughAttribute(), _
+     Global.System.ComponentModel.EditorBrowsableAttribute(Global.System.ComponentModel.EditorBrowsableState.Advanced), _
+     Global.System.CodeDom.Compiler.GeneratedCodeAttribute("System.ServiceModel", "4.0.0.0")> _
+    Public Class RegisterResponseBody
+
+        <Global.System.Runtime.Serialization.DataMemberAttribute(EmitDefaultValue:=False, Order:=0)> _
+        Public RegisterResult As String
+
+        Public Sub New()
+            MyBase.New()
+        End Sub
+
+        Public Sub New(ByVal RegisterResult As String)
+            MyBase.New()
+            Me.RegisterResult = RegisterResult
         End Sub
     End Class
 
@@ -137,6 +175,25 @@ Namespace ServiceReference1
         Public Sub New(ByVal Body As CheckResponseBody)
             MyBase.New()
             Me.Body = Body
+        End Sub
+    End Class
+
+    <Global.System.Runtime.Serialization.DataContractAttribute([Namespace]:="http://tempuri.org/"), _
+     Global.System.Diagnostics.DebuggerStepThroughAttribute(), _
+     Global.System.ComponentModel.EditorBrowsableAttribute(Global.System.ComponentModel.EditorBrowsableState.Advanced), _
+     Global.System.CodeDom.Compiler.GeneratedCodeAttribute("System.ServiceModel", "4.0.0.0")> _
+    Public Class CheckResponseBody
+
+        <Global.System.Runtime.Serialization.DataMemberAttribute(EmitDefaultValue:=False, Order:=0)> _
+        Public CheckResult As String
+
+        Public Sub New()
+            MyBase.New()
+        End Sub
+
+        Public Sub New(ByVal CheckResult As String)
+            MyBase.New()
+            Me.CheckResult = CheckResult
         End Sub
     End Class
 
@@ -239,6 +296,25 @@ Namespace ServiceReference1
         End Sub
     End Class
 
+    <Global.System.Runtime.Serialization.DataContractAttribute([Namespace]:="http://tempuri.org/"), _
+     Global.System.Diagnostics.DebuggerStepThroughAttribute(), _
+     Global.System.ComponentModel.EditorBrowsableAttribute(Global.System.ComponentModel.EditorBrowsableState.Advanced), _
+     Global.System.CodeDom.Compiler.GeneratedCodeAttribute("System.ServiceModel", "4.0.0.0")> _
+    Public Class CertificateRequestBody
+
+        <Global.System.Runtime.Serialization.DataMemberAttribute(EmitDefaultValue:=False, Order:=0)> _
+        Public req As String
+
+        Public Sub New()
+            MyBase.New()
+        End Sub
+
+        Public Sub New(ByVal req As String)
+            MyBase.New()
+            Me.req = req
+        End Sub
+    End Class
+
     <Global.System.ServiceModel.MessageContractAttribute(IsWrapped:=False), _
      Global.System.CodeDom.Compiler.GeneratedCodeAttribute("System.ServiceModel", "4.0.0.0"), _
      Global.System.Diagnostics.DebuggerStepThroughAttribute(), _
@@ -277,6 +353,25 @@ Namespace ServiceReference1
         End Sub
     End Class
 
+    <Global.System.Diagnostics.DebuggerStepThroughAttribute(), _
+     Global.System.ServiceModel.MessageContractAttribute(IsWrapped:=False), _
+     Global.System.ComponentModel.EditorBrowsableAttribute(Global.System.ComponentModel.EditorBrowsableState.Advanced), _
+     Global.System.CodeDom.Compiler.GeneratedCodeAttribute("System.ServiceModel", "4.0.0.0")> _
+    Public Class ListRequest
+
+        <Global.System.ServiceModel.MessageBodyMemberAttribute(Name:="List", [Namespace]:="http://tempuri.org/", Order:=0)> _
+        Public Body As ListRequestBody
+
+        Public Sub New()
+            MyBase.New()
+        End Sub
+
+        Public Sub New(ByVal Body As ListRequestBody)
+            MyBase.New()
+            Me.Body = Body
+        End Sub
+    End Class
+
     <Global.System.Runtime.Serialization.DataContractAttribute([Namespace]:="http://tempuri.org/"), _
      Global.System.ComponentModel.EditorBrowsableAttribute(Global.System.ComponentModel.EditorBrowsableState.Advanced), _
      Global.System.CodeDom.Compiler.GeneratedCodeAttribute("System.ServiceModel", "4.0.0.0"), _
@@ -312,6 +407,25 @@ Namespace ServiceReference1
         Public Sub New(ByVal Body As ListResponseBody)
             MyBase.New()
             Me.Body = Body
+        End Sub
+    End Class
+
+    <Global.System.Runtime.Serialization.DataContractAttribute([Namespace]:="http://tempuri.org/"), _
+     Global.System.Diagnostics.DebuggerStepThroughAttribute(), _
+     Global.System.ComponentModel.EditorBrowsableAttribute(Global.System.ComponentModel.EditorBrowsableState.Advanced), _
+     Global.System.CodeDom.Compiler.GeneratedCodeAttribute("System.ServiceModel", "4.0.0.0")> _
+    Public Class ListResponseBody
+
+        <Global.System.Runtime.Serialization.DataMemberAttribute(EmitDefaultValue:=False, Order:=0)> _
+        Public ListResult As String
+
+        Public Sub New()
+            MyBase.New()
+        End Sub
+
+        Public Sub New(ByVal ListResult As String)
+            MyBase.New()
+            Me.ListResult = ListResult
         End Sub
     End Class
 

@@ -1,0 +1,3 @@
+Public Class AddKeyForm
+
+End Class

@@ -1,0 +1,3 @@
+Public Class SendForm
+
+End Class

@@ -1,0 +1,3 @@
+Public Class SendingProvision
+
+End Class
