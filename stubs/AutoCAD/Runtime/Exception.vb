@@ -28,13 +28,6 @@ Namespace Runtime
             m_ErrorStatus = errorStatus
         End Sub
 
-        ''' <summary>
-        ''' The plug-in's own errors, thrown where its files import this namespace.
-        ''' </summary>
-        Public Sub New(ByVal message As String)
-            Me.New(ErrorStatus.NotApplicable, message)
-        End Sub
-
         Public ReadOnly Property ErrorStatus() As ErrorStatus
             Get
                 Return m_ErrorStatus
