@@ -3,6 +3,7 @@
 set -euo pipefail
 cd "$(dirname "$0")"
 export MONO_IOMAP=all
+bash stubs/MachineIdentity/seed.sh
 dotnet build WeltaVex.slnx -c Release -nologo -clp:ErrorsOnly
 runner=~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe
 status=0 passed=0 failed=0

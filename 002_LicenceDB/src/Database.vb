@@ -5,7 +5,7 @@ Imports System.Security.Cryptography
 Class Database
 
     Private Shared Function UserFile(ByVal directoryName As String, ByVal fileName As String) As String
-        Dim full As String = directoryName + "\" + fileName
+        Dim full As String = Path.Combine(directoryName, fileName)
         ' Rejects a name whose full path does not sit directly in the directory, such as "..\x" or
         ' "a\b". Windows paths compare case-insensitively.
         If Not String.Equals(Path.GetDirectoryName(Path.GetFullPath(full)), Path.GetFullPath(directoryName), StringComparison.OrdinalIgnoreCase) Then
@@ -29,7 +29,7 @@ Class Database
             Try
                 For Each s As String In Directory.GetFiles(targetDirectory())
                     ' The trailing "." keeps user "bob" from matching "bobby.0.dbf".
-                    If s.StartsWith(targetDirectory() + "\" + user + ".") Then
+                    If s.StartsWith(Path.Combine(targetDirectory(), user + ".")) Then
                         counter += 1
                     End If
                 Next
@@ -48,7 +48,7 @@ Class Database
             Dim counter As Integer = 0
 
             For Each s As String In Directory.GetFiles(targetDirectory())
-                If s.StartsWith(targetDirectory() + "\" + user + ".") Then
+                If s.StartsWith(Path.Combine(targetDirectory(), user + ".")) Then
                     ret(counter) = s
                     counter += 1
                 End If
@@ -65,7 +65,7 @@ Class Database
             Dim last As Integer = 0
 
             For Each s As String In Directory.GetFiles(targetDirectory())
-                If s.StartsWith(targetDirectory() + "\" + user + ".") Then
+                If s.StartsWith(Path.Combine(targetDirectory(), user + ".")) Then
                     ' A name whose middle is not an integer throws in Parse and is skipped. With
                     ' no matching file the result stays 0, so id 0 is the first file.
                     Try

@@ -148,7 +148,7 @@ Friend Class Security
 
         Dim length As Integer = ((Database.ProvHandler.GetLastID(user) + 1) * IOHandlers.FileHandler.HASH_LENGTH) - 1
         Dim rawData2 As Byte() = New Byte(length) {}
-        If rawData.Length < length Then : Buffer.BlockCopy(rawData, 0, rawData2, 0, rawData.Length) : End If
+        If rawData.Length <= rawData2.Length Then : Buffer.BlockCopy(rawData, 0, rawData2, 0, rawData.Length) : End If
 
         Buffer.BlockCopy(IOHandlers.FileHandler.Hash(Database.ProvHandler.GetCurrentFileName(user)), 0, rawData2, Database.ProvHandler.GetLastID(user) * IOHandlers.FileHandler.HASH_LENGTH, IOHandlers.FileHandler.HASH_LENGTH)
 
@@ -191,6 +191,8 @@ Friend Class Security
     End Function
 
     Public Shared Function Decode(ByVal input As Byte(), ByVal password As Byte()) As String
+        ' A new user's record file is empty: there is nothing to decrypt (no padding block).
+        If input.Length = 0 Then Return ""
         Try
             Dim Encoder As New UTF8Encoding
 
