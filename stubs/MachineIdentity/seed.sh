@@ -7,7 +7,7 @@
 # and HKCU under ~/.mono/registry; key names are lower-case folders, values in values.xml.
 set -euo pipefail
 machine=${MONO_REGISTRY_PATH:-/etc/mono/registry}/LocalMachine/software/microsoft/mslicensing/hardwareid
-user=$HOME/.mono/registry/CurrentUser/identities
+user=~/.mono/registry/CurrentUser/identities
 mkdir -p "$machine" "$user"
 if ! grep -qs 'name="ClientHWID"' "$machine/values.xml"; then
   [ -s "$machine/values.xml" ] || printf '<values>\n</values>\n' > "$machine/values.xml"
