@@ -5,6 +5,10 @@ cd "$(dirname "$0")"
 export MONO_IOMAP=all
 bash stubs/MachineIdentity/seed.sh
 dotnet build WeltaVex.slnx -c Release -nologo -clp:ErrorsOnly
+# The licence-server stand-in, reached at its fixed address through the proxy setting.
+server=$(bash stubs/LicenceServer/start.sh)
+trap 'kill "$server" 2>/dev/null || true' EXIT
+export http_proxy=http://127.0.0.1:8731
 runner=~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe
 status=0 passed=0 failed=0
 for dll in tests/*/bin/Release/net48/*.Tests.dll; do
