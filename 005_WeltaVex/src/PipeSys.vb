@@ -11,4 +11,10 @@ Public Enum PipeSys
     FS
     FR
     RainDrain
+    ' Names used by the section plan for the same systems
+    Hot_Water = Hot
+    Hot_Water_Circ = Circulate
+    Heating_Feed = HS
+    Heating_Return = HR
+    Sewage = Soil
 End Enum

@@ -42,7 +42,7 @@ Namespace Objects
         ''' Get hperd of profile
         ''' </summary>
         ''' <returns></returns>
-        <WrapperProperty(Name:="h/d", Category:="Physical", Description:="h/d of soil pipe")>
+        <WrapperProperty("", "", "", True, "", True, 4, "", "", Category:="Fizikai", Name:="h/d", Description:="Szennyvíz cső h/d")>
         Public ReadOnly Property hperd() As Double Implements ILabelableExtSoil.hperd
             Get
                 Return Me.m_hperd
@@ -54,7 +54,7 @@ Namespace Objects
         ''' Get or set the gradient
         ''' </summary>
         ''' <returns></returns>
-        <WrapperProperty(Name:="Gradient [°/°°]", Category:="Physical", Description:="Gradient of soil pipe")>
+        <WrapperProperty("", "", "", True, "", True, 4, "", "", Category:="Fizikai", Name:="Lejtés [°/°°]", Description:="Szennyvízcső lejtése")>
         Public Property gradient() As Double Implements ILabelableExtSoil.gradient
             Get
                 Return Me.m_gradient

@@ -30,7 +30,7 @@ Namespace Objects
         ''' Get friction losses [Pa]
         ''' </summary>
         ''' <returns></returns>
-        <WrapperProperty(Name:="Friction loss [Pa]", Category:="Physical", Description:="Pressure lost of water pipe")>
+        <WrapperProperty("", "", "", True, "", True, 4, "", "", Category:="Fizikai", Name:="Súrlódási nyomásveszteség [Pa]", Description:="Vízcső nyomásvesztesége")>
         Public ReadOnly Property p_s As Double Implements ILabelableExt.p_s
             Get
                 Return Me.m_p_s ' read from pipe
@@ -45,7 +45,7 @@ Namespace Objects
         ''' Get or Set fixing mode
         ''' </summary>
         ''' <returns></returns>
-        <WrapperProperty(Name:="Fixing mode", Category:="Physical", Description:="Fixing mode", Domain:="FixHold")>
+        <WrapperProperty("", "", "", True, "", True, 4, "", "", Category:="Fizikai", Name:="Rögzítési mód", Description:="Rögzítési mód", Domain:="FixHold")>
         Public Property FixingMode As Integer
             Get
                 Return Me.m_FixHold
@@ -60,8 +60,8 @@ Namespace Objects
         ''' Get delta pressure [Pa]
         ''' </summary>
         ''' <returns></returns>
-        <WrapperProperty(Name:="Summa pressure loss [Pa]", Category:="Physical", Description:="Delta pressure of water pipe")>
-        Public ReadOnly Property p_sum As Double
+        <WrapperProperty("", "", "", True, "", True, 4, "", "", Category:="Fizikai", Name:="Alaki+súrlódási nyomásveszteség [Pa]", Description:="Vízcső nyomásesése")>
+        Public ReadOnly Property p_sum As Double Implements ILabelableExt.p_sum
             Get
                 Return Me.m_p_sum
             End Get
@@ -72,10 +72,8 @@ Namespace Objects
         ''' Get delta pressure [Pa]
         ''' </summary>
         ''' <returns></returns>
-        <WrapperProperty(Name:="Delta pressure till the selected section [Pa]",
-                         Category:="Physical",
-                         Description:="Delta pressure till the selected section [Pa]")>
-        Public ReadOnly Property p_losstill As Double
+        <WrapperProperty("", "", "", True, "", True, 4, "", "", Category:="Fizikai", Name:="Elhasznált nyomás [Pa]", Description:="Elhasznált nyomás [Pa]")>
+        Public ReadOnly Property p_losstill As Double Implements ILabelableExt.p_losstill
             Get
                 Return Me.m_p_losstill
             End Get
@@ -94,18 +92,18 @@ Namespace Objects
         End Sub
 
         Public Overrides Sub SetValue(ByVal name As String, ByVal value As Object)
-            ' With system Aemr the gradient is forced to 0 whatever value is passed, and the rest
+            ' With system RainDrain the gradient is forced to 0 whatever value is passed, and the rest
             ' of this method is skipped. name must not be Nothing, since Equals is called on it.
-            If name.Equals("gradient") AndAlso Me.System = eSystem.Aemr Then
+            If name.Equals("gradient") AndAlso Me.System = PipeSys.RainDrain Then
                 MyBase.SetValue(name, 0R)
                 Exit Sub
             End If
             MyBase.SetValue(name, value)
 
-            ' Switching to Aemr clears any gradient already set. Switching to another system later
+            ' Switching to RainDrain clears any gradient already set. Switching to another system later
             ' does not restore it.
             If String.Equals(name, "system") Then
-                If CInt(value) = eSystem.Aemr Then
+                If CInt(value) = PipeSys.RainDrain Then
                     ' Passes 0 on either path, so the gradient ends at 0 whichever branch this
                     ' call takes.
                     Me.SetValue("gradient", 0R)        'turn on prohibition

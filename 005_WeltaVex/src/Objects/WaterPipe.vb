@@ -32,7 +32,7 @@ Namespace Objects
         ''' Get friction losses
         ''' </summary>
         ''' <returns></returns>
-        <WrapperProperty(Name:="Friction loss [Pa]", Category:="Physical", Description:="Pressure lost of water pipe")>
+        <WrapperProperty("", "", "", True, "", True, 4, "", "", Category:="Fizikai", Name:="Súrlódási nyomásveszteség [Pa]", Description:="Vízcső nyomásvesztesége")>
         Public ReadOnly Property p_s() As Double Implements ILabelableExt.p_s
             Get
                 Return Me.m_p_s
@@ -47,8 +47,8 @@ Namespace Objects
         ''' Get delta pressure
         ''' </summary>
         ''' <returns></returns>
-        <WrapperProperty(Name:="Summa pressure loss [Pa]", Category:="Physical", Description:="Delta pressure of water pipe")>
-        Public ReadOnly Property p_sum As Double
+        <WrapperProperty("", "", "", True, "", True, 4, "", "", Category:="Fizikai", Name:="Alaki+súrlódási nyomásveszteség [Pa]", Description:="Vízcső nyomásesése")>
+        Public ReadOnly Property p_sum As Double Implements ILabelableExt.p_sum
             Get
                 Return Me.m_p_sum
             End Get
@@ -60,10 +60,8 @@ Namespace Objects
         ''' Get delta pressure till the selected section
         ''' </summary>
         ''' <returns></returns>
-        <WrapperProperty(Name:="Delta pressure till the selected section [Pa]",
-                         Category:="Physical",
-                         Description:="Delta pressure till the selected section [Pa]")>
-        Public ReadOnly Property p_losstill As Double
+        <WrapperProperty("", "", "", True, "", True, 4, "", "", Category:="Fizikai", Name:="Elhasznált nyomás [Pa]", Description:="Elhasznált nyomás [Pa]")>
+        Public ReadOnly Property p_losstill As Double Implements ILabelableExt.p_losstill
             Get
                 Return Me.m_p_losstill
             End Get
