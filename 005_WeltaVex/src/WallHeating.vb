@@ -214,7 +214,7 @@ Public Class WallHeating
 		g.SetValue("AvTempCooling", f.AVTemp_Cooling)
 		g.SetValue("CalcArea", f.Calculating_Area)
 
-		For Each c As Circuit In f.Circuits_Data
+		For Each c As WallHeatingForm.Circuit In f.Circuits_Data
 			' Each circuit takes the group's current CircuitCount as its index.
 			Dim cod As New Objects.Circuit(g, g.CircuitCount)
 			Dim lenght As String = ""

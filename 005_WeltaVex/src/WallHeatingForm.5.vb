@@ -203,12 +203,12 @@ Partial Public Class WallHeatingForm
             End If
         Next
     End Sub
-End Class
 
-Public Class Circuit
+    Public Class Circuit
     Public PipeDist As Integer
     Public Register As Integer
     Public PipeLength As List(Of Integer)
     Public Power As Double
     Public CoolingPower As Double
+    End Class
 End Class
