@@ -8,7 +8,7 @@ Imports Autodesk.AutoCAD.Geometry
 ''' DryGroup.PipeLength adds up these fields' PipeLength.
 ''' </summary>
 Public MustInherit Class DryField
-  Inherits WeltaVex.Objects.DryWetField
+  Inherits WeltaVex.DryWetField
 #Region " Private variables "
   Private _area As Double
   Private _pipeLength As Integer

@@ -1,3 +1,4 @@
+Namespace Objects
 Public Interface IHeating
     ''' <summary>
     ''' This is the AutoCAD handle of the object that supplies this heating power.
@@ -5,3 +6,4 @@ Public Interface IHeating
     ReadOnly Property Handle() As Autodesk.AutoCAD.DatabaseServices.Handle
     ReadOnly Property HeatingPower() As Double
 End Interface
+End Namespace

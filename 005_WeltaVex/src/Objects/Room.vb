@@ -684,7 +684,7 @@ Namespace Objects
         End Property
 
         <WeltaVex.Objects.WrapperProperty(Category:="Helyiség", Name:="Falak", Description:="Falak", Store:=False)> _
-        Public ReadOnly Property Walls() As String()
+        Public ReadOnly Property WallsText() As String()
             Get
                 ' Each wall's text goes to slot w.Index, so wall Index values must be 0 to Count -
                 ' 1 and unique. An empty wall list gives an empty array.
@@ -896,7 +896,7 @@ Namespace Objects
                 Dim hi As WeltaVex.Objects.CoolerItem = Coolers(i)
 
                 Dim e As Objects.Wrapper = WrapperCache.Instance.Retrieve(doc, hi.Handle, False)
-                Dim eq As WeltaVex.Objects.DryWetField = TryCast(e, WeltaVex.Objects.DryWetField)
+                Dim eq As WeltaVex.DryWetField = TryCast(e, WeltaVex.DryWetField)
                 If eq Is Nothing Then
                     hl.Add(hi.Handle)
                 Else
@@ -1029,7 +1029,7 @@ Namespace Objects
             Return EraseHeater(r.Handle, doc)
         End Function
 
-        Public Function EraseCooler(ByVal r As WeltaVex.Objects.DryWetField, ByVal doc As Document) As Integer
+        Public Function EraseCooler(ByVal r As WeltaVex.DryWetField, ByVal doc As Document) As Integer
             Return EraseCooler(r.Handle, doc)
         End Function
 
@@ -1103,7 +1103,7 @@ Namespace Objects
         End Function
 
         Protected Overrides Sub Rotate(ByVal e As Entity, ByVal angle As Double, ByVal axis As Vector3d, ByVal center As Point3d, ByVal doc As Document)
-            For i As Integer = 0 To Walls.Count - 1
+            For i As Integer = 0 To WallCount - 1
                 m_Walls(i).SetValue("StartPoint", m_Walls(i).StartPoint.TransformBy(Matrix3d.Rotation(angle, axis, center)))
                 m_Walls(i).SetValue("EndPoint", m_Walls(i).EndPoint.TransformBy(Matrix3d.Rotation(angle, axis, center)))
                 m_Walls(i).SetValue("Center", m_Walls(i).Center.TransformBy(Matrix3d.Rotation(angle, axis, center)))
@@ -1129,7 +1129,7 @@ Namespace Objects
         End Function
 
         Protected Overrides Sub Displace(ByVal e As Entity, ByVal v As Vector3d, ByVal doc As Document)
-            For i As Integer = 0 To Walls.Count - 1
+            For i As Integer = 0 To WallCount - 1
                 m_Walls(i).SetValue("StartPoint", m_Walls(i).StartPoint.TransformBy(Matrix3d.Displacement(v)))
                 m_Walls(i).SetValue("EndPoint", m_Walls(i).EndPoint.TransformBy(Matrix3d.Displacement(v)))
                 m_Walls(i).SetValue("Center", m_Walls(i).Center.TransformBy(Matrix3d.Displacement(v)))
