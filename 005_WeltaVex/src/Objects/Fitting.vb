@@ -62,7 +62,7 @@ Namespace Objects
         ''' type does not declare it, the result is Nothing, e.g. Diameter(3) on a Tee. Renaming a
         ''' DiameterN property breaks this lookup silently.
         ''' </summary>
-        Default Public ReadOnly Property Diameter(ByVal idx As Integer) As String
+        Public ReadOnly Property Diameter(ByVal idx As Integer) As String
             Get
                 Dim pi As PropertyInfo = Me.GetType().GetProperty("Diameter" & idx.ToString())
                 If (Not pi Is Nothing) Then
