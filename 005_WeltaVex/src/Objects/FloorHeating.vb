@@ -28,11 +28,11 @@ Public Class FloorHeating
     Private m_ThermalFact As Double
     Private m_Diameter As String
     Private m_FixingMode As Integer
-    Private m_PipeLength As Double
+    Protected m_PipeLength As Double
     Private m_Velocity As Double
     Private m_PressureDrop As Double
-    Private m_HeatingPower As Double
-    Private m_HeatingPowerPerArea As Double
+    Protected m_HeatingPower As Double
+    Protected m_HeatingPowerPerArea As Double
     Private m_Pressure As Double
     Private m_ZoneType As Integer
     Private m_Valve As Double = 0.0
@@ -56,7 +56,7 @@ Public Class FloorHeating
     ''' For example, area 20 and pipedist 150 give 1000 * 20 / 150 = 133.33, rounded to 133. A
     ''' pipedist of 0 gives Infinity, not an exception.
     ''' </summary>
-    Public Shared Function CalculatePipeLength(ByVal area As Double, ByVal pipedist As Double) As Double
+    Public Shared Function CalculatePipeLength(ByVal area As Double, ByVal pipedist As Double, Optional ByVal panelType As Integer = 0) As Double
         Return Math.Round(1000 * area / pipedist)
     End Function
 
@@ -205,7 +205,7 @@ Public Class FloorHeating
     ''' Water properties are taken at the mean of the supply and return temperatures. On any failure
     ''' a message box is shown and PressureDrop keeps its previous value.
     ''' </summary>
-    Public Sub PressureDropCalculation()
+    Public Overridable Sub PressureDropCalculation()
         Dim pressureDrop As Double = 0
         Try
             Dim tempTable As New TemperatureTable((Me.SupplyTemp + Me.ReturnTemp) / 2)
@@ -222,7 +222,7 @@ Public Class FloorHeating
     ''' resolves; otherwise they keep their old values. An Area of 0 makes the per-area value
     ''' Infinity or NaN.
     ''' </summary>
-    Public Sub UpdateHeatingPower()
+    Public Overridable Sub UpdateHeatingPower()
         Dim pipeDist As Double = CDbl(FormSupport.GetValueOfDomainObj("pipedistance", Me.PipeDistance, "id", "value"))
         Me.m_PipeLength = CalculatePipeLength(Me.Area, pipeDist)
         Dim heatedRoom As Room = TryCast(WrapperCache.Instance.Retrieve(DrawingManager.Instance.Document, Me.Room, False), Room)
@@ -238,9 +238,9 @@ Public Class FloorHeating
     ''' Returns the innerdiameter of the first matching row. It throws when the table or a matching
     ''' row is missing.
     ''' </summary>
-    Private Function GetInnerDiameter(ByVal f As Integer, ByVal d As String) As Double
+    Protected Function GetInnerDiameter(ByVal f As Integer, ByVal d As String, Optional ByVal tableName As String = "waterpipe") As Double
         Dim ret As Double
-        Dim tbl As WeltaVex.Database.Table = WeltaVex.Database.DatabaseManager.Tables("waterpipe")
+        Dim tbl As WeltaVex.Database.Table = WeltaVex.Database.DatabaseManager.Tables(tableName)
         If tbl IsNot Nothing Then
             Dim idx As WeltaVex.Database.Table.Index
             idx = tbl.GetIndex("family_diameter", New String() {"family", "diameter"})
@@ -286,7 +286,7 @@ Public Class FloorHeating
     ''' Maps the PipeDistance id to its value in the pipedistance table. Returns 0 when the field is
     ''' Nothing.
     ''' </summary>
-    Public ReadOnly Property Distance() As Double
+    Public Overridable ReadOnly Property Distance() As Double
         Get
             Dim idx As WeltaVex.Database.Table.Index
             Dim fieldValue As Object
@@ -333,7 +333,7 @@ Public Class FloorHeating
         Category:="Fizikai", _
         Name:="Lehelyezési mód", _
         Description:="Lehelyezési mód", _
-        Domain:="PlacingMode")> Public ReadOnly Property PlacingMode() As Integer
+        Domain:="PlacingMode")> Public Overridable ReadOnly Property PlacingMode() As Integer
         Get
             Return Me.m_PlacingMode
         End Get
@@ -369,7 +369,7 @@ Public Class FloorHeating
     <WrapperProperty("", "", "", True, "", True, _
         Category:="Fizikai", _
         Name:="Burkolat hővezetési tényező", _
-        Description:="Burkolat hővezetési tényező")> Public ReadOnly Property ThermalFact() As Double
+        Description:="Burkolat hővezetési tényező")> Public Overridable ReadOnly Property ThermalFact() As Double
         Get
             Return Me.m_ThermalFact
         End Get
@@ -388,7 +388,7 @@ Public Class FloorHeating
         Category:="Kereskedelmi adatok", _
         Name:="Rögzítési mód", _
         Description:="Rögzítési mód", _
-        Domain:="FixingMode")> Public ReadOnly Property FixingMode() As Integer
+        Domain:="FixingMode")> Public Overridable ReadOnly Property FixingMode() As Integer
         Get
             Return Me.m_FixingMode
         End Get
@@ -424,7 +424,7 @@ Public Class FloorHeating
     <WrapperProperty("", "", "", True, "", True, _
         Category:="Fizikai", _
         Name:="Nyomás", _
-        Description:="Elem Nyomása")> Public ReadOnly Property Pressure() As Double
+        Description:="Elem Nyomása")> Public Overridable ReadOnly Property Pressure() As Double
         Get
             Return Me.m_Pressure
         End Get
@@ -449,13 +449,13 @@ Public Class FloorHeating
         End Get
     End Property
 
-    <WrapperProperty("", "", "", True, "", True)> Public ReadOnly Property CirclePower() As Double
+    <WrapperProperty("", "", "", True, "", True)> Public Overridable ReadOnly Property CirclePower() As Double
         Get
             Return Me.m_CirclePower
         End Get
     End Property
 
-    <WrapperProperty("", "", "", True, "", True)> Public ReadOnly Property CircleFlow() As Double
+    <WrapperProperty("", "", "", True, "", True)> Public Overridable ReadOnly Property CircleFlow() As Double
         Get
             Return Me.m_CircleFlow
         End Get
@@ -472,7 +472,7 @@ Public Class FloorHeating
     ''' return 30 take properties at 35 with a difference of 10. Equal supply and return
     ''' temperatures divide by zero.
     ''' </summary>
-    Public ReadOnly Property Flow() As Double
+    Public Overridable ReadOnly Property Flow() As Double
         Get
             Dim specificHeat, density As Double
             Dim tempTable As New TemperatureTable((Me.SupplyTemp + Me.ReturnTemp) / 2)

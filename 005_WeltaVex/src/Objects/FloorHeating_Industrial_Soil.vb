@@ -205,14 +205,14 @@ Namespace Objects
         End Property
 
         <WrapperProperty(Visible:=False, Store:=False)>
-        Public Overrides ReadOnly Property NFactorW As Double
+        Public ReadOnly Property NFactorW As Double
             Get
                 Return 0.0
             End Get
         End Property
 
         <WrapperProperty(Visible:=False, Store:=False)>
-        Public Overrides ReadOnly Property NFactor As Double
+        Public ReadOnly Property NFactor As Double
             Get
                 Return 0.0
             End Get
