@@ -10,15 +10,37 @@ Namespace ApplicationServices
         Private ReadOnly m_ReadOnly As Boolean
         Private m_Name As String
         Private m_Locks As Integer
-        ''' <summary>Whether the drawing changed since it was opened or saved (DBMOD).</summary>
-        Friend IsModified As Boolean
+        ''' <summary>The drawing as it was when opened or last saved, in the drawing file format.</summary>
+        Private m_SavedImage As String
 
         Friend Sub New(database As DatabaseServices.Database, name As String, isReadOnly As Boolean)
             m_Database = database
             m_Name = name
             m_ReadOnly = isReadOnly
             m_Editor = New EditorInput.Editor(Me)
+            MarkSaved()
         End Sub
+
+        ''' <summary>Whether the drawing differs from when it was opened or last saved (DBMOD).</summary>
+        Friend ReadOnly Property IsModified As Boolean
+            Get
+                Return Image() <> m_SavedImage
+            End Get
+        End Property
+
+        Friend Sub MarkSaved()
+            m_SavedImage = Image()
+        End Sub
+
+        Private Function Image() As String
+            Dim tmp As String = IO.Path.GetTempFileName()
+            Try
+                DatabaseServices.DrawingFile.Save(m_Database, tmp)
+                Return IO.File.ReadAllText(tmp)
+            Finally
+                IO.File.Delete(tmp)
+            End Try
+        End Function
 
         Public ReadOnly Property Database As DatabaseServices.Database
             Get

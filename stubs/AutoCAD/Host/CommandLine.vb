@@ -68,6 +68,7 @@ Namespace Host
                 If Not EchoStdin Then Return line
             End If
             Console.WriteLine(If(line, ""))
+            Global.System.Windows.Forms.Application.DoEvents()
             Return line
         End Function
 

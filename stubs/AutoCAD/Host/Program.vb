@@ -18,6 +18,7 @@ Namespace Host
         ''' <summary>The plug-ins' commands by global name, any case.</summary>
         Private Shared ReadOnly Commands As New Dictionary(Of String, Command)(StringComparer.OrdinalIgnoreCase)
         Private Shared ReadOnly Applications As New List(Of Runtime.IExtensionApplication)
+        Private Shared ReadOnly Loaded As New HashSet(Of Reflection.Assembly)
         ''' <summary>One object of a command's class for each document (or none) that runs it.</summary>
         Private Shared ReadOnly Instances As New Dictionary(Of Object, Dictionary(Of Type, Object))
         Private Shared ReadOnly NoDocument As New Object
@@ -62,10 +63,11 @@ Namespace Host
 
         ''' <summary>
         ''' Registers every CommandMethod and LispFunction of the assembly by its global name, then
-        ''' creates its IExtensionApplication and calls Initialize.
+        ''' creates its IExtensionApplication and calls Initialize. An assembly already loaded is left as it is.
         ''' </summary>
         Public Shared Sub LoadPlugin(path As String)
             Dim asm As Reflection.Assembly = Reflection.Assembly.LoadFrom(IO.Path.GetFullPath(path))
+            If Not Loaded.Add(asm) Then Return
             Dim types As Type()
             Try
                 types = asm.GetTypes()
@@ -225,7 +227,7 @@ Namespace Host
             Dim path As String = IO.Path.GetFullPath(file.Trim())
             doc.Database.SaveAs(path, DatabaseServices.DwgVersion.AC1027)
             doc.Name = path
-            doc.IsModified = False
+            doc.MarkSaved()
             Console.WriteLine("Saved " & path & ".")
         End Sub
 
