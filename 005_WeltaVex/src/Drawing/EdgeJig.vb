@@ -24,13 +24,16 @@ Namespace Drawing
             Serpentine
         End Enum
 
-        Private Enum State
+        Protected Enum State
             Start
             [End]
             Arc
             Stamp
             ConnPoint
             ConnDirection
+            IndustSoilHeating_BaseLine
+            IndustSoilHeating_BaseLinePoint
+            IndustSoilHeating_ConnDirection
         End Enum
 
         Public Structure EdgeStr
@@ -50,7 +53,7 @@ Namespace Drawing
         Private m_Start As Point3d
         Private m_SaveStart As Point3d
         Private m_End As Point3d
-        Private m_State As State
+        Protected m_State As State
         Private m_Angle As Double
         Private m_Curve As Curve
         Private m_Curves As New List(Of Curve)
@@ -64,10 +67,10 @@ Namespace Drawing
         Private m_System As Integer
         Private m_ThirdPoint As Point3d
         Private m_d As Double
-        Private m_ConLLine, m_ConRLine As Line
-        Private m_ConLCircle, m_ConRCircle As Circle
-        Private m_ConPoint As Point3d
-        Private m_ConAngle As Double
+        Protected m_ConLLine, m_ConRLine As Line
+        Protected m_ConLCircle, m_ConRCircle As Circle
+        Protected m_ConPoint As Point3d
+        Protected m_ConAngle As Double
 
         Private m_WW As Integer 'Ha 1, akkor, épület belüli részletrajzként kell megrajzolni.
 
@@ -180,19 +183,23 @@ Namespace Drawing
         ''' circles at (±20, -25).
         ''' </summary>
         Public Sub SetConnPoint(d As Double)
+            SetConnPoint(d, 6, 7)
+        End Sub
+
+        Public Overridable Sub SetConnPoint(d As Double, supplySystem As Integer, returnSystem As Integer)
             m_State = State.ConnPoint
             m_d = d
             m_ConLLine = New Line(New Point3d(-d / 2, 0, 0), New Point3d(-d / 2, -CONN_DISTANCE, 0))
-            DrawingManager.Instance.SetLayer(m_ConLLine, 6)
+            DrawingManager.Instance.SetLayer(m_ConLLine, supplySystem)
 
             m_ConLCircle = New Circle(New Point3d(-d / 2, -CONN_DISTANCE, 0), Vector3d.ZAxis, CONN_RADIUS)
-            DrawingManager.Instance.SetLayer(m_ConLCircle, 6)
+            DrawingManager.Instance.SetLayer(m_ConLCircle, supplySystem)
 
             m_ConRLine = New Line(New Point3d(d / 2, 0, 0), New Point3d(d / 2, -CONN_DISTANCE, 0))
-            DrawingManager.Instance.SetLayer(m_ConRLine, 7)
+            DrawingManager.Instance.SetLayer(m_ConRLine, returnSystem)
 
             m_ConRCircle = New Circle(New Point3d(d / 2, -CONN_DISTANCE, 0), Vector3d.ZAxis, CONN_RADIUS)
-            DrawingManager.Instance.SetLayer(m_ConRCircle, 7)
+            DrawingManager.Instance.SetLayer(m_ConRCircle, returnSystem)
 
         End Sub
 
@@ -657,7 +664,7 @@ Namespace Drawing
         ''' Resets the connector parts to unrotated positions around the connection point; any
         ''' rotation must be applied again afterwards.
         ''' </summary>
-        Private Sub UpdateConPoint()
+        Public Overridable Sub UpdateConPoint()
             m_ConLLine.StartPoint = m_ConPoint + New Vector3d(-m_d / 2, 0, 0)
             m_ConLLine.EndPoint = m_ConPoint + New Vector3d(-m_d / 2, -CONN_DISTANCE, 0)
             m_ConLCircle.Center = m_ConPoint + New Vector3d(-m_d / 2, -CONN_DISTANCE, 0)

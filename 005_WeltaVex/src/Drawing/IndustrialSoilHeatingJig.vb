@@ -25,6 +25,7 @@ Namespace Drawing
         Private m_IndustrialSoilHeating_BaseLineExtension As Double = 710
         Private m_IndustrailSoilHeating_Block As DBObject = Nothing
         Private m_IndustrialSoilHeating_dBaseLineLimitDist_Max As Double
+        Private m_dPipeDistance As Double
 
 
         Public Sub New(ByVal s As Integer, Optional ByVal fromww As Integer = 0)
@@ -56,7 +57,7 @@ Namespace Drawing
         Public Overloads Sub SetBaseLine(ByVal p_nIndex As Integer)
             m_State = State.IndustSoilHeating_BaseLine
 
-            Dim ed = Me.Item(p_nIndex)
+            Dim ed = Me.Edge(p_nIndex)
 
             m_IndustrailSoilHeating_BaseLineRefEdgeIndex = p_nIndex
 
@@ -116,7 +117,7 @@ Namespace Drawing
         Public Overloads Sub SetConnDirection_IndustrialSoil()
 
             'Rotation angle
-            Dim vBlocksToConnect As Vector3d = Me.GetConLLine.EndPoint.GetVectorTo(Me.GetConLLine.StartPoint)
+            Dim vBlocksToConnect As Vector3d = Me.m_ConLLine.EndPoint.GetVectorTo(Me.m_ConLLine.StartPoint)
             vBlocksToConnect = vBlocksToConnect.GetNormal()
             Dim vRefBaseLineNormal As Vector3d = New Vector3d()
 
@@ -137,7 +138,7 @@ Namespace Drawing
             While Not bEqual
                 Me.UpdateConAngle(Me.m_ConAngle)
 
-                vBlocksToConnect = Me.GetConLLine.EndPoint.GetVectorTo(Me.GetConLLine.StartPoint)
+                vBlocksToConnect = Me.m_ConLLine.EndPoint.GetVectorTo(Me.m_ConLLine.StartPoint)
                 vBlocksToConnect = vBlocksToConnect.GetNormal()
 
                 bEqual = vRefBaseLineNormal.IsCodirectionalTo(vBlocksToConnect)
@@ -206,7 +207,7 @@ Namespace Drawing
                 dPerpSign *= -1
             End If
 
-            Dim edRef = Item(Me.m_IndustrailSoilHeating_BaseLineRefEdgeIndex)
+            Dim edRef = Edge(Me.m_IndustrailSoilHeating_BaseLineRefEdgeIndex)
 
             Dim vRef As New Vector3d
             vRef = edRef.StartPoint.GetVectorTo(p_vNewPoint)
@@ -234,9 +235,9 @@ Namespace Drawing
                 Dim ed As New EdgeStr
 
                 If Me.m_IndustrailSoilHeating_BaseLineRefEdgeIndex = Me.EdgeCount - 1 Then
-                    ed = Item(Me.m_IndustrailSoilHeating_BaseLineRefEdgeIndex - 1)
+                    ed = Edge(Me.m_IndustrailSoilHeating_BaseLineRefEdgeIndex - 1)
                 Else
-                    ed = Item(Me.m_IndustrailSoilHeating_BaseLineRefEdgeIndex + 1)
+                    ed = Edge(Me.m_IndustrailSoilHeating_BaseLineRefEdgeIndex + 1)
                 End If
 
                 Dim dEdgeLength As Double
@@ -388,7 +389,7 @@ Namespace Drawing
                 ' If the picked point lies on no edge, bEqual stays False and the first prompt
                 ' repeats.
                 For nRefBaseLineIndex As Integer = 0 To Me.EdgeCount - 1
-                    Dim Fr = Me.Item(nRefBaseLineIndex)
+                    Dim Fr = Me.Edge(nRefBaseLineIndex)
                     Dim tempLine = New Line3d(Fr.StartPoint, Fr.EndPoint)
 
                     If tempLine.IsOn(m_IndustrialSoilHeating_BaseLineRefPoint) = True Then
@@ -444,7 +445,7 @@ Namespace Drawing
                             ' A point on any edge, a line colinear with the reference edge, or a
                             ' distance at or below the minimum each repeat the drag.
                             For nBasePassIndex As Integer = 0 To Me.EdgeCount - 1
-                                Dim FrTemp = Me.Item(nBasePassIndex)
+                                Dim FrTemp = Me.Edge(nBasePassIndex)
                                 Dim tempLineBase = New Line3d(FrTemp.StartPoint, FrTemp.EndPoint)
 
                                 If tempLineBase.IsOn(GetBaseLinePoint()) = True Then
@@ -695,10 +696,10 @@ Namespace Drawing
             ' angle. Exactly four such corners are required.
             For cnt As Integer = 0 To Me.EdgeCount - 1
 
-                ed = Me.Item(cnt)
+                ed = Me.Edge(cnt)
                 e1 = New Line(ed.StartPoint, ed.EndPoint)
 
-                ed = Me.Item((cnt + 1) Mod Me.EdgeCount)
+                ed = Me.Edge((cnt + 1) Mod Me.EdgeCount)
                 e2 = New Line(ed.StartPoint, ed.EndPoint)
 
                 Dim v1 As New Vector3d
@@ -807,7 +808,7 @@ Namespace Drawing
 
             For cnt As Integer = 0 To Me.EdgeCount - 1
 
-                ed = Me.Item(cnt)
+                ed = Me.Edge(cnt)
                 ' The sum of (x2-x1)(y2+y1) is positive for clockwise order. For
                 ' (0,0)->(0,1)->(1,1)->(1,0) it is 2, twice the area. A zero sum counts as
                 ' counterclockwise.
@@ -826,7 +827,7 @@ Namespace Drawing
         ''' ends.
         ''' </summary>
         Public Function CalcBaseLineLength() As Double
-            Dim ed = Me.Item(Me.m_IndustrailSoilHeating_BaseLineRefEdgeIndex)
+            Dim ed = Me.Edge(Me.m_IndustrailSoilHeating_BaseLineRefEdgeIndex)
 
             Dim dLength As Double
             dLength = ed.StartPoint.GetVectorTo(ed.EndPoint).Length()
@@ -840,15 +841,22 @@ Namespace Drawing
         Public Function CalcExpansionLength() As Double
             Dim ed As EdgeStr = Nothing
             If Me.m_IndustrailSoilHeating_BaseLineRefEdgeIndex = Me.EdgeCount - 1 Then
-                ed = Me.Item(Me.m_IndustrailSoilHeating_BaseLineRefEdgeIndex - 1)
+                ed = Me.Edge(Me.m_IndustrailSoilHeating_BaseLineRefEdgeIndex - 1)
             Else
-                ed = Me.Item(Me.m_IndustrailSoilHeating_BaseLineRefEdgeIndex + 1)
+                ed = Me.Edge(Me.m_IndustrailSoilHeating_BaseLineRefEdgeIndex + 1)
             End If
 
             Dim dLength As Double
             dLength = ed.StartPoint.GetVectorTo(ed.EndPoint).Length()
 
             Return dLength
+        End Function
+        Private Function GetStraightLineEdgeList() As List(Of Line)
+            Dim lines As New List(Of Line)
+            For i As Integer = 0 To Me.EdgeCount - 1
+                lines.Add(New Line(Me.Edge(i).StartPoint, Me.Edge(i).EndPoint))
+            Next
+            Return lines
         End Function
         Public Function IsBaseLineInPolygon() As Boolean
             Return Me.IsPointInPolygon(Me.m_IndustrialSoilHeating_BaseLinePoint, Me.GetStraightLineEdgeList)
@@ -862,7 +870,7 @@ Namespace Drawing
             Dim dSumY As Double = 0
 
             For nIndex As Integer = 0 To Me.EdgeCount - 1
-                Dim ed As EdgeStr = Me.Item(nIndex)
+                Dim ed As EdgeStr = Me.Edge(nIndex)
                 dSumX += ed.StartPoint.X
                 dSumY += ed.StartPoint.Y
             Next
@@ -882,7 +890,7 @@ Namespace Drawing
             Dim dDistance As Double
             Dim dAngle As Double
             Dim dLength As Double
-            Dim ed As EdgeStr = Me.Item(Me.m_IndustrailSoilHeating_BaseLineRefEdgeIndex)
+            Dim ed As EdgeStr = Me.Edge(Me.m_IndustrailSoilHeating_BaseLineRefEdgeIndex)
             Dim vBase As Vector3d = ed.StartPoint.GetVectorTo(Me.m_IndustrailSoilHeating_BaseLine.GetPointAtParameter(0.5))
             Dim vBaseNormal As Vector3d = ed.StartPoint.GetVectorTo(ed.EndPoint)
 
