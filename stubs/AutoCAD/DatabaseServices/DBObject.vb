@@ -71,13 +71,9 @@ Namespace DatabaseServices
             m_Write = True
         End Sub
 
-        Public Sub DowngradeOpen()
-            m_Write = False
-        End Sub
-
         ''' <summary>Marks the object erased and tells the database's ObjectErased listeners.</summary>
         Public Sub [Erase]()
-            If m_Erased Then Throw New Runtime.Exception(Runtime.ErrorStatus.WasErased)
+            If m_Erased Then Return
             Remember()
             m_Erased = True
             If m_Db IsNot Nothing Then m_Db.OnErased(Me)
@@ -387,7 +383,7 @@ Namespace DatabaseServices
         Implements IEnumerable(Of ObjectId)
 
         Public Shared ReadOnly ModelSpace As String = "*Model_Space"
-        Public Shared ReadOnly PaperSpace As String = "*Paper_Space"
+        Friend Shared ReadOnly PaperSpace As String = "*Paper_Space"
 
         Private m_Entities As New List(Of ObjectId)
         Private m_Origin As Geometry.Point3d
@@ -464,7 +460,7 @@ Namespace DatabaseServices
         Private m_Color As Colors.Color = Colors.Color.FromColorIndex(Colors.ColorMethod.ByAci, 7)
         Private m_Linetype As ObjectId
         Private m_LineWeight As LineWeight = LineWeight.ByLineWeightDefault
-        Private m_Off, m_Hidden, m_Frozen, m_Locked As Boolean
+        Private m_Off, m_Hidden As Boolean
 
         Public Property Color As Colors.Color
             Get
@@ -516,26 +512,6 @@ Namespace DatabaseServices
             End Set
         End Property
 
-        Public Property IsFrozen As Boolean
-            Get
-                Return m_Frozen
-            End Get
-            Set(value As Boolean)
-                Remember()
-                m_Frozen = value
-            End Set
-        End Property
-
-        Public Property IsLocked As Boolean
-            Get
-                Return m_Locked
-            End Get
-            Set(value As Boolean)
-                Remember()
-                m_Locked = value
-            End Set
-        End Property
-
         Friend Overrides Sub WriteFields(r As DwgRecord)
             MyBase.WriteFields(r)
             r.Put("color", m_Color)
@@ -543,8 +519,6 @@ Namespace DatabaseServices
             r.Put("lineweight", CInt(m_LineWeight))
             r.Put("off", m_Off)
             r.Put("hidden", m_Hidden)
-            r.Put("frozen", m_Frozen)
-            r.Put("locked", m_Locked)
         End Sub
 
         Friend Overrides Sub ReadFields(r As DwgRecord)
@@ -554,8 +528,6 @@ Namespace DatabaseServices
             m_LineWeight = CType(CInt(r.Number("lineweight")), LineWeight)
             m_Off = r.Flag("off")
             m_Hidden = r.Flag("hidden")
-            m_Frozen = r.Flag("frozen")
-            m_Locked = r.Flag("locked")
         End Sub
     End Class
 
@@ -568,7 +540,7 @@ Namespace DatabaseServices
 
         Private m_Description As String = ""
 
-        Public Property AsciiDescription As String
+        Friend Property AsciiDescription As String
             Get
                 Return m_Description
             End Get

@@ -244,12 +244,6 @@ Namespace DatabaseServices
             Return t
         End Function
 
-        Public ReadOnly Property TopTransaction As Transaction
-            Get
-                Return m_Db.TopTransaction
-            End Get
-        End Property
-
         ''' <summary>Opens the object in the newest transaction.</summary>
         Public Function GetObject(id As ObjectId, mode As OpenMode, openErased As Boolean) As DBObject
             If m_Db.TopTransaction Is Nothing Then Throw New Runtime.Exception(Runtime.ErrorStatus.NotApplicable, "No transaction")
@@ -325,8 +319,9 @@ Namespace DatabaseServices
         Private Sub Finish(keep As Boolean)
             If m_Ended Then Return
             m_Ended = True
+            Dim index = m_Db.Transactions.IndexOf(Me)
+            Dim outer = If(index > 0, m_Db.Transactions(index - 1), Nothing)
             m_Db.Transactions.Remove(Me)
-            Dim outer = m_Db.TopTransaction
             If keep AndAlso outer IsNot Nothing Then
                 outer.TakeOver(Me)
                 Return

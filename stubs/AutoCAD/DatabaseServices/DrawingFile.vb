@@ -301,11 +301,11 @@ Namespace DatabaseServices
                 Dim table = TryCast(owner, SymbolTable)
                 If table IsNot Nothing AndAlso table.Has(DirectCast(src, SymbolTableRecord).Name) Then
                     Dim existing = table(DirectCast(src, SymbolTableRecord).Name).Obj
-                    m_Map.Add(New IdPair(id, existing.ObjectId, True))
+                    m_Map.Add(New IdPair(id, existing.ObjectId))
                     If cloning = DuplicateRecordCloning.Replace Then Replace(src, existing)
                     Continue For
                 End If
-                Dim copy = CloneObject(src, ownerId, True)
+                Dim copy = CloneObject(src, ownerId)
                 If table IsNot Nothing Then table.Insert(copy)
                 If TypeOf owner Is BlockTableRecord Then DirectCast(owner, BlockTableRecord).Insert(copy)
             Next
@@ -326,10 +326,10 @@ Namespace DatabaseServices
             existing.ReadFields(r)
         End Sub
 
-        Private Function CloneObject(src As DBObject, ownerId As ObjectId, primary As Boolean) As DBObject
+        Private Function CloneObject(src As DBObject, ownerId As ObjectId) As DBObject
             Dim copy = DirectCast(Activator.CreateInstance(src.GetType(), True), DBObject)
             m_Target.AddObject(copy, ownerId)
-            m_Map.Add(New IdPair(src.ObjectId, copy.ObjectId, primary))
+            m_Map.Add(New IdPair(src.ObjectId, copy.ObjectId))
             Dim r = src.SaveState()
             r.MapId = Function(id) Resolve(src, copy, id)
             copy.ReadFields(r)
@@ -342,7 +342,7 @@ Namespace DatabaseServices
             Dim o = id.Obj
             If o Is Nothing OrElse o.m_Db IsNot m_Source OrElse o.IsErased Then Return If(o Is Nothing OrElse o.m_Db Is m_Target, id, ObjectId.Null)
             If m_Map.Contains(id) Then Return m_Map(id).Value
-            If o.m_Owner.Obj Is src Then Return CloneObject(o, copy.ObjectId, False).ObjectId
+            If o.m_Owner.Obj Is src Then Return CloneObject(o, copy.ObjectId).ObjectId
             If m_Target Is m_Source Then Return id
             Dim rec = TryCast(o, SymbolTableRecord)
             If rec Is Nothing Then Return ObjectId.Null
@@ -355,7 +355,7 @@ Namespace DatabaseServices
                 table = DirectCast(m_Target.m_LinetypeTable.Obj, SymbolTable)
             End If
             If table.Has(rec.Name) Then Return table(rec.Name)
-            Dim made = CloneObject(o, table.ObjectId, False)
+            Dim made = CloneObject(o, table.ObjectId)
             table.Insert(made)
             Return made.ObjectId
         End Function

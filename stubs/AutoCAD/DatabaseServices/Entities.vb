@@ -14,7 +14,6 @@ Namespace DatabaseServices
         Private m_Linetype As String = "ByLayer"
         Private m_LinetypeScale As Double = 1
         Private m_LineWeight As LineWeight = LineWeight.ByLayer
-        Private m_Visible As Boolean = True
 
         Public Property Color As Colors.Color
             Get
@@ -22,15 +21,6 @@ Namespace DatabaseServices
             End Get
             Set(value As Colors.Color)
                 m_Color = value
-            End Set
-        End Property
-
-        Public Property ColorIndex As Integer
-            Get
-                Return m_Color.ColorIndex
-            End Get
-            Set(value As Integer)
-                m_Color = Colors.Color.FromColorIndex(Colors.ColorMethod.ByAci, CShort(value))
             End Set
         End Property
 
@@ -44,7 +34,7 @@ Namespace DatabaseServices
         End Property
 
         ''' <summary>The record of the entity's layer in its database (or the working one).</summary>
-        Public ReadOnly Property LayerId As ObjectId
+        Friend ReadOnly Property LayerId As ObjectId
             Get
                 Dim db = If(m_Db, DatabaseServices.Database.WorkingDatabase)
                 If db Is Nothing OrElse db.m_LayerTable.IsNull Then Return ObjectId.Null
@@ -81,15 +71,6 @@ Namespace DatabaseServices
             End Get
             Set(value As LineWeight)
                 m_LineWeight = value
-            End Set
-        End Property
-
-        Public Property Visible As Boolean
-            Get
-                Return m_Visible
-            End Get
-            Set(value As Boolean)
-                m_Visible = value
             End Set
         End Property
 
@@ -137,7 +118,6 @@ Namespace DatabaseServices
             r.Put("linetype", m_Linetype)
             r.Put("ltscale", m_LinetypeScale)
             r.Put("lineweight", CInt(m_LineWeight))
-            r.Put("visible", m_Visible)
         End Sub
 
         Friend Overrides Sub ReadFields(r As DwgRecord)
@@ -147,7 +127,6 @@ Namespace DatabaseServices
             m_Linetype = r.Text("linetype")
             m_LinetypeScale = r.Number("ltscale")
             m_LineWeight = CType(CInt(r.Number("lineweight")), LineWeight)
-            m_Visible = r.Flag("visible")
         End Sub
     End Class
 

@@ -85,13 +85,6 @@ Namespace DatabaseServices
             End Get
         End Property
 
-        Public ReadOnly Property ObjectClass As Runtime.RXClass
-            Get
-                If Obj Is Nothing Then Return Nothing
-                Return Runtime.RXObject.GetClass(Obj.GetType())
-            End Get
-        End Property
-
         Public Overrides Function Equals(o As Object) As Boolean
             Return TypeOf o Is ObjectId AndAlso DirectCast(o, ObjectId).Obj Is Obj
         End Function
@@ -179,12 +172,11 @@ Namespace DatabaseServices
     End Class
 
     Public Structure IdPair
-        Private ReadOnly m_Key As ObjectId, m_Value As ObjectId, m_Primary As Boolean
+        Private ReadOnly m_Key As ObjectId, m_Value As ObjectId
 
-        Friend Sub New(key As ObjectId, value As ObjectId, primary As Boolean)
+        Friend Sub New(key As ObjectId, value As ObjectId)
             m_Key = key
             m_Value = value
-            m_Primary = primary
         End Sub
 
         Public ReadOnly Property Key As ObjectId
@@ -198,17 +190,11 @@ Namespace DatabaseServices
                 Return m_Value
             End Get
         End Property
-
-        Public ReadOnly Property IsPrimary As Boolean
-            Get
-                Return m_Primary
-            End Get
-        End Property
     End Structure
 
     ''' <summary>
     ''' Filled by Database.DeepCloneObjects and WblockCloneObjects: one pair for every object cloned,
-    ''' the ones asked for (primary) and the ones they own.
+    ''' the ones asked for and the ones they own or need.
     ''' </summary>
     Public Class IdMapping
         Inherits Runtime.DisposableWrapper

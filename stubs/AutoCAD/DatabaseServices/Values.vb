@@ -102,7 +102,7 @@ Namespace DatabaseServices
             m_Values.Add(value)
         End Sub
 
-        Public Function AsArray() As TypedValue()
+        Friend Function AsArray() As TypedValue()
             Return m_Values.ToArray()
         End Function
 
