@@ -106,8 +106,6 @@ Namespace EditorInput
                 Dim p As Geometry.Point3d
                 If line = "" Then
                     If options.AllowNone Then Return New PromptPointResult(PromptStatus.None, Nothing)
-                ElseIf options.Keywords.Match(line) IsNot Nothing Then
-                    Return New PromptPointResult(PromptStatus.Keyword, Nothing, options.Keywords.Match(line))
                 ElseIf TryPoint(line, p) Then
                     Return New PromptPointResult(PromptStatus.OK, p)
                 ElseIf options.AllowArbitraryInput Then
@@ -124,8 +122,6 @@ Namespace EditorInput
                 Dim id As DatabaseServices.ObjectId
                 If line = "" Then
                     If options.AllowNone Then Return New PromptEntityResult(PromptStatus.None, Nothing)
-                ElseIf options.Keywords.Match(line) IsNot Nothing Then
-                    Return New PromptEntityResult(PromptStatus.Keyword, Nothing, options.Keywords.Match(line))
                 ElseIf TryEntity(line, id) Then
                     Return New PromptEntityResult(PromptStatus.OK, id)
                 End If
@@ -145,8 +141,6 @@ Namespace EditorInput
                 If line = "" Then
                     If options.HasDefault Then Return New PromptIntegerResult(PromptStatus.OK, options.DefaultValue)
                     If options.AllowNone Then Return New PromptIntegerResult(PromptStatus.None, 0)
-                ElseIf options.Keywords.Match(line) IsNot Nothing Then
-                    Return New PromptIntegerResult(PromptStatus.Keyword, 0, options.Keywords.Match(line))
                 ElseIf Integer.TryParse(line, Globalization.NumberStyles.Integer, Globalization.CultureInfo.InvariantCulture, value) Then
                     Return New PromptIntegerResult(PromptStatus.OK, value)
                 End If
@@ -162,8 +156,6 @@ Namespace EditorInput
                 If line = "" Then
                     If options.HasDefault Then Return New PromptDoubleResult(PromptStatus.OK, options.DefaultValue)
                     If options.AllowNone Then Return New PromptDoubleResult(PromptStatus.None, 0)
-                ElseIf options.Keywords.Match(line) IsNot Nothing Then
-                    Return New PromptDoubleResult(PromptStatus.Keyword, 0, options.Keywords.Match(line))
                 ElseIf TryNumber(line, value) Then
                     Return New PromptDoubleResult(PromptStatus.OK, value)
                 End If
@@ -235,6 +227,7 @@ Namespace EditorInput
             Using tr As DatabaseServices.Transaction = db.TransactionManager.StartTransaction()
                 Dim space As DatabaseServices.BlockTableRecord = tr.GetObject(db.CurrentSpaceId, DatabaseServices.OpenMode.ForRead)
                 For Each id As DatabaseServices.ObjectId In space
+                    If id.IsErased Then Continue For
                     Dim ent As DatabaseServices.Entity = TryCast(tr.GetObject(id, DatabaseServices.OpenMode.ForRead), DatabaseServices.Entity)
                     If ent Is Nothing OrElse (filter IsNot Nothing AndAlso Not filter.Accepts(ent)) Then Continue For
                     Dim hit As Boolean
@@ -252,7 +245,7 @@ Namespace EditorInput
                         hit = Math.Min(a.X, b.X) <= x1 AndAlso Math.Max(a.X, b.X) >= x0 AndAlso Math.Min(a.Y, b.Y) <= y1 AndAlso Math.Max(a.Y, b.Y) >= y0
                         If hit AndAlso TypeOf ent Is DatabaseServices.Curve Then
                             Dim c As New Geometry.Point3d((x0 + x1) / 2, (y0 + y1) / 2, 0)
-                            Dim q As Geometry.Point3d = CType(ent, DatabaseServices.Curve).GetClosestPointTo(c.TransformBy(CurrentUserCoordinateSystem), True).TransformBy(toUcs)
+                            Dim q As Geometry.Point3d = CType(ent, DatabaseServices.Curve).GetClosestPointTo(c.TransformBy(CurrentUserCoordinateSystem), False).TransformBy(toUcs)
                             hit = q.X >= x0 AndAlso q.X <= x1 AndAlso q.Y >= y0 AndAlso q.Y <= y1
                         End If
                     End If
@@ -310,7 +303,6 @@ Namespace EditorInput
                 Dim line As String = Ask(options.PromptText())
                 If line Is Nothing Then Return New PromptPointResult(PromptStatus.Cancel, m_LastPoint)
                 If line = "" Then Return New PromptPointResult(PromptStatus.None, m_LastPoint)
-                If options.Keywords.Match(line) IsNot Nothing Then Return New PromptPointResult(PromptStatus.Keyword, m_LastPoint, options.Keywords.Match(line))
                 Dim p As Geometry.Point3d
                 If TryPoint(line, p) Then
                     If (options.UserInputControls And UserInputControls.Accept3dCoordinates) = 0 Then p = New Geometry.Point3d(p.X, p.Y, 0)
@@ -331,7 +323,6 @@ Namespace EditorInput
                     m_LastAngle = options.DefaultValue
                     Return New PromptDoubleResult(PromptStatus.OK, m_LastAngle)
                 End If
-                If options.Keywords.Match(line) IsNot Nothing Then Return New PromptDoubleResult(PromptStatus.Keyword, m_LastAngle, options.Keywords.Match(line))
                 Dim deg As Double, p As Geometry.Point3d
                 If TryNumber(line, deg) Then
                     m_LastAngle = deg * Math.PI / 180

@@ -68,7 +68,7 @@ Namespace EditorInput
     Public Class PromptCornerOptions
         Inherits PromptEditorOptions
 
-        ''' <summary>Text that is neither a point nor a keyword comes back with Status Keyword.</summary>
+        ''' <summary>Text that is not a point comes back with Status Keyword.</summary>
         Public Property AllowArbitraryInput As Boolean
         Public Property AllowNone As Boolean
 
@@ -196,8 +196,8 @@ Namespace EditorInput
 
         Public ReadOnly Property Value As Double
 
-        Friend Sub New(status As PromptStatus, value As Double, Optional stringResult As String = Nothing)
-            MyBase.New(status, stringResult)
+        Friend Sub New(status As PromptStatus, value As Double)
+            MyBase.New(status)
             Me.Value = value
         End Sub
     End Class
@@ -207,8 +207,8 @@ Namespace EditorInput
 
         Public ReadOnly Property Value As Integer
 
-        Friend Sub New(status As PromptStatus, value As Integer, Optional stringResult As String = Nothing)
-            MyBase.New(status, stringResult)
+        Friend Sub New(status As PromptStatus, value As Integer)
+            MyBase.New(status)
             Me.Value = value
         End Sub
     End Class
@@ -218,8 +218,8 @@ Namespace EditorInput
 
         Public ReadOnly Property ObjectId As DatabaseServices.ObjectId
 
-        Friend Sub New(status As PromptStatus, id As DatabaseServices.ObjectId, Optional stringResult As String = Nothing)
-            MyBase.New(status, stringResult)
+        Friend Sub New(status As PromptStatus, id As DatabaseServices.ObjectId)
+            MyBase.New(status)
             ObjectId = id
         End Sub
     End Class

@@ -185,10 +185,11 @@ Namespace Host
             Using tr As DatabaseServices.Transaction = db.TransactionManager.StartTransaction()
                 Dim space As DatabaseServices.BlockTableRecord = tr.GetObject(db.CurrentSpaceId, DatabaseServices.OpenMode.ForRead)
                 For Each id As DatabaseServices.ObjectId In space
+                    If id.IsErased Then Continue For
                     Dim ent As DatabaseServices.Entity = TryCast(tr.GetObject(id, DatabaseServices.OpenMode.ForRead), DatabaseServices.Entity)
                     If ent Is Nothing Then Continue For
                     Console.WriteLine(ent.GetType().Name & "  handle " & ent.Handle.ToString() & "  layer " & ent.Layer)
-                    For Each p As String In {"StartPoint", "EndPoint", "Center", "Radius", "StartAngle", "EndAngle", "Position", "Location", "Rotation", "Name", "TextString", "Contents", "Height", "TextHeight", "Closed"}
+                    For Each p As String In {"StartPoint", "EndPoint", "Center", "Radius", "StartAngle", "EndAngle", "Position", "Location", "Rotation", "Name", "TextString", "Contents", "Height", "TextHeight"}
                         Dim pi As Reflection.PropertyInfo = ent.GetType().GetProperty(p, Type.EmptyTypes)
                         If pi Is Nothing Then Continue For
                         Try
@@ -198,6 +199,7 @@ Namespace Host
                     Next
                     If TypeOf ent Is DatabaseServices.Polyline Then
                         Dim pl As DatabaseServices.Polyline = ent
+                        Console.WriteLine("    Closed: " & pl.Closed)
                         For i As Integer = 0 To pl.NumberOfVertices - 1
                             Console.WriteLine("    Vertex " & i & ": " & pl.GetPoint3dAt(i).ToString())
                         Next
