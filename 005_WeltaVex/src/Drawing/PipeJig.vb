@@ -451,6 +451,31 @@ Namespace Drawing
                 m_DualSystem = DualSystem
             End Sub
 
+            ''' <summary>
+            ''' A run goes on from the connection c where there is one. Its vector is split into a
+            ''' turn about Z (base) and a tilt out of the XY plane (connection) for the pieces the
+            ''' supporters turn into place.
+            ''' </summary>
+            Public Overridable Sub SetDrawStart(ByVal c As PipeSystemConnection, ByVal p As Point3d)
+                m_Connection = c
+                m_StartPoint = p
+                m_BaseNormal = Vector3d.ZAxis
+                m_BaseAngle = 0
+                m_ConnNormal = -Vector3d.YAxis
+                m_ConnAngle = 0
+                If c Is Nothing Then Return
+                m_StartPoint = c.Point
+                Dim flat As New Vector3d(c.Vector.X, c.Vector.Y, 0)
+                If flat.IsZeroLength() Then flat = Vector3d.XAxis
+                m_BaseAngle = Vector3d.XAxis.GetAngleTo(flat, Vector3d.ZAxis)
+                m_ConnNormal = flat.CrossProduct(Vector3d.ZAxis).GetNormal()
+                m_ConnAngle = c.Vector.GetAngleTo(flat, m_ConnNormal)
+                If m_DualDrawing Then
+                    Dim l As List(Of PipeSystemConnection) = DrawingManager.Instance.GetPipeSystemConnectionsAt(m_StartPoint + m_DualOffset)
+                    If l.Count > 0 Then m_ConnectionDual = l(0)
+                End If
+            End Sub
+
             Public Function Round(ByVal value As Double) As Double
                 ' Snaps to multiples of 1e-7 so near-zero geometry compares equal to zero. For
                 ' example, 2.3e-8 rounds to 0.
