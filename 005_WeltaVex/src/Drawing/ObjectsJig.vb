@@ -14,6 +14,10 @@ Public Class ObjectsJig
     Private m_p As Point3d
     Private m_Objs As List(Of ObjectId)
 
+    Public Sub New(ByVal objs As List(Of ObjectId))
+        m_Objs = objs
+    End Sub
+
     Protected Overloads Overrides Function Sampler(ByVal prompts As JigPrompts) _
                                       As SamplerStatus
 
