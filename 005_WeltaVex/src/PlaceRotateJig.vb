@@ -27,6 +27,11 @@ Public Class PlaceRotateJig
     Private m_Point As Point3d
     Private m_Angle As Double
 
+    Public Sub New(ByVal handle As Handle, ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document)
+        m_Handle = handle
+        _doc = doc
+    End Sub
+
 
 #Region "Properties"
     Public ReadOnly Property DrawMode As Mode
