@@ -275,7 +275,7 @@ Namespace DatabaseServices
         End Sub
     End Class
 
-    ''' <summary>Records by name, in the order added; enumerated as ObjectId (erased records too).</summary>
+    ''' <summary>Records by name, in the order added; enumerated as ObjectId (erased records left out).</summary>
     Public MustInherit Class SymbolTable
         Inherits DBObject
         Implements IEnumerable(Of ObjectId)
@@ -320,7 +320,7 @@ Namespace DatabaseServices
         End Sub
 
         Public Function GetEnumerator() As IEnumerator(Of ObjectId) Implements IEnumerable(Of ObjectId).GetEnumerator
-            Return New List(Of ObjectId)(m_Records).GetEnumerator()
+            Return m_Records.Where(Function(x) Not x.IsErased).ToList().GetEnumerator()
         End Function
 
         Private Function GetEnumerator1() As IEnumerator Implements IEnumerable.GetEnumerator
@@ -377,7 +377,7 @@ Namespace DatabaseServices
         Inherits SymbolTable
     End Class
 
-    ''' <summary>A block definition (or model space): its entities, enumerated as ObjectId.</summary>
+    ''' <summary>A block definition (or model space): its entities, enumerated as ObjectId (erased ones left out).</summary>
     Public Class BlockTableRecord
         Inherits SymbolTableRecord
         Implements IEnumerable(Of ObjectId)
@@ -417,7 +417,7 @@ Namespace DatabaseServices
         End Function
 
         Public Function GetEnumerator() As IEnumerator(Of ObjectId) Implements IEnumerable(Of ObjectId).GetEnumerator
-            Return New List(Of ObjectId)(m_Entities).GetEnumerator()
+            Return m_Entities.Where(Function(x) Not x.IsErased).ToList().GetEnumerator()
         End Function
 
         Private Function GetEnumerator1() As IEnumerator Implements IEnumerable.GetEnumerator
