@@ -63,14 +63,24 @@ Namespace Host
             ElseIf Stdin IsNot Nothing Then
                 Do Until Stdin.TryTake(line, 20)
                     If Stdin.IsCompleted Then Exit Do
-                    Global.System.Windows.Forms.Application.DoEvents()
+                    Pump()
                 Loop
                 If Not EchoStdin Then Return line
             End If
             Console.WriteLine(If(line, ""))
-            Global.System.Windows.Forms.Application.DoEvents()
+            Pump()
             Return line
         End Function
+
+        ''' <summary>Handles the windows' messages; an exception from a palette's or form's event handler is reported.</summary>
+        Private Shared Sub Pump()
+            Try
+                Global.System.Windows.Forms.Application.DoEvents()
+            Catch ex As System.Exception
+                Console.WriteLine()
+                Console.WriteLine("Error: " & ex.ToString())
+            End Try
+        End Sub
 
         ''' <summary>The next command: queued text first (its first word), else a typed line.</summary>
         Friend Shared Function ReadCommand() As String
