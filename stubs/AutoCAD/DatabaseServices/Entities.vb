@@ -1068,7 +1068,7 @@ Namespace DatabaseServices
 
     ''' <summary>
     ''' An insert of a block definition: the block's contents placed so that its origin lies at
-    ''' Position, turned by Rotation about Normal (unit scale).
+    ''' Position, turned by Rotation about Normal and scaled alike in all directions.
     ''' </summary>
     Public Class BlockReference
         Inherits Entity
@@ -1076,6 +1076,7 @@ Namespace DatabaseServices
         Private m_Position As Geometry.Point3d
         Private m_Rotation As Double
         Private m_Normal As Geometry.Vector3d = Geometry.Vector3d.ZAxis
+        Private m_Scale As Double = 1
         Private m_Block As ObjectId
 
         Public Sub New()
@@ -1126,7 +1127,7 @@ Namespace DatabaseServices
                 Dim x = plane.UAxis.RotateBy(m_Rotation, m_Normal)
                 Dim origin = DirectCast(m_Block.Obj, DatabaseServices.BlockTableRecord).Origin
                 Return Geometry.Matrix3d.AlignCoordinateSystem(origin, Geometry.Vector3d.XAxis, Geometry.Vector3d.YAxis, Geometry.Vector3d.ZAxis,
-                                                               m_Position, x, m_Normal.CrossProduct(x), m_Normal)
+                                                               m_Position, x, m_Normal.CrossProduct(x), m_Normal) * Geometry.Matrix3d.Scaling(m_Scale, origin)
             End Get
         End Property
 
@@ -1151,6 +1152,7 @@ Namespace DatabaseServices
             Dim t = BlockTransform.CoordinateSystem3d
             Dim x = t.Xaxis.TransformBy(m).GetNormal(), y = t.Yaxis.TransformBy(m).GetNormal()
             m_Position = m_Position.TransformBy(m)
+            m_Scale *= CurveMath.ScaleOf(m)
             m_Normal = x.CrossProduct(y).GetNormal()
             m_Rotation = CurveMath.AngleOf(Geometry.Point3d.Origin, m_Normal, Geometry.Point3d.Origin + x)
         End Sub
@@ -1165,10 +1167,12 @@ Namespace DatabaseServices
             r.Put("position", m_Position)
             r.Put("rotation", m_Rotation)
             r.Put("normal", m_Normal)
+            r.Put("scale", m_Scale)
         End Sub
 
         Friend Overrides Sub ReadFields(r As DwgRecord)
             MyBase.ReadFields(r)
+            m_Scale = r.Number("scale")
             m_Block = r.Id("block")
             m_Position = r.Point("position")
             m_Rotation = r.Number("rotation")
