@@ -37,10 +37,21 @@ Namespace ApplicationServices
             Return m_Documents.ToList().GetEnumerator()
         End Function
 
-        ''' <summary>A new empty drawing, named Drawing1.dwg, Drawing2.dwg...</summary>
+        ''' <summary>
+        ''' A new drawing, named Drawing1.dwg, Drawing2.dwg..., read from the host's template
+        ''' default.dwt beside acad.exe (written as an empty drawing when it is missing).
+        ''' </summary>
         Friend Function AddNew() As Document
+            Dim template As String = IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "default.dwt")
+            If Not IO.File.Exists(template) Then
+                Using blank As New DatabaseServices.Database(True, True)
+                    blank.SaveAs(template, DatabaseServices.DwgVersion.AC1027)
+                End Using
+            End If
+            Dim db As New DatabaseServices.Database(False, True)
+            db.ReadDwgFile(template, IO.FileShare.Read, True, "")
             m_NewCount += 1
-            Return Add(New Document(New DatabaseServices.Database(True, False), "Drawing" & m_NewCount & ".dwg", False))
+            Return Add(New Document(db, "Drawing" & m_NewCount & ".dwg", False))
         End Function
 
         ''' <summary>Opens a drawing file of the stand-in's format as the active document.</summary>
