@@ -33,6 +33,20 @@ Partial Public Class IsometricPlan
     Dim m_PipeFixHolds As Dictionary(Of Handle, List(Of Handle))
     Dim m_FixHoldPositions As Dictionary(Of Handle, List(Of Double))
 
+    Public Sub New(ByVal editor As Editor, ByVal ground As Boolean)
+        m_Editor = editor
+        m_Document = editor.Document
+        m_Ground = ground
+        T = New Tolerance(0.0000000001, 0.0000000001)
+        ' The projected ground plan keeps plan positions. The isometric view turns the network so
+        ' that, seen from above, X and Y run at 30 degrees and Z runs up the sheet, at true length.
+        m_Matrix = Matrix3d.Identity
+        If Not ground Then
+            m_Matrix = Matrix3d.Scaling(Math.Sqrt(1.5), Point3d.Origin) * Matrix3d.AlignCoordinateSystem(Point3d.Origin, Vector3d.XAxis, Vector3d.YAxis, Vector3d.ZAxis, Point3d.Origin,
+                New Vector3d(Math.Sqrt(0.5), 1 / Math.Sqrt(6), -1 / Math.Sqrt(3)), New Vector3d(-Math.Sqrt(0.5), 1 / Math.Sqrt(6), -1 / Math.Sqrt(3)), New Vector3d(0, 2 / Math.Sqrt(6), 1 / Math.Sqrt(3)))
+        End If
+    End Sub
+
     Public Sub Generate()
         If m_Editor Is Nothing Then Exit Sub
         If m_Document Is Nothing Then Exit Sub
