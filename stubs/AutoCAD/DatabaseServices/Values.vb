@@ -64,10 +64,6 @@ Namespace DatabaseServices
             m_Value = value
         End Sub
 
-        Public Sub New(typeCode As Integer)
-            m_TypeCode = CShort(typeCode)
-        End Sub
-
         Public ReadOnly Property TypeCode As Short
             Get
                 Return m_TypeCode
