@@ -3,14 +3,12 @@
 Namespace Runtime
 
     Public Enum ErrorStatus
-        OK
         NotApplicable
         InvalidInput
         KeyNotFound
         DuplicateKey
         NullObjectId
         WasErased
-        NotOpenForWrite
         FileNotFound
     End Enum
 
