@@ -113,6 +113,11 @@ Namespace DatabaseServices
             m_XDict = xdict
         End Sub
 
+        ''' <summary>Whether o is still one of the objects this one owns.</summary>
+        Friend Overridable Function Owns(o As DBObject) As Boolean
+            Return m_XDict.Obj Is o
+        End Function
+
         ''' <summary>The DXF name of the object's kind, as selection filters name it.</summary>
         Friend Overridable ReadOnly Property DxfName As String
             Get
@@ -244,6 +249,10 @@ Namespace DatabaseServices
             Return id
         End Function
 
+        Friend Overrides Function Owns(o As DBObject) As Boolean
+            Return MyBase.Owns(o) OrElse m_Ids.Contains(o.ObjectId)
+        End Function
+
         Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
             Dim entries As New List(Of DictionaryEntry)
             For i = 0 To m_Names.Count - 1
@@ -318,6 +327,10 @@ Namespace DatabaseServices
             Remember()
             m_Records.Add(value.ObjectId)
         End Sub
+
+        Friend Overrides Function Owns(o As DBObject) As Boolean
+            Return MyBase.Owns(o) OrElse m_Records.Contains(o.ObjectId)
+        End Function
 
         Public Function GetEnumerator() As IEnumerator(Of ObjectId) Implements IEnumerable(Of ObjectId).GetEnumerator
             Return m_Records.Where(Function(x) Not x.IsErased).ToList().GetEnumerator()
@@ -410,6 +423,10 @@ Namespace DatabaseServices
             Remember()
             m_Entities.Add(entity.ObjectId)
         End Sub
+
+        Friend Overrides Function Owns(o As DBObject) As Boolean
+            Return MyBase.Owns(o) OrElse m_Entities.Contains(o.ObjectId)
+        End Function
 
         ''' <summary>The entities still in the drawing.</summary>
         Friend Function Entities() As IEnumerable(Of Entity)

@@ -17,7 +17,8 @@
 ' H short, I integer, L long, B boolean, N nothing. A field written several times (a block's
 ' "entity" lines, a table's "record" lines, a dictionary's "entry"/"entryname" pairs, a
 ' polyline's "vertex" lines "x y bulge startwidth endwidth") is a list. In texts a backslash is
-' written "\\", a line feed "\n" and a carriage return "\r". Erased objects are not written.
+' written "\\", a line feed "\n" and a carriage return "\r". Only the objects still in the drawing
+' are written: not erased, and owned (through their owners) by one of the tables.
 ' The objects every drawing has: a BlockTable (holding *Model_Space and *Paper_Space), a
 ' LayerTable (holding layer "0") and a LinetypeTable (ByBlock, ByLayer, Continuous).
 Namespace DatabaseServices
@@ -192,7 +193,8 @@ Namespace DatabaseServices
                 w.WriteLine("CLAYER " & DwgRecord.Format(db.m_Clayer))
                 w.WriteLine("AUTHOR " & Escape(db.m_Author))
                 w.WriteLine("LASTSAVEDBY " & Escape(db.m_LastSavedBy))
-                For Each o In db.Objects.Values.Where(Function(x) Not x.IsErased).OrderBy(Function(x) x.m_Handle).ToList()
+                Dim kept As New Dictionary(Of DBObject, Boolean)
+                For Each o In db.Objects.Values.Where(Function(x) InDrawing(x, db, kept)).OrderBy(Function(x) x.m_Handle).ToList()
                     Dim r = o.SaveState()
                     w.WriteLine("OBJECT " & r.TypeName & " " & r.Handle.ToString("X") & " " & DwgRecord.Format(r.Owner))
                     For i = 0 To r.Keys.Count - 1
@@ -202,6 +204,20 @@ Namespace DatabaseServices
                 Next
             End Using
         End Sub
+
+        Private Shared Function InDrawing(o As DBObject, db As Database, kept As Dictionary(Of DBObject, Boolean)) As Boolean
+            Dim result As Boolean
+            If kept.TryGetValue(o, result) Then Return result
+            kept(o) = False
+            Dim owner = o.m_Owner.Obj
+            If owner Is Nothing Then
+                result = Not o.IsErased AndAlso TypeOf o Is SymbolTable
+            Else
+                result = Not o.IsErased AndAlso owner.m_Db Is db AndAlso owner.Owns(o) AndAlso InDrawing(owner, db, kept)
+            End If
+            kept(o) = result
+            Return result
+        End Function
 
         ''' <summary>Replaces the content of db with the drawing in the file.</summary>
         Friend Shared Sub Load(db As Database, fileName As String)
