@@ -1,6 +1,7 @@
-' Stand-in for the host program itself (acad.exe): loads the plug-in assembly named on its
-' command line as the host does, opens a new or the given drawing, then runs typed lines as the
-' command line. Host commands: LIST, SAVEAS, OPEN, QUIT.
+' Stand-in for the host program itself (acad.exe): opens a new or the given drawing, loads the
+' plug-in assembly named on its command line as the host does, then runs typed lines as the
+' command line. Host commands: LIST, SAVEAS, OPEN, QUIT; CUILOAD and system variables for the
+' text the plug-in queues.
 '
 '   mono acad.exe <plugin.dll> [drawing]
 '
@@ -40,14 +41,17 @@ Namespace Host
             Return 0
         End Function
 
-        ''' <summary>Loads the plug-in, then opens the drawing (a new one when none is given) as the active document.</summary>
+        ''' <summary>
+        ''' Opens the drawing (a new one when none is given) as the active document, then loads the
+        ''' plug-in into the running session, as loading it by hand does.
+        ''' </summary>
         Public Shared Sub Start(plugin As String, Optional drawing As String = Nothing)
-            LoadPlugin(plugin)
             If drawing Is Nothing Then
                 ApplicationServices.Core.Application.DocumentManager.AddNew()
             Else
                 ApplicationServices.Core.Application.DocumentManager.OpenFile(drawing, False)
             End If
+            LoadPlugin(plugin)
         End Sub
 
         ''' <summary>Runs the lines as typed on the command line; returns when they (and queued commands) are used up, or at QUIT.</summary>
@@ -134,9 +138,12 @@ Namespace Host
                     Case "SAVEAS" : SaveAs()
                     Case "OPEN" : Open()
                     Case "QUIT" : Quit()
+                    Case "CUILOAD" : CuiLoad()
                     Case Else
                         If Commands.ContainsKey(name) Then
                             Execute(name, Commands(name))
+                        ElseIf ApplicationServices.Core.Application.IsSystemVariable(name) Then
+                            SetVariable(name)
                         Else
                             Console.WriteLine("Unknown command """ & text.ToUpperInvariant() & """.")
                         End If
@@ -238,6 +245,32 @@ Namespace Host
             If String.IsNullOrWhiteSpace(file) OrElse file.Trim().Equals("*cancel*", StringComparison.OrdinalIgnoreCase) Then Return
             Dim doc As ApplicationServices.Document = ApplicationServices.Core.Application.DocumentManager.OpenFile(file.Trim(), False)
             Console.WriteLine("Opened " & doc.Name & ".")
+        End Sub
+
+        ''' <summary>A system variable's name typed as a command asks for its new value; Enter keeps it.</summary>
+        Private Shared Sub SetVariable(name As String)
+            Dim value As String = CommandLine.ReadInput("Enter new value for " & name & " <" & ApplicationServices.Core.Application.GetSystemVariable(name).ToString() & ">: ")
+            If String.IsNullOrWhiteSpace(value) OrElse value.Trim().Equals("*cancel*", StringComparison.OrdinalIgnoreCase) Then Return
+            Dim number As Short
+            If Short.TryParse(value.Trim(), number) Then
+                ApplicationServices.Core.Application.SetSystemVariable(name, number)
+            Else
+                ApplicationServices.Core.Application.SetSystemVariable(name, value.Trim())
+            End If
+        End Sub
+
+        ''' <summary>Adds a partial menu file to the main menu file's list (see Customization/CustomizationSection.vb).</summary>
+        Private Shared Sub CuiLoad()
+            Dim file As String = CommandLine.ReadInput("Customization file: ")
+            If String.IsNullOrWhiteSpace(file) OrElse file.Trim().Equals("*cancel*", StringComparison.OrdinalIgnoreCase) Then Return
+            Dim path As String = IO.Path.GetFullPath(file.Trim())
+            If Not IO.File.Exists(path) Then
+                Console.WriteLine("Customization file not found: " & path)
+                Return
+            End If
+            Dim main As String = ApplicationServices.Core.Application.GetSystemVariable("MENUNAME").ToString() & ".cuix"
+            If Not New Customization.CustomizationSection(main).PartialCuiFiles.Contains(path) Then IO.File.AppendAllLines(main, {path})
+            Console.WriteLine("Customization file loaded: " & IO.Path.GetFileNameWithoutExtension(path))
         End Sub
 
         ''' <summary>QuitWillStart, then the documents close, then each plug-in's Terminate.</summary>

@@ -6,9 +6,12 @@ Namespace ApplicationServices.Core
     Public Class Application
 
         Private Shared ReadOnly m_Documents As New DocumentCollection()
-        ''' <summary>System variables kept as values. DBMOD is read from the active document.</summary>
+        ''' <summary>
+        ''' System variables kept as values. DBMOD is read from the active document; MENUNAME is the
+        ''' main menu file (without .cuix) beside acad.exe.
+        ''' </summary>
         Private Shared ReadOnly m_Variables As New Dictionary(Of String, Object)(StringComparer.OrdinalIgnoreCase) From {
-            {"MENUNAME", "acad"}, {"CMDECHO", 1S}, {"FILEDIA", 1S}}
+            {"MENUNAME", IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "main")}, {"CMDECHO", 1S}, {"FILEDIA", 1S}, {"SSMAUTOOPEN", 1S}}
         ''' <summary>Methods marked LispFunction in the loaded plug-ins, by function name.</summary>
         Friend Shared ReadOnly LispFunctions As New Dictionary(Of String, Reflection.MethodInfo)(StringComparer.OrdinalIgnoreCase)
 
@@ -30,6 +33,10 @@ Namespace ApplicationServices.Core
             End If
             If Not m_Variables.ContainsKey(name) Then Throw New ArgumentException("Unknown system variable " & name)
             Return m_Variables(name)
+        End Function
+
+        Friend Shared Function IsSystemVariable(name As String) As Boolean
+            Return m_Variables.ContainsKey(name)
         End Function
 
         Public Shared Sub SetSystemVariable(name As String, value As Object)
