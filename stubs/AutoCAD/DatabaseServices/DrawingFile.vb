@@ -64,10 +64,6 @@ Namespace DatabaseServices
             Return If(i < 0, Nothing, Values(i))
         End Function
 
-        Friend Function Has(key As String) As Boolean
-            Return Keys.Contains(key)
-        End Function
-
         Friend Function Text(key As String) As String
             Dim v = First(key)
             Return If(v Is Nothing, Nothing, CStr(v))

@@ -130,12 +130,6 @@ Namespace DatabaseServices
             End Get
         End Property
 
-        Default Public ReadOnly Property Item(index As Integer) As ObjectId
-            Get
-                Return m_Ids(index)
-            End Get
-        End Property
-
         Public Function GetEnumerator() As IEnumerator(Of ObjectId) Implements IEnumerable(Of ObjectId).GetEnumerator
             Return m_Ids.GetEnumerator()
         End Function
@@ -151,16 +145,9 @@ Namespace DatabaseServices
 
         Private ReadOnly m_Objects As New List(Of DBObject)
 
-        Public Function Add(o As DBObject) As Integer
+        Friend Sub Add(o As DBObject)
             m_Objects.Add(o)
-            Return m_Objects.Count - 1
-        End Function
-
-        Public ReadOnly Property Count As Integer
-            Get
-                Return m_Objects.Count
-            End Get
-        End Property
+        End Sub
 
         Public Function GetEnumerator() As IEnumerator(Of DBObject) Implements IEnumerable(Of DBObject).GetEnumerator
             Return m_Objects.GetEnumerator()
