@@ -20,8 +20,14 @@ Namespace Runtime
             Throw New Exception(ErrorStatus.NotApplicable)
         End Sub
 
+        Private Shared ReadOnly s_Classes As New Dictionary(Of Type, RXClass)
+
+        ''' <summary>
+        ''' The one runtime class of the type, so that the same type always gives the same class.
+        ''' </summary>
         Public Shared Function GetClass(ByVal type As Type) As RXClass
-            Return New RXClass(type)
+            If Not s_Classes.ContainsKey(type) Then s_Classes.Add(type, New RXClass(type))
+            Return s_Classes(type)
         End Function
 
     End Class
@@ -34,12 +40,6 @@ Namespace Runtime
         Friend Sub New(ByVal type As Type)
             m_Type = type
         End Sub
-
-        Public ReadOnly Property Name() As String
-            Get
-                Return m_Type.Name
-            End Get
-        End Property
 
         ''' <summary>
         ''' True for objects of this class or a class derived from it.
