@@ -118,13 +118,6 @@ Namespace DatabaseServices
             Return m_XDict.Obj Is o
         End Function
 
-        ''' <summary>The DXF name of the object's kind, as selection filters name it.</summary>
-        Friend Overridable ReadOnly Property DxfName As String
-            Get
-                Return [GetType]().Name.ToUpperInvariant()
-            End Get
-        End Property
-
         ''' <summary>Writes the object's own properties (see DrawingFile.vb for the form).</summary>
         Friend Overridable Sub WriteFields(r As DwgRecord)
             r.Put("xdict", m_XDict)

@@ -671,12 +671,6 @@ Namespace DatabaseServices
             m_Normal = r.Vector("normal")
             m_Vertices = r.All("vertex").Select(Function(v) CType(DwgRecord.Nums(v).Clone(), Double())).ToList()
         End Sub
-
-        Friend Overrides ReadOnly Property DxfName As String
-            Get
-                Return "LWPOLYLINE"
-            End Get
-        End Property
     End Class
 
     ''' <summary>A polyline of straight segments through 3D points.</summary>
@@ -766,12 +760,6 @@ Namespace DatabaseServices
             m_Closed = r.Flag("closed")
             m_Points = r.All("point").Select(Function(v) New Geometry.Point3d(DwgRecord.Nums(v))).ToList()
         End Sub
-
-        Friend Overrides ReadOnly Property DxfName As String
-            Get
-                Return "POLYLINE"
-            End Get
-        End Property
     End Class
 
     ''' <summary>
@@ -896,12 +884,6 @@ Namespace DatabaseServices
             m_Height = r.Number("height")
             m_Text = r.Text("text")
         End Sub
-
-        Friend Overrides ReadOnly Property DxfName As String
-            Get
-                Return "TEXT"
-            End Get
-        End Property
     End Class
 
     ''' <summary>
@@ -986,12 +968,6 @@ Namespace DatabaseServices
 
     Public MustInherit Class Dimension
         Inherits Entity
-
-        Friend Overrides ReadOnly Property DxfName As String
-            Get
-                Return "DIMENSION"
-            End Get
-        End Property
     End Class
 
     ''' <summary>
@@ -1178,12 +1154,6 @@ Namespace DatabaseServices
             m_Rotation = r.Number("rotation")
             m_Normal = r.Vector("normal")
         End Sub
-
-        Friend Overrides ReadOnly Property DxfName As String
-            Get
-                Return "INSERT"
-            End Get
-        End Property
     End Class
 
     Public MustInherit Class Image
