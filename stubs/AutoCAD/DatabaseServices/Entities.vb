@@ -104,13 +104,6 @@ Namespace DatabaseServices
         ''' <summary>Points whose bounding box is the entity's extents.</summary>
         Friend MustOverride Function ExtentPoints() As List(Of Geometry.Point3d)
 
-        ''' <summary>The entity as point runs for display; by default the outline of its extents.</summary>
-        Friend Overridable Function Outline() As List(Of Geometry.Point3d())
-            Dim e = GeometricExtents
-            Dim a = e.MinPoint, b = e.MaxPoint
-            Return New List(Of Geometry.Point3d()) From {New Geometry.Point3d() {a, New Geometry.Point3d(b.X, a.Y, a.Z), New Geometry.Point3d(b.X, b.Y, a.Z), New Geometry.Point3d(a.X, b.Y, a.Z), a}}
-        End Function
-
         Friend Overrides Sub WriteFields(r As DwgRecord)
             MyBase.WriteFields(r)
             r.Put("color", m_Color)
@@ -169,10 +162,6 @@ Namespace DatabaseServices
 
         ''' <summary>Points along the curve, arcs in steps of at most 10 degrees.</summary>
         Friend MustOverride Function Sample() As List(Of Geometry.Point3d)
-
-        Friend Overrides Function Outline() As List(Of Geometry.Point3d())
-            Return New List(Of Geometry.Point3d()) From {Sample().ToArray()}
-        End Function
     End Class
 
     Public Class Line
@@ -932,10 +921,6 @@ Namespace DatabaseServices
         Public Sub EvaluateHatch(underEstimateNumLines As Boolean)
         End Sub
 
-        Friend Overrides Function Outline() As List(Of Geometry.Point3d())
-            Return New List(Of Geometry.Point3d())(m_Loops)
-        End Function
-
         Friend Overrides Sub Transform(m As Geometry.Matrix3d)
             m_Loops = m_Loops.Select(Function(l) l.Select(Function(p) p.TransformBy(m)).ToArray()).ToList()
         End Sub
@@ -1012,11 +997,6 @@ Namespace DatabaseServices
             Return New Geometry.Point3d() {m_X1 + offset, m_X2 + offset}
         End Function
 
-        Friend Overrides Function Outline() As List(Of Geometry.Point3d())
-            Dim ends = DimensionLine()
-            Return New List(Of Geometry.Point3d()) From {New Geometry.Point3d() {m_X1, ends(0), ends(1), m_X2}}
-        End Function
-
         Friend Overrides Sub Transform(m As Geometry.Matrix3d)
             m_X1 = m_X1.TransformBy(m)
             m_X2 = m_X2.TransformBy(m)
@@ -1024,7 +1004,7 @@ Namespace DatabaseServices
         End Sub
 
         Friend Overrides Function ExtentPoints() As List(Of Geometry.Point3d)
-            Return New List(Of Geometry.Point3d)(Outline()(0))
+            Return New List(Of Geometry.Point3d)(DimensionLine()) From {m_X1, m_X2}
         End Function
 
         Friend Overrides Sub WriteFields(r As DwgRecord)
@@ -1117,10 +1097,6 @@ Namespace DatabaseServices
                 result.Add(copy)
             Next
             Return result
-        End Function
-
-        Friend Overrides Function Outline() As List(Of Geometry.Point3d())
-            Return PlacedEntities().SelectMany(Function(e) e.Outline()).ToList()
         End Function
 
         ''' <summary>The new X and Y axes of the block give the normal and rotation (a mirroring turns the normal over).</summary>
