@@ -42,6 +42,46 @@ Namespace Drawing
         Private m_ConnNormal As Vector3d
 
         ''' <summary>
+        ''' Moves the fitting onto c and lists each of its connections that can connect to c. The
+        ''' connection vector is split into a turn about Z (base) and a tilt out of the XY plane.
+        ''' Each entry takes the cursor directions nearer to where the fitting's other connections
+        ''' then point than to any other entry's.
+        ''' </summary>
+        Public Sub New(fitting As Fitting, c As PipeSystemConnection)
+            m_Fitting = fitting
+            m_Connection = c
+            m_ConnDatas = New List(Of ConnData)
+            fitting.Displace(fitting.Position.GetVectorTo(c.Point))
+            Dim flat As New Vector3d(c.Vector.X, c.Vector.Y, 0)
+            If flat.IsZeroLength() Then flat = Vector3d.XAxis
+            m_BaseNormal = Vector3d.ZAxis
+            m_BaseAngle = Vector3d.XAxis.GetAngleTo(flat, Vector3d.ZAxis)
+            m_ConnNormal = flat.CrossProduct(Vector3d.ZAxis).GetNormal()
+            m_ConnAngle = c.Vector.GetAngleTo(flat, m_ConnNormal)
+            For i As Integer = 0 To fitting.ConnectionCount - 1
+                Dim fc As FittingConnection = TryCast(fitting(i), FittingConnection)
+                If fc Is Nothing OrElse Not c.CanConnect(fitting, fc, False, True) Then Continue For
+                Dim outlet As New Vector3d(0, 0, 0)
+                For k As Integer = 0 To fitting.ConnectionCount - 1
+                    Dim a As Double = (CType(fitting(k), FittingConnection).Angle - fc.Angle) * Math.PI / 180 + Math.PI
+                    If k <> i Then outlet += New Vector3d(Math.Cos(a), Math.Sin(a), 0)
+                Next
+                Dim o As Double = If(outlet.IsZeroLength(), 0, Vector3d.XAxis.GetAngleTo(outlet, Vector3d.ZAxis))
+                m_ConnDatas.Add(New ConnData With {.Angle = fc.Angle * Math.PI / 180, .Distance = fc.Distance, .Connection = fc, .StartAngle = o, .EndAngle = o})
+            Next
+            Dim sorted As List(Of ConnData) = m_ConnDatas.OrderBy(Function(d) d.StartAngle).ToList()
+            Dim outs As List(Of Double) = sorted.Select(Function(d) d.StartAngle).ToList()
+            Dim n As Integer = sorted.Count
+            For i As Integer = 0 To n - 1
+                Dim prev As Double = outs((i + n - 1) Mod n) - If(i = 0, 2 * Math.PI, 0)
+                Dim nxt As Double = outs((i + 1) Mod n) + If(i = n - 1, 2 * Math.PI, 0)
+                sorted(i).StartAngle = ((prev + outs(i)) / 2 + 2 * Math.PI) Mod (2 * Math.PI)
+                sorted(i).EndAngle = ((outs(i) + nxt) / 2 + 2 * Math.PI) Mod (2 * Math.PI)
+                If n = 1 Then sorted(i).StartAngle = 0 : sorted(i).EndAngle = 2 * Math.PI
+            Next
+        End Sub
+
+        ''' <summary>
         ''' An index outside 0 to Count-1 is ignored and the fitting stays where it is.
         ''' </summary>
         Public Sub ToConnection(ind As Integer)
@@ -192,6 +232,11 @@ Namespace Drawing
 
         Private m_XAngle As Double
         Private m_YAngle As Double
+
+        Public Sub New(type As DrawType, obj As NonPipe)
+            m_Object = obj
+            m_ConnectedFittings = New List(Of Fitting)
+        End Sub
 
         Public Sub Store()
             For Each f As Fitting In m_ConnectedFittings
