@@ -16,6 +16,8 @@ Public Class SoilCalc
     Dim k As Double
     Dim pipetables_equipmentunique As Hashtable = New Hashtable
     Dim actualpath As ArrayList = New ArrayList
+    Private family_diameter_innerdiameter_else As New Dictionary(Of Integer, Dictionary(Of Double, List(Of Double)))
+    Private family_diameter As New Dictionary(Of Integer, List(Of Double))
 
     ''' <summary>
     ''' Returns the name of the first family row with this ID, read through FieldByNameLang, or
