@@ -96,7 +96,7 @@ Public Class ConnectionJig
         UpdateConAngle(Me.Angle)
     End Sub
 
-    Public Function Persist(ByVal doc As Document) As Handle()
+    Public Function Persist(ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document) As Handle()
         Dim h As List(Of Handle) = New List(Of Handle)
         ' Handles come back in this fixed order: left line, left circle, right line, right circle.
         ' The cache is committed once, after all four.

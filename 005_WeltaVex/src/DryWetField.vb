@@ -33,7 +33,7 @@ Partial Public MustInherit Class DryWetField
 
     <WrapperProperty( _
         Store:=False, Visible:=False)> _
-    Default Public ReadOnly Property RoomNumber(ByVal doc As Document) As String
+    Default Public ReadOnly Property RoomNumber(ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document) As String
         Get
             ' The cache is opened before the lookup and closed in Finally, so it is ended even
             ' when Retrieve throws.
@@ -117,7 +117,7 @@ Partial Public MustInherit Class DryWetField
         End Get
     End Property
 
-    Public ReadOnly Property RoomName(ByVal doc As Document) As String
+    Public ReadOnly Property RoomName(ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document) As String
         Get
             Objects.WrapperCache.Instance.StartCache(doc)
             Dim r As Objects.Room = Objects.WrapperCache.Instance.Retrieve(doc, Room, False)
@@ -135,15 +135,15 @@ Partial Public MustInherit Class DryWetField
 
 #Region "Manipulate Object"
 
-    Protected Overrides Sub Rotate(ByVal e As Autodesk.AutoCAD.DatabaseServices.Entity, ByVal angle As Double, ByVal axis As Autodesk.AutoCAD.Geometry.Vector3d, ByVal center As Autodesk.AutoCAD.Geometry.Point3d, ByVal doc As Document)
+    Protected Overrides Sub Rotate(ByVal e As Autodesk.AutoCAD.DatabaseServices.Entity, ByVal angle As Double, ByVal axis As Autodesk.AutoCAD.Geometry.Vector3d, ByVal center As Autodesk.AutoCAD.Geometry.Point3d, ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document)
         entity.TransformBy(Autodesk.AutoCAD.Geometry.Matrix3d.Rotation(angle, axis, center))
     End Sub
 
-    Protected Overrides Sub Mirror(ByVal e As Autodesk.AutoCAD.DatabaseServices.Entity, ByVal plane As Autodesk.AutoCAD.Geometry.Plane, ByVal doc As Document)
+    Protected Overrides Sub Mirror(ByVal e As Autodesk.AutoCAD.DatabaseServices.Entity, ByVal plane As Autodesk.AutoCAD.Geometry.Plane, ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document)
         entity.TransformBy(Autodesk.AutoCAD.Geometry.Matrix3d.Mirroring(plane))
     End Sub
 
-    Protected Overrides Sub Displace(ByVal e As Autodesk.AutoCAD.DatabaseServices.Entity, ByVal v As Autodesk.AutoCAD.Geometry.Vector3d, ByVal doc As Document)
+    Protected Overrides Sub Displace(ByVal e As Autodesk.AutoCAD.DatabaseServices.Entity, ByVal v As Autodesk.AutoCAD.Geometry.Vector3d, ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document)
         entity.TransformBy(Autodesk.AutoCAD.Geometry.Matrix3d.Displacement(v))
     End Sub
 
@@ -167,7 +167,7 @@ Partial Public MustInherit Class DryWetField
     ''' <summary>
     ''' Repairs a dangling room link. It runs only when a non-zero room handle is stored.
     ''' </summary>
-    Public Overrides Sub Correct(ByVal doc As Document)
+    Public Overrides Sub Correct(ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document)
         MyBase.Correct(doc)
         If Room.Value Then
             Dim r As Objects.Room = TryCast(Objects.WrapperCache.Instance.Retrieve(doc, Room, False), Objects.Room)
@@ -189,14 +189,14 @@ Partial Public MustInherit Class DryWetField
     End Sub
 #End Region
 
-    Public Overrides Sub [Erase](ByVal doc As Document)
+    Public Overrides Sub [Erase](ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document)
         MyBase.Erase(doc)
 
 
     End Sub
 
 #Region "OnErase"
-    Public Overrides Sub OnErase(ByVal doc As Document)
+    Public Overrides Sub OnErase(ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document)
         MyBase.OnErase(doc)
 
         ' Lets the linked room drop this field through EraseCooler. This is skipped when no room

@@ -14,7 +14,7 @@ Imports Autodesk.AutoCAD.Colors
 Public Class PlaceRotateJig
     Inherits DrawJig
 
-    Private _doc As Document
+    Private _doc As Autodesk.AutoCAD.ApplicationServices.Document
     ''' <summary>
     ''' Drawing units per screen pixel, recomputed on every viewport draw so the helper axes
     ''' keep the same on-screen size at any zoom.

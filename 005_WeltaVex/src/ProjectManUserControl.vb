@@ -172,7 +172,7 @@ Public Class ProjectManUserControl
     ''' Unsaved documents have an empty file name and are skipped. Otherwise a database with no
     ''' default drawing and no document is read from disk, and it belongs to the caller.
     ''' </summary>
-    Private Function GetDatabaseFromFile(ByVal filename As String) As Database
+    Private Function GetDatabaseFromFile(ByVal filename As String) As Autodesk.AutoCAD.DatabaseServices.Database
         Dim Database As Database
         For Each doc As Document In Core.Application.DocumentManager
             If doc.Database.Filename IsNot Nothing Then

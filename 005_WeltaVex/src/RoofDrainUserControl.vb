@@ -32,7 +32,7 @@ Public Class RoofDrainUserControl
         obj.SetValue("Roof", Roof.Handle.Value)
     End Sub
 
-    Public Overrides Function CreateObject(ByVal doc As Document, ByVal p As Point3d) As Objects.NonPipe
+    Public Overrides Function CreateObject(ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document, ByVal p As Point3d) As Objects.NonPipe
         Dim newObj As Objects.NonPipe = TryCast(System.Activator.CreateInstance(Type, New Object() {}), Objects.NonPipe)
         newObj.Initialize(TypeId)
         InitializeObject(newObj)

@@ -48,7 +48,7 @@ Public Class SectionPlanGenerator
     ''' Draws the sequence plan from the document's starter connections. netsystem is taken from the
     ''' last starter. On failure the message is shown and Nothing is returned.
     ''' </summary>
-    Public Function GenerateSectionPlanPipe(ByVal p_project As Project, ByVal p_doc As DocumentReplacer, ByVal doc As Document) As List(Of ObjectId)
+    Public Function GenerateSectionPlanPipe(ByVal p_project As Project, ByVal p_doc As DocumentReplacer, ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document) As List(Of ObjectId)
         Dim result As List(Of ObjectId)
 
         Dim netsystem As Integer = -1
@@ -138,7 +138,7 @@ Public Class SectionPlanGenerator
     ''' Closes any open copy of the sheet drawing without saving before the sheet is removed or
     ''' reused. Close errors are ignored.
     ''' </summary>
-    Public Shared Function CreateAndOpenDrawing(ByVal p_project As Project, ByVal Recreate As Boolean) As Document
+    Public Shared Function CreateAndOpenDrawing(ByVal p_project As Project, ByVal Recreate As Boolean) As Autodesk.AutoCAD.ApplicationServices.Document
         Dim asm As System.Reflection.Assembly = System.Reflection.Assembly.GetAssembly(GetType(SectionPlanGenerator))
         Dim doc As Document
         Dim filename As String
@@ -179,7 +179,7 @@ Public Class SectionPlanGenerator
         Return doc
     End Function
 
-    Private Function GetFloorDocs(ByVal p_project As Project) As List(Of List(Of Document))
+    Private Function GetFloorDocs(ByVal p_project As Project) As List(Of List(Of Autodesk.AutoCAD.ApplicationServices.Document))
         Dim result As New List(Of List(Of Document))
         For Each floor As Project.Floor In p_project.Floors
             Dim sheets As List(Of Project.Sheet) = p_project.Sheets(floor.Handle)
@@ -314,7 +314,7 @@ Public Class SectionPlanGenerator
     ''' drop to a collector 300 below, and the collector is joined between consecutive drops.
     ''' Heating systems get blocks only.
     ''' </summary>
-    Private Function InsertBlocks1(ByVal doc As Document, ByVal p_layer As String, ByRef ids As List(Of ObjectId), ByVal netsystem As Integer) As Double
+    Private Function InsertBlocks1(ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document, ByVal p_layer As String, ByRef ids As List(Of ObjectId), ByVal netsystem As Integer) As Double
         Dim d_width As Double
         Dim width_in_floors As New Dictionary(Of Integer, Double)
         Dim distance As Double = 150
@@ -453,7 +453,7 @@ Public Class SectionPlanGenerator
         Next
         Return dwidth
     End Function
-    Private Function InsertBlocks(ByVal doc As Document, ByVal p_layer As String, ByRef ids As List(Of ObjectId)) As Double
+    Private Function InsertBlocks(ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document, ByVal p_layer As String, ByRef ids As List(Of ObjectId)) As Double
         Dim width_in_floors As New Dictionary(Of Integer, Double)
         Dim width_in_floors_left As New Dictionary(Of Integer, Double)
         Dim width_in_floors_right As New Dictionary(Of Integer, Double)
@@ -796,14 +796,14 @@ Public Class SectionPlanGenerator
         End If
     End Sub
 
-    Private Sub SetStrangNumberPlanPipe(ByVal s As String, ByVal eq_wr As PipeSystemReplacer, ByVal doc As Document)
+    Private Sub SetStrangNumberPlanPipe(ByVal s As String, ByVal eq_wr As PipeSystemReplacer, ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document)
         Dim path As List(Of PipeSystemReplacer) = New List(Of PipeSystemReplacer)
         SetStrangNumberPlanPipe_Rec(s, eq_wr, path, doc)
     End Sub
     ''' <summary>
     ''' Every connection reached must have been drawn, since its pp is written.
     ''' </summary>
-    Private Sub SetStrangNumberPlanPipe_Rec(ByVal s As String, ByVal eq_wr As PipeSystemReplacer, ByRef path As List(Of PipeSystemReplacer), ByVal doc As Document)
+    Private Sub SetStrangNumberPlanPipe_Rec(ByVal s As String, ByVal eq_wr As PipeSystemReplacer, ByRef path As List(Of PipeSystemReplacer), ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document)
         If path.Contains(eq_wr) Then Exit Sub
         path.Add(eq_wr)
         _wr_outer_conns(eq_wr).pp.SetValue("StrangNumber", s)
@@ -1291,7 +1291,7 @@ Public Class SectionPlanGenerator
     ''' line above each floor base. Every line extends 2000 past the drawing on both sides. Example:
     ''' heights 3000 and 2800 with slab 300 give lines at 0, -300, 3000, 2700, 5800 and 5500.
     ''' </summary>
-    Private Sub AddFloorLines(ByVal doc As Document, ByVal p_drawing_width As Double, ByVal p_layer As String)
+    Private Sub AddFloorLines(ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document, ByVal p_drawing_width As Double, ByVal p_layer As String)
         Dim p1 As Point3d = New Point3d(-2000, 0, 0)
         Dim p2 As Point3d = New Point3d(p_drawing_width + 2000, 0, 0)
         Dim ln As Line = New Line(p1, p2)
@@ -1360,7 +1360,7 @@ Public Class SectionPlanGenerator
 
     End Sub
 
-    Private Sub AddHeightMarker(ByVal sp As Point3d, ByVal doc As Document, ByVal p_layer As String)
+    Private Sub AddHeightMarker(ByVal sp As Point3d, ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document, ByVal p_layer As String)
         Dim ln As Line
         Dim p2 As Point3d = New Point3d(sp.X + 60, sp.Y, sp.Z)
         Dim ep2 As Point3d = New Point3d(sp.X + 60, sp.Y + 150, sp.Z)
@@ -1384,7 +1384,7 @@ Public Class SectionPlanGenerator
     ''' <summary>
     ''' Mirrors AddHeightMarker below the line, for ceiling levels.
     ''' </summary>
-    Private Sub AddHeightMarker_Ceiling(ByVal sp As Point3d, ByVal doc As Document, ByVal p_layer As String)
+    Private Sub AddHeightMarker_Ceiling(ByVal sp As Point3d, ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document, ByVal p_layer As String)
         Dim ln As Line
         Dim p2 As Point3d = New Point3d(sp.X + 60, sp.Y, sp.Z)
         Dim ep2 As Point3d = New Point3d(sp.X + 60, sp.Y - 150, sp.Z)

@@ -23,6 +23,6 @@ Public MustInherit Class WetField
       Name:="Terület", _
       Description:="Terület", _
       Store:=False)> _
-    Default Public MustOverride ReadOnly Property Area(ByVal doc As Document) As Double
+    Default Public MustOverride ReadOnly Property Area(ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document) As Double
 
 End Class

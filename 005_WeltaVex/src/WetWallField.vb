@@ -71,7 +71,7 @@ Public Class WetWallField
     <WrapperProperty( _
       Store:=False, _
       Visible:=False)> _
-    Default Public Overrides ReadOnly Property Area(ByVal doc As Document) As Double
+    Default Public Overrides ReadOnly Property Area(ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document) As Double
         Get
             Objects.WrapperCache.Instance.StartCache(doc)
             Dim rg As Line

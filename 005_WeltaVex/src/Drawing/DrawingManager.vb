@@ -45,7 +45,7 @@ Namespace Drawing
         ''' creating anything when nothing is connected there or the diameters match. Callers must
         ''' therefore test cpl for Nothing rather than the return value.
         ''' </summary>
-        Public Shared Function InsertCoupling(ByVal p As Objects.Pipe, ByVal idx As Integer, ByVal doc As Document, ByRef cpl As Objects.Coupling) As Boolean
+        Public Shared Function InsertCoupling(ByVal p As Objects.Pipe, ByVal idx As Integer, ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document, ByRef cpl As Objects.Coupling) As Boolean
             If p.Arc Then Return False
             Dim ps As Objects.PipeSystem = TryCast(Objects.WrapperCache.Instance.Retrieve(doc, p(idx).Connected, False), Objects.PipeSystem)
             If ps IsNot Nothing Then
@@ -226,7 +226,7 @@ Namespace Drawing
         ''' list with the new fitting, or Nothing when no fitting was given, the type cannot be
         ''' created, or a connected pipe is too short.
         ''' </summary>
-        Public Shared Function ReplaceFitting(ByVal li_f As List(Of Objects.Fitting), ByVal li_TypeId As List(Of String), ByVal li_doc As List(Of Document)) As List(Of Objects.Fitting)
+        Public Shared Function ReplaceFitting(ByVal li_f As List(Of Objects.Fitting), ByVal li_TypeId As List(Of String), ByVal li_doc As List(Of Autodesk.AutoCAD.ApplicationServices.Document)) As List(Of Objects.Fitting)
             Dim oldFit As Objects.Fitting = li_f(0)
             Dim typeid As String = li_TypeId(0)
             Dim doc As Autodesk.AutoCAD.ApplicationServices.Document = li_doc(0)
@@ -314,7 +314,7 @@ Namespace Drawing
         ''' Copies a block definition with its lines, multiline texts and polylines; other entity
         ''' kinds are not copied. Needs an open drawing session because of Instance.GetDBObject.
         ''' </summary>
-        Public Function CopyBlock(ByVal objID As ObjectId, ByVal doc As Document) As BlockTableRecord
+        Public Function CopyBlock(ByVal objID As ObjectId, ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document) As BlockTableRecord
             Objects.WrapperCache.Instance.StartCache(doc)
             Dim NewBlock As BlockTableRecord
             Dim NewEntity As Entity
@@ -357,7 +357,7 @@ Namespace Drawing
         ''' <param name="document">Document</param>
         ''' <returns>The new Fittings</returns>
         ''' <remarks></remarks>
-        Public Shared Function InnerReplaceFittings(ByVal oldFittings As List(Of Objects.Fitting), ByVal replaceTo As List(Of String), ByVal document As Document, ByRef success As List(Of Boolean)) As List(Of Objects.Fitting)
+        Public Shared Function InnerReplaceFittings(ByVal oldFittings As List(Of Objects.Fitting), ByVal replaceTo As List(Of String), ByVal document As Autodesk.AutoCAD.ApplicationServices.Document, ByRef success As List(Of Boolean)) As List(Of Objects.Fitting)
 
             ' Each old fitting gets a new one of the same runtime type at the same position and
             ' orientation. Links between fittings in the set are rebuilt between their
@@ -585,7 +585,7 @@ Namespace Drawing
         ''' is True only when a coupling was created; otherwise every change is undone and Pipe and
         ''' Coupling stay Nothing.
         ''' </summary>
-        Public Shared Function CutPipe(ByVal p As Objects.Pipe, ByVal idx As Integer, ByVal length As Double, ByVal diameter As String, ByVal doc As Document) As CutPipeRetValue
+        Public Shared Function CutPipe(ByVal p As Objects.Pipe, ByVal idx As Integer, ByVal length As Double, ByVal diameter As String, ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document) As CutPipeRetValue
             ' The coupling goes on p's cut end, which is the end opposite idx.
             Dim flip As Integer = 0
             If idx = 0 Then
@@ -2789,7 +2789,7 @@ connectjump:
             Return ed.SelectCrossingWindow(p - 0.5 * cs.Xaxis - 0.5 * cs.Yaxis, p + 0.5 * cs.Xaxis + 0.5 * cs.Yaxis, filter)
         End Function
 
-        Public Function GetSelection3D(ByVal doc As Document, ByVal p As Point3d, ByVal tvs As TypedValue()) As PromptSelectionResult
+        Public Function GetSelection3D(ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document, ByVal p As Point3d, ByVal tvs As TypedValue()) As PromptSelectionResult
             Dim filter As SelectionFilter = New SelectionFilter(tvs)
             Dim cs As CoordinateSystem3d = doc.Editor.CurrentUserCoordinateSystem.CoordinateSystem3d
             p = p.TransformBy(doc.Editor.CurrentUserCoordinateSystem.Inverse)
@@ -2804,7 +2804,7 @@ connectjump:
         ''' <summary>
         ''' The filter takes LINE entities only, so pipes drawn as arcs are never returned.
         ''' </summary>
-        Public Function GetPipesUnder(ByVal doc As Document, ByVal p As Point3d) As List(Of Objects.Pipe)
+        Public Function GetPipesUnder(ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document, ByVal p As Point3d) As List(Of Objects.Pipe)
             Dim ret As List(Of Objects.Pipe) = New List(Of Objects.Pipe)
 
             Dim pr As PromptSelectionResult = GetSelection3D(doc, p, New TypedValue() {New TypedValue(0, "LINE")})
@@ -3251,7 +3251,7 @@ connectjump:
         ''' Read on every access, so every member acts on whichever document is active at the time
         ''' of the call.
         ''' </summary>
-        Public ReadOnly Property Document As Document
+        Public ReadOnly Property Document As Autodesk.AutoCAD.ApplicationServices.Document
             Get
                 Return Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
             End Get

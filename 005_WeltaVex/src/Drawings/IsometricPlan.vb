@@ -15,7 +15,7 @@ Partial Public Class IsometricPlan
     Dim m_Project As WeltaVex.ProjectMan.Project
     Dim m_Editor As Editor
     Dim m_Matrix As Matrix3d
-    Dim m_Document As Document
+    Dim m_Document As Autodesk.AutoCAD.ApplicationServices.Document
     Dim m_Ground As Boolean
     Dim m_PipeSystemProcessed As List(Of Handle)
     Dim m_Wrappers As Dictionary(Of Handle, Wrapper)
@@ -26,7 +26,7 @@ Partial Public Class IsometricPlan
     Dim m_FixHolds As List(Of Handle)
     Dim m_FittingsToDelete As List(Of Fitting)
     Dim Form As IsometricPlanForm
-    Dim NewDocument As Document
+    Dim NewDocument As Autodesk.AutoCAD.ApplicationServices.Document
     Dim Mult As Double
     Dim m_PipePipes As Dictionary(Of Handle, List(Of Handle))
     Dim m_FixHoldPipes As Dictionary(Of Handle, Handle)
@@ -246,7 +246,7 @@ Partial Public Class IsometricPlan
         Next
     End Sub
 
-    Private Function CollectRoofDrainPC(ByVal doc As Document) As List(Of ObjectId)
+    Private Function CollectRoofDrainPC(ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document) As List(Of ObjectId)
         Dim Ids As New List(Of ObjectId)
         Try
             WrapperCache.Instance.StartCache(doc)
@@ -277,7 +277,7 @@ Partial Public Class IsometricPlan
         Return Ids
     End Function
 
-    Private Function CopyDatabase(ByVal newdoc As Document) As IdMapping
+    Private Function CopyDatabase(ByVal newdoc As Autodesk.AutoCAD.ApplicationServices.Document) As IdMapping
         Dim Ids2Copy As New ObjectIdCollection
         WrapperCache.Instance.StartCache(m_Document)
         Try
@@ -332,7 +332,7 @@ Partial Public Class IsometricPlan
         Return mapping
     End Function
 
-    Private Sub CorrectHandles(ByVal newdoc As Document, ByVal mapping As IdMapping)
+    Private Sub CorrectHandles(ByVal newdoc As Autodesk.AutoCAD.ApplicationServices.Document, ByVal mapping As IdMapping)
         'Ugyanazt csinjuk mint a DeepClone-nal de ezen ki is szedjuk mindezt
         Dim processed As New Dictionary(Of Handle, Handle)
         Dim e As IEnumerator = mapping.GetEnumerator
@@ -714,12 +714,12 @@ Partial Public Class IsometricPlan
     End Sub
 
 
-    Private Sub CreateLayer(ByVal newdoc As Document)
+    Private Sub CreateLayer(ByVal newdoc As Autodesk.AutoCAD.ApplicationServices.Document)
         Dim layname As String = "_ISOMETRIC"
         WrapperCache.Instance.CreateLayer(newdoc, layname, System.Drawing.Color.White)
     End Sub
 
-    Public Function GetBlockHeight(ByVal doc As Document, ByVal name As String) As Double
+    Public Function GetBlockHeight(ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document, ByVal name As String) As Double
         Dim result As Double = -1
 
         Try
@@ -759,7 +759,7 @@ Partial Public Class IsometricPlan
         Return result
     End Function
     'Megjegyzés: másolatot készít.
-    Public Function CreateBlock(ByVal newdoc As Document, ByVal name As String, ByVal scale As Double, ByVal p As Point3d, ByVal v As Vector3d) As BlockReference
+    Public Function CreateBlock(ByVal newdoc As Autodesk.AutoCAD.ApplicationServices.Document, ByVal name As String, ByVal scale As Double, ByVal p As Point3d, ByVal v As Vector3d) As BlockReference
         ' Shifts the insertion point by scale units along v. For example, a scale of 2 with v =
         ' (3,0,0) moves it 2 along X.
         p = p.TransformBy(Matrix3d.Displacement(scale * v / v.Length))

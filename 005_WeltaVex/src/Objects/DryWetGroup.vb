@@ -266,30 +266,30 @@ Public Class DryWetGroup
 
 #Region "Manipulate Object"
 
-    Protected Overrides Sub Displace(ByVal e As Autodesk.AutoCAD.DatabaseServices.Entity, ByVal v As Autodesk.AutoCAD.Geometry.Vector3d, ByVal doc As Document)
+    Protected Overrides Sub Displace(ByVal e As Autodesk.AutoCAD.DatabaseServices.Entity, ByVal v As Autodesk.AutoCAD.Geometry.Vector3d, ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document)
 
     End Sub
 
     Public Overrides Sub ApplyPlaceAndRotation(ByVal e As Autodesk.AutoCAD.DatabaseServices.Entity, ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document)
     End Sub
 
-    Protected Overrides Sub Rotate(ByVal e As Autodesk.AutoCAD.DatabaseServices.Entity, ByVal angle As Double, ByVal axis As Autodesk.AutoCAD.Geometry.Vector3d, ByVal center As Autodesk.AutoCAD.Geometry.Point3d, ByVal doc As Document)
+    Protected Overrides Sub Rotate(ByVal e As Autodesk.AutoCAD.DatabaseServices.Entity, ByVal angle As Double, ByVal axis As Autodesk.AutoCAD.Geometry.Vector3d, ByVal center As Autodesk.AutoCAD.Geometry.Point3d, ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document)
 
     End Sub
 
-    Protected Overrides Sub Mirror(ByVal e As Autodesk.AutoCAD.DatabaseServices.Entity, ByVal plane As Autodesk.AutoCAD.Geometry.Plane, ByVal doc As Document)
+    Protected Overrides Sub Mirror(ByVal e As Autodesk.AutoCAD.DatabaseServices.Entity, ByVal plane As Autodesk.AutoCAD.Geometry.Plane, ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document)
 
     End Sub
 #End Region
 
 #Region "Erase"
-    Public Overrides Sub [Erase](ByVal doc As Document)
+    Public Overrides Sub [Erase](ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document)
         MyBase.Erase(doc)
     End Sub
 #End Region
 
 #Region "OnErase"
-    Public Overrides Sub OnErase(ByVal doc As Document)
+    Public Overrides Sub OnErase(ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document)
         MyBase.OnErase(doc)
         ' Cascades the erase to every part of this group, so each part runs its own OnErase
         ' cleanup with the same doc.
@@ -311,7 +311,7 @@ Public Class DryWetGroup
     ''' Returns the DryField parts of this group whose RegisterIndex equals id. Other part types are
     ''' skipped, and an empty array is returned when none match.
     ''' </summary>
-    Public Function GetFieldsByRegisterId(ByVal doc As Document, ByVal id As Int32) As DryField()
+    Public Function GetFieldsByRegisterId(ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document, ByVal id As Int32) As DryField()
         Using d As New Base.Document(doc)
             ' ToArray runs the query before Using disposes d. Returning the query itself would
             ' enumerate it after the document wrapper is gone.
@@ -324,7 +324,7 @@ Public Class DryWetGroup
         End Using
     End Function
 
-    Public Function GetFieldsByRegisterIdCount(ByVal doc As Document, ByVal id As Int32) As Int32
+    Public Function GetFieldsByRegisterIdCount(ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document, ByVal id As Int32) As Int32
         ' Builds the full array only to count it.
         Return GetFieldsByRegisterId(doc, id).Length
     End Function

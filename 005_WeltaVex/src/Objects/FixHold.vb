@@ -98,7 +98,7 @@ Namespace Objects
             Return RetVal
         End Function
 
-        Public Function ParentPipe(ByVal doc As Document) As VacuumPipe
+        Public Function ParentPipe(ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document) As VacuumPipe
             Dim pos As Point3d = _
                 DirectCast(WrapperCache.Instance.GetDBObject(DrawingManager.Instance.Document, m_Handle),  _
                 BlockReference).Position
@@ -160,12 +160,12 @@ Namespace Objects
         End Sub
 
         Private Class GenerateFixHold
-            Private m_Doc As Document
-            Public Sub New(ByVal Document As Document)
+            Private m_Doc As Autodesk.AutoCAD.ApplicationServices.Document
+            Public Sub New(ByVal Document As Autodesk.AutoCAD.ApplicationServices.Document)
                 m_Doc = Document
             End Sub
 
-            Private ReadOnly Property doc() As Document
+            Private ReadOnly Property doc() As Autodesk.AutoCAD.ApplicationServices.Document
                 Get
                     Return m_Doc
                 End Get

@@ -496,7 +496,7 @@ Public Class FloorHeating
     ''' After the base registration, the room records this loop as its heater and is marked
     ''' modified.
     ''' </summary>
-    Protected Overrides Sub AddToRoom(ByVal r As Room, ByVal doc As Document)
+    Protected Overrides Sub AddToRoom(ByVal r As Room, ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document)
         MyBase.AddToRoom(r, doc)
         r.SetHeater(Me)
         r.Modified(doc)

@@ -33,7 +33,7 @@ Public MustInherit Class NonPipe
     ''' from the template, then one built from scratch. It throws if all three fail.
     ''' </summary>
     Public Sub CreateObject(ByVal p As Point3d, _
-                            ByVal doc As Document, _
+                            ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document, _
                             Optional ByVal layer As String = "0")
 
         Dim btr As BlockTableRecord = WrapperCache.Instance.GetBlockTableRecord(doc, _
@@ -93,7 +93,7 @@ Public MustInherit Class NonPipe
     ''' instead of m_TypeId.
     ''' </summary>
     Public Sub CreateCustomObject(ByVal p As Point3d, _
-                                  ByVal doc As Document, _
+                                  ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document, _
                                   ByVal blockName As String, _
                                   Optional ByVal layer As String = "0")
 
@@ -188,7 +188,7 @@ Public MustInherit Class NonPipe
     ''' </summary>
     Protected Overrides Sub Displace(ByVal e As Entity, _
                                      ByVal v As Vector3d, _
-                                     ByVal doc As Document)
+                                     ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document)
 
         For Each c As PipeSystemConnection In m_Connections
             c.Point = c.Point.TransformBy(Matrix3d.Displacement(v))
@@ -204,7 +204,7 @@ Public MustInherit Class NonPipe
                                    ByVal angle As Double, _
                                    ByVal axis As Vector3d, _
                                    ByVal center As Point3d, _
-                                   ByVal doc As Document)
+                                   ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document)
         For Each c As PipeSystemConnection In m_Connections
             c.Point = c.Point.TransformBy(Matrix3d.Rotation(angle, axis, center))
             c.Vector = c.Vector.TransformBy(Matrix3d.Rotation(angle, axis, center))
@@ -213,7 +213,7 @@ Public MustInherit Class NonPipe
 
     Protected Overrides Sub Mirror(ByVal e As Entity, _
                                    ByVal plane As Plane, _
-                                   ByVal doc As Document)
+                                   ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document)
         For Each c As PipeSystemConnection In m_Connections
             c.Point = c.Point.TransformBy(Matrix3d.Mirroring(plane))
             c.Vector = c.Vector.TransformBy(Matrix3d.Mirroring(plane))
@@ -225,7 +225,7 @@ Public MustInherit Class NonPipe
     ''' they were.
     ''' </summary>
     Public Overrides Sub ApplyPlaceAndRotation(ByVal e As Entity, _
-                                               ByVal doc As Document)
+                                               ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document)
         Dim blockRef As BlockReference
 
         blockRef = TryCast(e, BlockReference)
@@ -303,7 +303,7 @@ Public MustInherit Class NonPipe
 
 #Region "Protected Methods"
 
-    Protected Overridable Sub ObjectCreated(ByVal doc As Document)
+    Protected Overridable Sub ObjectCreated(ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document)
     End Sub
 
     Protected Overridable Function GetTypeName() As String
@@ -311,7 +311,7 @@ Public MustInherit Class NonPipe
     End Function
 
     Protected Overridable Sub BlockCreating(ByVal blockRef As BlockReference, _
-                                            ByVal doc As Document)
+                                            ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document)
     End Sub
 
     ''' <summary>
@@ -325,7 +325,7 @@ Public MustInherit Class NonPipe
     ''' Throws if a record with this name already exists, so callers only reach it after the lookup
     ''' returned Nothing.
     ''' </summary>
-    Protected Sub CreateBTR(ByVal doc As Document, _
+    Protected Sub CreateBTR(ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document, _
                             Optional ByVal tableName As String = "")
 
         Dim btr As BlockTableRecord
@@ -354,7 +354,7 @@ Public MustInherit Class NonPipe
     ''' raised.
     ''' </summary>
     Protected Overridable Sub CreateBlockTableRecord(ByVal btr As BlockTableRecord, _
-                                                     ByVal doc As Document)
+                                                     ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document)
 
         Dim btr1 As BlockTableRecord
         Dim extents As Point3d

@@ -17,7 +17,7 @@ Public Class Pipe
 	Implements ILabelable
 
 
-	Public Shared Sub JoinPipes(ByVal doc As Document)
+	Public Shared Sub JoinPipes(ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document)
 		Dim processedPipes As New List(Of Handle)
 
 		Using bt As BlockTable = TryCast(WrapperCache.Instance.GetDBObject(doc, doc.Database.BlockTableId), BlockTable)
@@ -429,7 +429,7 @@ Public Class Pipe
 		CreateLine(Start, [End], DrawingManager.Instance.Document)
 	End Sub
 
-	Public Sub CreateLine(ByVal Start As Geometry.Point3d, ByVal [End] As Geometry.Point3d, ByVal doc As Document)
+	Public Sub CreateLine(ByVal Start As Geometry.Point3d, ByVal [End] As Geometry.Point3d, ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document)
 		' m_Arc must be cleared before ApplyPlaceAndRotation, which ignores a Line on a pipe
 		' marked as an arc.
 		m_Arc = False
@@ -446,7 +446,7 @@ Public Class Pipe
 		Transform(Start, [End], DrawingManager.Instance.Document)
 	End Sub
 
-	Public Sub Transform(ByVal Start As Geometry.Point3d, ByVal [End] As Geometry.Point3d, ByVal doc As Document)
+	Public Sub Transform(ByVal Start As Geometry.Point3d, ByVal [End] As Geometry.Point3d, ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document)
 		' Transform moves only straight pipes; arcs are moved with DisplaceArc and RotateArc.
 		If m_Arc Then Exit Sub
 		Using ln As Line = TryCast(WrapperCache.Instance.GetDBObject(doc, Handle), Line)
@@ -549,19 +549,19 @@ Public Class Pipe
 	''' These overrides use only the entity's current geometry; the angle, plane, vector and centre
 	''' are not read here.
 	''' </summary>
-	Protected Overrides Sub Rotate(ByVal e As Entity, ByVal angle As Double, ByVal axis As Geometry.Vector3d, ByVal center As Geometry.Point3d, ByVal doc As Document)
+	Protected Overrides Sub Rotate(ByVal e As Entity, ByVal angle As Double, ByVal axis As Geometry.Vector3d, ByVal center As Geometry.Point3d, ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document)
 		ApplyPlaceAndRotation(e, doc)
 	End Sub
 
-	Protected Overrides Sub Mirror(ByVal e As Entity, ByVal plane As Geometry.Plane, ByVal doc As Document)
+	Protected Overrides Sub Mirror(ByVal e As Entity, ByVal plane As Geometry.Plane, ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document)
 		ApplyPlaceAndRotation(e, doc)
 	End Sub
 
-	Protected Overrides Sub Displace(ByVal e As Entity, ByVal v As Geometry.Vector3d, ByVal doc As Document)
+	Protected Overrides Sub Displace(ByVal e As Entity, ByVal v As Geometry.Vector3d, ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document)
 		ApplyPlaceAndRotation(e, doc)
 	End Sub
 
-	Public Overrides Sub ApplyPlaceAndRotation(ByVal e As Entity, ByVal doc As Document)
+	Public Overrides Sub ApplyPlaceAndRotation(ByVal e As Entity, ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document)
 
 		Dim ln As Line = TryCast(e, Line)
 		If ln IsNot Nothing Then

@@ -101,7 +101,7 @@ Namespace Objects
         ''' Drops one-sided links. A link is kept only while the neighbour still exists as a
         ''' PipeSystem and its matching connection points back here.
         ''' </summary>
-        Public Overrides Sub Correct(ByVal doc As Document)
+        Public Overrides Sub Correct(ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document)
             MyBase.Correct(doc)
 
             For i As Integer = 0 To ConnectionCount - 1
@@ -154,7 +154,7 @@ Namespace Objects
             AddItem("Connection", result)
         End Sub
 
-        Public Sub Disconnect(ByVal doc As Document, Optional ByVal ObjectStore As Boolean = False)
+        Public Sub Disconnect(ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document, Optional ByVal ObjectStore As Boolean = False)
             For Each Connection As PipeSystemConnection In m_Connections
                 If Connection.isConnected Then
                     ' This also clears the neighbour's matching connection and marks the neighbour
@@ -175,7 +175,7 @@ Namespace Objects
         ''' Links each free connection to the first connection at the same point that passes
         ''' CanConnect. Exit For stops a connection from being linked twice.
         ''' </summary>
-        Public Sub TryReconnect(ByVal doc As Document)
+        Public Sub TryReconnect(ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document)
             '**Bekötés
             For Each Connection As PipeSystemConnection In m_Connections
                 If Not Connection.isConnected Then
@@ -193,14 +193,14 @@ Namespace Objects
             Next
         End Sub
 
-        Public Overrides Sub [Erase](ByVal doc As Document)
+        Public Overrides Sub [Erase](ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document)
             ' Links are cleared before the base erase, so neighbours are not left holding the
             ' handle of an erased element.
             Disconnect(doc, False)
             MyBase.Erase(doc)
         End Sub
 
-        Public Sub EraseWithoutConnections(ByVal doc As Document)
+        Public Sub EraseWithoutConnections(ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document)
             ' With Connected zeroed, isConnected is false, so the Disconnect run by Erase leaves
             ' the neighbours' sides as they are.
             For Each w As PipeSystemConnection In m_Connections
@@ -220,12 +220,12 @@ Namespace Objects
             Return Nothing
         End Function
 
-        Public Overrides Sub OnErase(ByVal doc As Document)
+        Public Overrides Sub OnErase(ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document)
             MyBase.OnErase(doc)
             [Erase](doc)
         End Sub
 
-        Public Overrides Sub OnModify(ByVal doc As Document)
+        Public Overrides Sub OnModify(ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document)
             MyBase.OnModify(doc)
             DrawingManager.Instance.StartDrawing()
             ' After an edit, every link is dropped and then rebuilt from the current connection
@@ -369,7 +369,7 @@ Namespace Objects
         ''' pointing at the original neighbour, which points back elsewhere, so Correct later drops
         ''' the copy's side.
         ''' </summary>
-        Public Sub CorrectHandlesAfterCopy(ByVal doc As Document, ByVal p_id_mappings As Dictionary(Of Handle, Handle))
+        Public Sub CorrectHandlesAfterCopy(ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document, ByVal p_id_mappings As Dictionary(Of Handle, Handle))
             If m_Connected <> Nothing Then
                 If p_id_mappings.ContainsKey(m_Connected) Then
                     m_Connected = p_id_mappings.Item(m_Connected)
@@ -575,7 +575,7 @@ Namespace Objects
             Return True
         End Function
 
-        Public Sub Disconnect(ByVal doc As Document)
+        Public Sub Disconnect(ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document)
             If Me.isConnected Then
                 Dim w As Wrapper = WrapperCache.Instance.Retrieve(doc, Me.Connected, False)
                 If Not (w Is Nothing) AndAlso w.GetType.IsSubclassOf(GetType(PipeSystem)) Then

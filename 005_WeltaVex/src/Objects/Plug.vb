@@ -44,7 +44,7 @@ Namespace Objects
         ''' <summary>
         ''' Left empty so the plug draws no centre line, only its connection symbol.
         ''' </summary>
-        Protected Overrides Sub CreateBTRInside(btr As BlockTableRecord, doc As Document)
+        Protected Overrides Sub CreateBTRInside(btr As BlockTableRecord, doc As Autodesk.AutoCAD.ApplicationServices.Document)
         End Sub
 
         Public Overrides Sub SetValue(name As String, value As Object)

@@ -213,7 +213,7 @@ Namespace Objects
         ''' The room is told about this heater and marked modified before its handle is kept.
         ''' OnErase later uses that handle to detach the heater.
         ''' </summary>
-        Protected Overrides Sub AddToRoom(ByVal r As Room, ByVal doc As Document)
+        Protected Overrides Sub AddToRoom(ByVal r As Room, ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document)
             MyBase.AddToRoom(r, doc)
             r.SetHeater(Me)
             r.Modified(doc)
@@ -239,11 +239,11 @@ Namespace Objects
             m_Height = ds.Fields.FieldByName("height").Value
             m_Length = ds.Fields.FieldByName("length").Value
         End Sub
-        Private Sub AddLine(ByVal StartPoint As Point3d, ByVal endpoint As Point3d, ByVal btr As BlockTableRecord, ByVal doc As Document)
+        Private Sub AddLine(ByVal StartPoint As Point3d, ByVal endpoint As Point3d, ByVal btr As BlockTableRecord, ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document)
             Dim l As New Line(StartPoint, endpoint)
             WrapperCache.Instance.AddToBlockTableRecord(doc, btr, l)
         End Sub
-        Public Overrides Sub OnErase(ByVal doc As Document)
+        Public Overrides Sub OnErase(ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document)
             MyBase.OnErase(doc)
             ' A zero handle means the radiator was never added to a room, so there is nothing to
             ' detach.
@@ -393,7 +393,7 @@ Namespace Objects
         ''' distance1 below the top. Otherwise it is the lower valve at distance2 above the base,
         ''' moved to the left end for connect type 1.
         ''' </summary>
-        Private Sub DrawValve(ByVal up As Boolean, ByVal btr As BlockTableRecord, ByVal doc As Document)
+        Private Sub DrawValve(ByVal up As Boolean, ByVal btr As BlockTableRecord, ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document)
             Dim c As Circle
             Dim edge As Boolean = Me.Edge1
             Dim cidx As Integer = 0

@@ -252,7 +252,7 @@ Namespace Objects
         ''' <summary>
         ''' Drops links to drains that no longer resolve to a RoofDrain in doc.
         ''' </summary>
-        Public Overrides Sub Correct(doc As Document)
+        Public Overrides Sub Correct(doc As Autodesk.AutoCAD.ApplicationServices.Document)
             MyBase.Correct(doc)
             ' Handles are collected first and erased afterwards. Erasing only zeroes the handle,
             ' so the list length and the indexes of the other items do not change.
@@ -381,7 +381,7 @@ Namespace Objects
             Return axis.IsParallelTo(Vector3d.ZAxis)
         End Function
 
-        Protected Overrides Sub Rotate(e As Entity, angle As Double, axis As Vector3d, center As Point3d, doc As Document)
+        Protected Overrides Sub Rotate(e As Entity, angle As Double, axis As Vector3d, center As Point3d, doc As Autodesk.AutoCAD.ApplicationServices.Document)
         End Sub
 
         ''' <summary>
@@ -398,7 +398,7 @@ Namespace Objects
             Return True
         End Function
 
-        Protected Overrides Sub Mirror(e As Entity, plane As Plane, doc As Document)
+        Protected Overrides Sub Mirror(e As Entity, plane As Plane, doc As Autodesk.AutoCAD.ApplicationServices.Document)
         End Sub
 
         ''' <summary>
@@ -408,10 +408,10 @@ Namespace Objects
             Return v.IsPerpendicularTo(Vector3d.ZAxis)
         End Function
 
-        Protected Overrides Sub Displace(e As Entity, v As Vector3d, doc As Document)
+        Protected Overrides Sub Displace(e As Entity, v As Vector3d, doc As Autodesk.AutoCAD.ApplicationServices.Document)
         End Sub
 
-        Public Overrides Sub ApplyPlaceAndRotation(ByVal e As Entity, doc As Document)
+        Public Overrides Sub ApplyPlaceAndRotation(ByVal e As Entity, doc As Autodesk.AutoCAD.ApplicationServices.Document)
         End Sub
 
         ''' <summary>

@@ -866,7 +866,7 @@ Namespace Objects
             End Set
         End Property
 
-        Public Overrides Sub Correct(ByVal doc As Document)
+        Public Overrides Sub Correct(ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document)
             MyBase.Correct(doc)
 
             Dim hl As New List(Of Handle)
@@ -940,7 +940,7 @@ Namespace Objects
             End While
         End Sub
 
-        Private Sub SetHeaterValues(ByVal doc As Document, ByVal h As WeltaVex.Objects.HeaterItem, ByVal i As Integer, ByVal hp As Double)
+        Private Sub SetHeaterValues(ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document, ByVal h As WeltaVex.Objects.HeaterItem, ByVal i As Integer, ByVal hp As Double)
             ' Only a real change writes the value and marks the document modified.
             If h.HeatedPower <> hp Then
                 h.SetValue("HeatedPower", hp)
@@ -951,7 +951,7 @@ Namespace Objects
             End If
         End Sub
 
-        Private Sub SetCoolerValues(ByVal doc As Document, ByVal h As WeltaVex.Objects.CoolerItem, ByVal i As Integer, ByVal hp As Double, ByVal cp As Double)
+        Private Sub SetCoolerValues(ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document, ByVal h As WeltaVex.Objects.CoolerItem, ByVal i As Integer, ByVal hp As Double, ByVal cp As Double)
             ' Only a real change in either value writes the values and marks the document
             ' modified.
             If h.CooledPower <> cp OrElse h.HeatedPower <> hp Then
@@ -1025,23 +1025,23 @@ Namespace Objects
             End If
         End Sub
 
-        Public Function EraseHeater(ByVal r As WeltaVex.Objects.IHeating, ByVal doc As Document) As Integer
+        Public Function EraseHeater(ByVal r As WeltaVex.Objects.IHeating, ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document) As Integer
             Return EraseHeater(r.Handle, doc)
         End Function
 
-        Public Function EraseCooler(ByVal r As WeltaVex.DryWetField, ByVal doc As Document) As Integer
+        Public Function EraseCooler(ByVal r As WeltaVex.DryWetField, ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document) As Integer
             Return EraseCooler(r.Handle, doc)
         End Function
 
-        Public Function EraseHeater(ByVal r As WeltaVex.Objects.Radiator, ByVal doc As Document) As Integer
+        Public Function EraseHeater(ByVal r As WeltaVex.Objects.Radiator, ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document) As Integer
             Return EraseHeater(r.Handle, doc)
         End Function
 
-        Public Function EraseHeater(ByVal r As WeltaVex.Objects.FloorHeating, ByVal doc As Document) As Integer
+        Public Function EraseHeater(ByVal r As WeltaVex.Objects.FloorHeating, ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document) As Integer
             Return EraseHeater(r.Handle, doc)
         End Function
 
-        Private Function EraseHeater(ByVal h As Handle, ByVal doc As Document) As Integer
+        Private Function EraseHeater(ByVal h As Handle, ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document) As Integer
             Dim i As Integer = HeaterIndexFromHandle(h)
             ' Returns the removed position, or -1 when the handle was not listed.
             If i >= m_Heaters.Count Then
@@ -1063,7 +1063,7 @@ Namespace Objects
             Return i
         End Function
 
-        Private Function EraseCooler(ByVal h As Handle, ByVal doc As Document) As Integer
+        Private Function EraseCooler(ByVal h As Handle, ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document) As Integer
             Dim i As Integer = CoolerIndexFromHandle(h)
             If i >= m_Coolers.Count Then
                 i = -1
@@ -1102,7 +1102,7 @@ Namespace Objects
             Return axis.IsParallelTo(Vector3d.ZAxis)
         End Function
 
-        Protected Overrides Sub Rotate(ByVal e As Entity, ByVal angle As Double, ByVal axis As Vector3d, ByVal center As Point3d, ByVal doc As Document)
+        Protected Overrides Sub Rotate(ByVal e As Entity, ByVal angle As Double, ByVal axis As Vector3d, ByVal center As Point3d, ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document)
             For i As Integer = 0 To WallCount - 1
                 m_Walls(i).SetValue("StartPoint", m_Walls(i).StartPoint.TransformBy(Matrix3d.Rotation(angle, axis, center)))
                 m_Walls(i).SetValue("EndPoint", m_Walls(i).EndPoint.TransformBy(Matrix3d.Rotation(angle, axis, center)))
@@ -1119,7 +1119,7 @@ Namespace Objects
             Return True
         End Function
 
-        Protected Overrides Sub Mirror(ByVal e As Entity, ByVal plane As Plane, ByVal doc As Document)
+        Protected Overrides Sub Mirror(ByVal e As Entity, ByVal plane As Plane, ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document)
         End Sub
 
         Public Overrides Function CanDisplace(ByVal v As Vector3d) As Boolean
@@ -1128,7 +1128,7 @@ Namespace Objects
             Return Math.Abs(v.GetAngleTo(Vector3d.ZAxis) - Math.PI / 2) < 0.001
         End Function
 
-        Protected Overrides Sub Displace(ByVal e As Entity, ByVal v As Vector3d, ByVal doc As Document)
+        Protected Overrides Sub Displace(ByVal e As Entity, ByVal v As Vector3d, ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document)
             For i As Integer = 0 To WallCount - 1
                 m_Walls(i).SetValue("StartPoint", m_Walls(i).StartPoint.TransformBy(Matrix3d.Displacement(v)))
                 m_Walls(i).SetValue("EndPoint", m_Walls(i).EndPoint.TransformBy(Matrix3d.Displacement(v)))
@@ -1136,7 +1136,7 @@ Namespace Objects
             Next
         End Sub
 
-        Public Overrides Sub ApplyPlaceAndRotation(ByVal e As Entity, ByVal doc As Document)
+        Public Overrides Sub ApplyPlaceAndRotation(ByVal e As Entity, ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document)
         End Sub
 
         Public Overrides Sub SetValue(ByVal name As String, ByVal value As Object)

@@ -73,7 +73,7 @@ Public Class Valve
     ''' for an axis along X, and then rotated into the direction of connection 0.
     ''' </summary>
     Protected Overrides Sub CreateBTRInside(ByVal btr As BlockTableRecord, _
-                                            ByVal doc As Document)
+                                            ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document)
 
         Dim m0 As Matrix3d
         Dim m1 As Matrix3d

@@ -502,7 +502,7 @@ Namespace Objects
       End Get
     End Property
 
-    Public Overrides Sub Correct(ByVal doc As Document)
+    Public Overrides Sub Correct(ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document)
       MyBase.Correct(doc)
       ' A Room handle of 0 means the equipment is in no room. A handle that no longer resolves to
       ' a Room is reset to 0 and the object is marked modified, so later reads see no room.
@@ -517,14 +517,14 @@ Namespace Objects
       End If
     End Sub
 
-    Public Overrides Sub [Erase](ByVal doc As Document)
+    Public Overrides Sub [Erase](ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document)
       MyBase.Erase(doc)
     End Sub
 
     ''' <summary>
     ''' This does nothing here. Subclasses override it to react when Correct finds a valid room.
     ''' </summary>
-    Protected Overridable Sub AddToRoom(ByVal r As Room, ByVal doc As Document)
+    Protected Overridable Sub AddToRoom(ByVal r As Room, ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document)
 
     End Sub
   End Class

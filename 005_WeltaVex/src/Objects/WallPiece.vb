@@ -42,7 +42,7 @@ Public Class WallPiece
     ''' connections must exist.
     ''' </summary>
     Protected Overrides Sub CreateBTRInside(ByVal btr As BlockTableRecord, _
-                                            ByVal doc As Document)
+                                            ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document)
         MyBase.CreateBTRInside(btr, doc)
 
         ' Circle of radius 15 at Position, lying in the plane whose normal is the direction of

@@ -62,7 +62,7 @@ Namespace Objects
     ''' <summary>
     ''' Visits model space only. Entities that have no wrapper are skipped.
     ''' </summary>
-    Public Shared Sub CorrectAll(ByVal doc As Document)
+    Public Shared Sub CorrectAll(ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document)
       ' Minden elemen végigiterálunk
       Using bt As BlockTable = TryCast(WrapperCache.Instance.GetDBObject(doc, doc.Database.BlockTableId), BlockTable)
         Using btr As BlockTableRecord = TryCast(WrapperCache.Instance.GetDBObject(doc, bt(BlockTableRecord.ModelSpace)), BlockTableRecord)
@@ -74,7 +74,7 @@ Namespace Objects
       End Using
     End Sub
 
-    Public Overridable Sub Correct(ByVal doc As Document)
+    Public Overridable Sub Correct(ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document)
       ' Alapértelmezésben nem csinál semmit
     End Sub
 
@@ -87,7 +87,7 @@ Namespace Objects
     ''' then place and rotation are reapplied from that data. Only after that is the cache told. If
     ''' the entity is not found, nothing changes and the cache is untouched.
     ''' </summary>
-    Public Sub Rotate(ByVal angle As Double, ByVal axis As Vector3d, ByVal center As Point3d, ByVal doc As Document)
+    Public Sub Rotate(ByVal angle As Double, ByVal axis As Vector3d, ByVal center As Point3d, ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document)
       ' Refusal happens before any entity is opened, so a rejected rotation leaves the drawing as
       ' it was.
       If Not CanRotate(axis) Then Throw New Exception("Az objektumok nem forgathatók!")
@@ -115,7 +115,7 @@ Namespace Objects
       Return True
     End Function
 
-    Public Sub Mirror(ByVal plane As Plane, ByVal doc As Document)
+    Public Sub Mirror(ByVal plane As Plane, ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document)
       If Not CanMirror(plane) Then Throw New Exception("Az objektumok nem tükröthetők!")
       Using e As Entity = TryCast(WrapperCache.Instance.GetDBObject(doc, Me.Handle), Entity)
         If e Is Nothing Then Exit Sub
@@ -137,17 +137,17 @@ Namespace Objects
     ''' This one is overridable. EraseOnly is not, so it always clears only the cache, even where a
     ''' subclass extends Erase.
     ''' </summary>
-    Public Overridable Sub [Erase](ByVal doc As Document)
+    Public Overridable Sub [Erase](ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document)
       ' Kiveszi az elemet az adatbázisból, de a dokumentáció miatt ezt külső egységben kell megtenni
       WrapperCache.Instance.Erased(doc, Me.Handle)
     End Sub
 
-    Public Sub EraseOnly(ByVal doc As Document)
+    Public Sub EraseOnly(ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document)
       ' Csak törli a cache-ből
       WrapperCache.Instance.Erased(doc, Me.Handle)
     End Sub
     
-    Public Sub Modified(ByVal doc As Document)
+    Public Sub Modified(ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document)
       WrapperCache.Instance.Modified(doc, Me)
     End Sub
 
@@ -196,7 +196,7 @@ Namespace Objects
       Return v
     End Function
 
-    Public Sub Displace(ByVal v As Vector3d, ByVal doc As Document, ByVal ThrowError As Boolean)
+    Public Sub Displace(ByVal v As Vector3d, ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document, ByVal ThrowError As Boolean)
       ' And does not short-circuit, so CanDisplace is still called when ThrowError is False. Its
       ' result is then ignored.
       If ThrowError And Not CanDisplace(v) Then Throw New Exception("Az objektumok nem mozgathatók!")
@@ -213,7 +213,7 @@ Namespace Objects
       End Using
     End Sub
 
-    Public Sub Displace(ByVal v As Vector3d, ByVal doc As Document)
+    Public Sub Displace(ByVal v As Vector3d, ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document)
       Displace(v, doc, True)
     End Sub
 
@@ -228,15 +228,15 @@ Namespace Objects
     ''' ApplyPlaceAndRotation.
     ''' </summary>
     Protected MustOverride Sub Rotate(ByVal e As Entity, ByVal angle As Double, _
-       ByVal axis As Vector3d, ByVal center As Point3d, ByVal doc As Document)
+       ByVal axis As Vector3d, ByVal center As Point3d, ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document)
     Protected MustOverride Sub Mirror(ByVal e As Entity, _
-       ByVal plane As Plane, ByVal doc As Document)
-    Protected MustOverride Sub Displace(ByVal e As Entity, ByVal v As Vector3d, ByVal doc As Document)
+       ByVal plane As Plane, ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document)
+    Protected MustOverride Sub Displace(ByVal e As Entity, ByVal v As Vector3d, ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document)
     ''' <summary>
     ''' Called after every rotate, mirror and displace to bring the entity back in line with the
     ''' wrapper's data.
     ''' </summary>
-    Public MustOverride Sub ApplyPlaceAndRotation(ByVal e As Entity, ByVal doc As Document)
+    Public MustOverride Sub ApplyPlaceAndRotation(ByVal e As Entity, ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document)
 
 #End Region
 

@@ -39,13 +39,13 @@ Partial Public NotInheritable Class WrapperCache
     ''' <summary>
     ''' One cache per open document, with a nesting counter. Only the outermost EndCache commits.
     ''' </summary>
-    Private m_Caches As New Dictionary(Of Document, WrapperCacheObject)
-    Private m_CacheCounters As New Dictionary(Of Document, Integer)
+    Private m_Caches As New Dictionary(Of Autodesk.AutoCAD.ApplicationServices.Document, WrapperCacheObject)
+    Private m_CacheCounters As New Dictionary(Of Autodesk.AutoCAD.ApplicationServices.Document, Integer)
     ''' <summary>
     ''' Last used block-name index per document and lower-cased base name. It is kept for the life
     ''' of the singleton.
     ''' </summary>
-    Private m_Keys As New Dictionary(Of Document, Dictionary(Of String, Integer))
+    Private m_Keys As New Dictionary(Of Autodesk.AutoCAD.ApplicationServices.Document, Dictionary(Of String, Integer))
     Private Shared m_Instance As WrapperCache = Nothing
 
     ''' <summary>
@@ -101,7 +101,7 @@ Partial Public NotInheritable Class WrapperCache
         End Try
     End Sub
 
-    Public Function isCached(ByVal doc As Document) As Boolean
+    Public Function isCached(ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document) As Boolean
         Return m_Caches.ContainsKey(doc)
     End Function
 
@@ -109,7 +109,7 @@ Partial Public NotInheritable Class WrapperCache
     ''' Nested calls share one transaction. Example: two StartCache calls raise the counter to 2,
     ''' the first EndCache only lowers it to 1, and the second applies the log and commits.
     ''' </summary>
-    Public Sub StartCache(ByVal doc As Document)
+    Public Sub StartCache(ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document)
         If m_Caches.ContainsKey(doc) Then
             m_CacheCounters(doc) = m_CacheCounters(doc) + 1
         Else
@@ -122,7 +122,7 @@ Partial Public NotInheritable Class WrapperCache
     ''' <summary>
     ''' Does nothing when no cache is open for doc.
     ''' </summary>
-    Public Sub EndCache(ByVal doc As Document)
+    Public Sub EndCache(ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document)
         m_Committing = True
         If m_Caches.ContainsKey(doc) Then
             If m_CacheCounters(doc) = 1 Then
@@ -141,7 +141,7 @@ Partial Public NotInheritable Class WrapperCache
     ''' At the outermost level the cache commits and stays open with a new transaction. At deeper
     ''' levels it only lowers the counter.
     ''' </summary>
-    Public Sub CommitCache(ByVal doc As Document)
+    Public Sub CommitCache(ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document)
         m_Committing = True
         If m_Caches.ContainsKey(doc) Then
             If m_CacheCounters(doc) = 1 Then
@@ -158,7 +158,7 @@ Partial Public NotInheritable Class WrapperCache
     ''' Discards all nesting levels at once, so later EndCache calls for doc find no cache and
     ''' return. The cache is removed before Abort so it cannot be reached while rolling back.
     ''' </summary>
-    Public Sub AbortCache(ByVal doc As Document)
+    Public Sub AbortCache(ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document)
         m_Aborting = True
         If m_Caches.ContainsKey(doc) Then
             Dim cache As WrapperCacheObject = m_Caches(doc)
@@ -172,12 +172,12 @@ Partial Public NotInheritable Class WrapperCache
     ''' <summary>
     ''' All members below require an open cache for doc; TestCache throws otherwise.
     ''' </summary>
-    Public Function Retrieve(ByVal doc As Document, ByVal h As Handle, Optional ByVal erasedAlso As Boolean = False) As Wrapper
+    Public Function Retrieve(ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document, ByVal h As Handle, Optional ByVal erasedAlso As Boolean = False) As Wrapper
         Dim cache As WrapperCacheObject = TestCache(doc)
         Return cache.Retrieve(h, erasedAlso)
     End Function
 
-    Public Function Retrieve(ByVal doc As Document, ByVal id As ObjectId, Optional ByVal erasedAlso As Boolean = False) As Wrapper
+    Public Function Retrieve(ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document, ByVal id As ObjectId, Optional ByVal erasedAlso As Boolean = False) As Wrapper
         Dim cache As WrapperCacheObject = TestCache(doc)
         ' The object is opened only to read its handle.
         Using obj As DBObject = cache.Transaction.GetObject(id, OpenMode.ForRead)
@@ -185,27 +185,27 @@ Partial Public NotInheritable Class WrapperCache
         End Using
     End Function
 
-    Public Sub Erased(ByVal doc As Document, ByVal h As Handle)
+    Public Sub Erased(ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document, ByVal h As Handle)
         Dim cache As WrapperCacheObject = TestCache(doc)
         cache.Erased(h)
     End Sub
 
-    Public Sub Modified(ByVal doc As Document, ByVal w As Wrapper)
+    Public Sub Modified(ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document, ByVal w As Wrapper)
         Dim cache As WrapperCacheObject = TestCache(doc)
         cache.Modified(w.Handle, w)
     End Sub
 
-    Public Function GetTransaction(ByVal doc As Document) As Transaction
+    Public Function GetTransaction(ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document) As Transaction
         Dim cache As WrapperCacheObject = TestCache(doc)
         Return cache.Transaction
     End Function
 
-    Public Function GetDBObject(ByVal doc As Document, ByVal h As Handle) As DBObject
+    Public Function GetDBObject(ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document, ByVal h As Handle) As DBObject
         Dim objId As ObjectId = doc.Database.GetObjectId(False, h, 0)
         Return GetDBObject(doc, objId)
     End Function
 
-    Public Function GetDBObject(ByVal doc As Document, ByVal id As ObjectId) As DBObject
+    Public Function GetDBObject(ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document, ByVal id As ObjectId) As DBObject
         Dim cache As WrapperCacheObject = TestCache(doc)
         Return cache.Transaction.GetObject(id, OpenMode.ForRead)
     End Function
@@ -213,7 +213,7 @@ Partial Public NotInheritable Class WrapperCache
     ''' <summary>
     ''' The record must not yet belong to a database. It is added through the cache transaction.
     ''' </summary>
-    Public Sub AddToSymbolTable(ByVal doc As Document, ByVal tblId As ObjectId, ByVal r As SymbolTableRecord)
+    Public Sub AddToSymbolTable(ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document, ByVal tblId As ObjectId, ByVal r As SymbolTableRecord)
         Dim cache As WrapperCacheObject = TestCache(doc)
         Using tbl As SymbolTable = CType(Instance.GetDBObject(doc, tblId), SymbolTable)
             tbl.UpgradeOpen()
@@ -222,7 +222,7 @@ Partial Public NotInheritable Class WrapperCache
         cache.Transaction.AddNewlyCreatedDBObject(r, True)
     End Sub
 
-    Public Function AddToBlockTable(ByVal doc As Document, ByVal ent As Entity) As ObjectId
+    Public Function AddToBlockTable(ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document, ByVal ent As Entity) As ObjectId
         Dim cache As WrapperCacheObject = TestCache(doc)
         Using bt As BlockTable = CType(cache.Transaction.GetObject(doc.Database.BlockTableId, OpenMode.ForRead), BlockTable)
             Using btr As BlockTableRecord = CType(cache.Transaction.GetObject(bt(BlockTableRecord.ModelSpace), OpenMode.ForWrite), BlockTableRecord)
@@ -231,7 +231,7 @@ Partial Public NotInheritable Class WrapperCache
         End Using
     End Function
 
-    Public Sub AddToBlockTable(ByVal doc As Document, ByVal btr As BlockTableRecord)
+    Public Sub AddToBlockTable(ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document, ByVal btr As BlockTableRecord)
         Dim cache As WrapperCacheObject = TestCache(doc)
         Using bt As BlockTable = CType(cache.Transaction.GetObject(doc.Database.BlockTableId, OpenMode.ForRead), BlockTable)
             bt.UpgradeOpen()
@@ -245,7 +245,7 @@ Partial Public NotInheritable Class WrapperCache
     ''' from the remembered index. Example: for "Valve" with valve_0 and valve_1 present, it settles
     ''' on valve_2.
     ''' </summary>
-    Public Function CreateBlockTableRecord(ByVal doc As Document, ByVal name As String) As BlockTableRecord
+    Public Function CreateBlockTableRecord(ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document, ByVal name As String) As BlockTableRecord
         Dim cache As WrapperCacheObject = TestCache(doc)
         Dim btr As New BlockTableRecord
         If Not m_Keys.ContainsKey(doc) Then
@@ -271,7 +271,7 @@ Partial Public NotInheritable Class WrapperCache
     ''' <summary>
     ''' Deletion notifications are suppressed while the entity is appended and registered.
     ''' </summary>
-    Public Function AddToBlockTableRecord(ByVal doc As Document, ByVal btr As BlockTableRecord, ByVal ent As Entity) As ObjectId
+    Public Function AddToBlockTableRecord(ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document, ByVal btr As BlockTableRecord, ByVal ent As Entity) As ObjectId
         Dim cache As WrapperCacheObject = TestCache(doc)
         m_SuppressOnDelete = True
         Dim entId As ObjectId = btr.AppendEntity(ent)
@@ -283,7 +283,7 @@ Partial Public NotInheritable Class WrapperCache
     ''' <summary>
     ''' The reference stays open in the cache transaction after return.
     ''' </summary>
-    Public Function CreateBlock(ByVal doc As Document, ByVal Id As ObjectId, ByVal p As Autodesk.AutoCAD.Geometry.Point3d) As BlockReference
+    Public Function CreateBlock(ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document, ByVal Id As ObjectId, ByVal p As Autodesk.AutoCAD.Geometry.Point3d) As BlockReference
         Dim cache As WrapperCacheObject = TestCache(doc)
         Dim tr As Transaction = cache.Transaction
         Dim db As Database = doc.Database
@@ -301,7 +301,7 @@ Partial Public NotInheritable Class WrapperCache
     ''' The name is passed through ConvertToSystemString before lookup, as in
     ''' CloneBlockFromTemplate.
     ''' </summary>
-    Public Function GetBlockTableRecord(ByVal doc As Document, ByVal name As String) As BlockTableRecord
+    Public Function GetBlockTableRecord(ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document, ByVal name As String) As BlockTableRecord
         Dim cache As WrapperCacheObject = TestCache(doc)
         Dim tr As Transaction = cache.Transaction
         Dim db As Database = doc.Database
@@ -320,7 +320,7 @@ Partial Public NotInheritable Class WrapperCache
     ''' replacing any block of the same name. Returns False when the template cannot be read or
     ''' lacks the block.
     ''' </summary>
-    Public Function CloneBlockFromTemplate(ByVal doc As Document, ByVal name As String) As Boolean
+    Public Function CloneBlockFromTemplate(ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document, ByVal name As String) As Boolean
         ' Database(False, True) builds no default objects and attaches no document.
         Using templateDb As New Database(False, True)
             Try
@@ -346,27 +346,27 @@ Partial Public NotInheritable Class WrapperCache
         End Using
     End Function
 
-    Public Sub SetLayer(ByVal doc As Document, ByVal h As Handle, ByVal sys As Integer)
+    Public Sub SetLayer(ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document, ByVal h As Handle, ByVal sys As Integer)
         Dim cache As WrapperCacheObject = TestCache(doc)
         cache.SetLayer(h, sys)
     End Sub
 
-    Public Function GetLayer(ByVal doc As Document, ByVal sys As Integer) As String
+    Public Function GetLayer(ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document, ByVal sys As Integer) As String
         Dim cache As WrapperCacheObject = TestCache(doc)
         Return cache.GetLayer(sys)
     End Function
 
-    Public Sub SetLayer(ByVal doc As Document, ByVal ent As Entity, ByVal sys As Integer)
+    Public Sub SetLayer(ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document, ByVal ent As Entity, ByVal sys As Integer)
         Dim cache As WrapperCacheObject = TestCache(doc)
         cache.SetLayer(ent, sys)
     End Sub
 
-    Public Sub UpdateLayer(ByVal doc As Document, ByVal ent As Entity)
+    Public Sub UpdateLayer(ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document, ByVal ent As Entity)
         Dim cache As WrapperCacheObject = TestCache(doc)
         cache.UpdateLayer(ent)
     End Sub
 
-    Public Sub CreateLayer(ByVal doc As Document, ByVal name As String, ByVal col As System.Drawing.Color)
+    Public Sub CreateLayer(ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document, ByVal name As String, ByVal col As System.Drawing.Color)
         If Not isLayerExists(doc, name) Then
             Dim ltr As New LayerTableRecord
             Instance.AddToSymbolTable(doc, doc.Database.LayerTableId, ltr)
@@ -395,7 +395,7 @@ Partial Public NotInheritable Class WrapperCache
     ''' <summary>
     ''' Names match case-insensitively, and erased records do not count.
     ''' </summary>
-    Private Function isLayerExists(ByVal doc As Document, ByVal name As String) As Boolean
+    Private Function isLayerExists(ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document, ByVal name As String) As Boolean
         Using layerTable As LayerTable = CType(Instance.GetDBObject(doc, doc.Database.LayerTableId), LayerTable)
             For Each layerId As ObjectId In layerTable
                 Using layerTableRecord As LayerTableRecord = CType(Instance.GetDBObject(doc, layerId), LayerTableRecord)
@@ -412,7 +412,7 @@ Partial Public NotInheritable Class WrapperCache
     ''' <summary>
     ''' Every per-document call requires a prior StartCache for that document.
     ''' </summary>
-    Private Function TestCache(ByVal doc As Document) As WrapperCacheObject
+    Private Function TestCache(ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document) As WrapperCacheObject
         If Not m_Caches.ContainsKey(doc) Then
             Throw New Exception("Invalid use of document-cache!")
         End If

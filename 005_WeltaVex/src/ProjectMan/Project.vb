@@ -129,7 +129,7 @@ Public Class Project
         '''' <param name="handle">Handle of the sheet</param>
         '''' <returns>Document object of the sheet or nothing if document is not opened</returns>
         '''' <remarks></remarks>
-    Public Function GetDocumentOfSheet(ByVal handle As String) As Document
+    Public Function GetDocumentOfSheet(ByVal handle As String) As Autodesk.AutoCAD.ApplicationServices.Document
         Dim sheet As IAcSmSheet = GetComponentByHandle(handle)
         If sheet Is Nothing Then Return Nothing
 
@@ -362,7 +362,7 @@ cont:
         End Try
     End Sub
 
-    Public Sub GetHandlesOfDocument(ByVal doc As Document, ByRef floor_handle As String, ByRef handle As String)
+    Public Sub GetHandlesOfDocument(ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document, ByRef floor_handle As String, ByRef handle As String)
         ' Both outputs stay empty when no open document belongs to a floor sheet.
         floor_handle = ""
         handle = ""

@@ -23,7 +23,7 @@ Friend Class Label
     Private examinedPipes As New ArrayList
     Private labelSettings As LabelDialogResult
 
-    Public Sub createLabel(ByVal system__1 As PipeSys, ByVal doc As Document)
+    Public Sub createLabel(ByVal system__1 As PipeSys, ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document)
 
         WrapperCache.StartCache(doc)
 
@@ -183,7 +183,7 @@ Friend Class Label
     ''' Walks the connected labelable elements with a stack instead of recursion and returns the sum
     ''' of their lengths, arcs included.
     ''' </summary>
-    Private Function getPipeFullLength(ByVal Iwrapper As ILabelable, ByVal doc As Document, ByRef longPipe As ILabelable) As Double
+    Private Function getPipeFullLength(ByVal Iwrapper As ILabelable, ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document, ByRef longPipe As ILabelable) As Double
         getPipeFullLength = 0
         Dim pending As New Stack
         Dim currentIW As ILabelable

@@ -32,7 +32,7 @@ Partial Class Query
     ''' Picks a pipe, chooses the label contents, builds the text and picks a placement point.
     ''' Cancelling any step ends without a label.
     ''' </summary>
-    Public Sub executeQuery(ByVal doc As Document)
+    Public Sub executeQuery(ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document)
         Dim ed As Editor = Core.Application.DocumentManager.MdiActiveDocument.Editor
         Dim result As String = String.Empty
         Dim labelPlace As New Point3d()
@@ -79,7 +79,7 @@ Partial Class Query
     ''' After each pick that is not a water, soil or plain pipe, this calls itself to prompt again.
     ''' It stops once a pipe is picked or the prompt is not answered OK.
     ''' </summary>
-    Private Function selectACorrctObject(ByVal doc As Document, ByRef oid As ObjectId) As Boolean
+    Private Function selectACorrctObject(ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document, ByRef oid As ObjectId) As Boolean
 
         Dim peo As New PromptEntityOptions(vbLf & "Válasszon egy rajzi elemet:")
         peo.AllowNone = False
@@ -109,7 +109,7 @@ Partial Class Query
     ''' <summary>
     ''' Always returns True. sys is set only when the object is ILabelable.
     ''' </summary>
-    Public Shared Function getDataStringFromSelectedObject(ByVal doc As Document, ByVal objectId As ObjectId, ByRef result As String, ByVal ldr As LabelDialogResult, ByRef sys As Integer, ByVal fullength As Double) As Boolean
+    Public Shared Function getDataStringFromSelectedObject(ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document, ByVal objectId As ObjectId, ByRef result As String, ByVal ldr As LabelDialogResult, ByRef sys As Integer, ByVal fullength As Double) As Boolean
 
         Dim wrpr = WrapperCache.instance.Retrieve(doc, objectId, False)
         If TypeOf (wrpr) Is ILabelable Then
