@@ -160,7 +160,7 @@ Namespace Objects
         ''' fitting as spokes from its centre.
         ''' </summary>
         Protected Overridable Sub CreateBTRInside(btr As BlockTableRecord, ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document)
-            For Each connection In m_Connections
+            For Each connection As PipeSystemConnection In m_Connections
                 Dim p1 As Geometry.Point3d = New Geometry.Point3d(0, 0, 0)
                 Dim l As Line = New Line(p1, connection.Point)
                 l.Color = Autodesk.AutoCAD.Colors.Color.FromColorIndex(Autodesk.AutoCAD.Colors.ColorMethod.ByBlock, 0)
@@ -173,7 +173,7 @@ Namespace Objects
         ''' then rotated into place around the connection point.
         ''' </summary>
         Protected Sub CreateBTRConnections(btr As BlockTableRecord, ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document)
-            For Each connection In m_Connections
+            For Each connection As PipeSystemConnection In m_Connections
                 ' Offset in drawing units between the two parts of the joint symbol: outward along
                 ' +X for male, inward along -X for female.
                 Dim hl As Integer = 8
