@@ -28,6 +28,7 @@ Public Class FloorHeating
     Private m_ThermalFact As Double
     Private m_Diameter As String
     Private m_FixingMode As Integer
+    Private m_FlooringType As Integer
     Protected m_PipeLength As Double
     Private m_Velocity As Double
     Private m_PressureDrop As Double
@@ -395,6 +396,15 @@ Public Class FloorHeating
     End Property
 
     <WrapperProperty("", "", "", True, "", True, _
+        Category:="Fizikai", _
+        Name:="Burkolat típusa", _
+        Description:="Burkolat típusa")> Public ReadOnly Property FlooringType() As Integer
+        Get
+            Return Me.m_FlooringType
+        End Get
+    End Property
+
+    <WrapperProperty("", "", "", True, "", True, _
         Category:="Kereskedelmi adatok", _
         Name:="Cső hossza", _
         Description:="Cső hossza")> Public ReadOnly Property PipeLength() As Double
@@ -556,6 +566,9 @@ Public Class FloorHeating
         End If
         If name.Equals("FixingMode") Then
             Me.m_FixingMode = CInt(value)
+        End If
+        If name.Equals("FlooringType") Then
+            Me.m_FlooringType = CInt(value)
         End If
         If name.Equals("PipeLength") Then
             Me.m_PipeLength = CDbl(value)

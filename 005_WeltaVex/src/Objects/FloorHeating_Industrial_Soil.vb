@@ -244,8 +244,8 @@ Namespace Objects
                 ' supply 40 and return 30 are looked up at 35.
                 Dim temperatureFactors As TemperatureTable = New TemperatureTable((SupplyTemp + ReturnTemp) / 2)
 
-                Dim nDensity As Double = temperatureFactors.Density
-                Dim nSpec As Double = temperatureFactors.SpecificHeat
+                Dim nDensity As Double = temperatureFactors.Suruseg
+                Dim nSpec As Double = temperatureFactors.Fajho
                 Dim nFlowMode As Integer = 1
 
                 ' HeatingPower is read from the stored value, so Flow is only current after
