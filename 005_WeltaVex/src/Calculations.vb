@@ -39,7 +39,7 @@ Public Class Calculations
             ' cached and later calls do not retry.
             paramlist.Add(f, New Dictionary(Of Double, List(Of Double)))
             mainlist.Add(f, New List(Of Double))
-            Dim cpipe As Table = DatabaseManager.bk.Item(tablename)
+            Dim cpipe As Table = DatabaseManager.Instance.Item(tablename)
             If (cpipe IsNot Nothing) Then
                 Dim dn As Double
                 Dim cpindex As Table.Index = cpipe.GetIndex("family", "family")
@@ -73,7 +73,7 @@ Public Class Calculations
     ''' </summary>
     Public Shared Function GetOpenedValue(ByVal valveid As String) As Double
         Try
-            Dim rtable As Table = DatabaseManager.bk.Item("radiatorvalve")
+            Dim rtable As Table = DatabaseManager.Instance.Item("radiatorvalve")
             Dim addindex As Table.Index = rtable.GetIndex("typeid", "typeid")
             addindex.SetFilter(valveid)
             If addindex.FilterDataSet.RecordCount > 0 Then
@@ -102,7 +102,7 @@ Public Class Calculations
             vplist.Add(valveid, New SortedDictionary(Of Double, String))
 
             Try
-                Dim rtable As Table = DatabaseManager.bk.Item("radiatorvalveposition")
+                Dim rtable As Table = DatabaseManager.Instance.Item("radiatorvalveposition")
                 Dim addindex As Table.Index = rtable.GetIndex("typeid", "typeid")
                 Dim d As Double
                 Dim dstring As String
@@ -194,7 +194,7 @@ Public Class Calculations
         Dim c1_l As New List(Of Integer)
         'első: keressünk mindkét conn id-hez azonos id-ket
         'c0
-        Dim cpipe As Table = DatabaseManager.bk.Item("connectivity")
+        Dim cpipe As Table = DatabaseManager.Instance.Item("connectivity")
         If (cpipe IsNot Nothing) Then
             Dim cindex As Table.Index = cpipe.GetIndex("id", "id")
             cindex.SetFilter(c0)
@@ -223,7 +223,7 @@ Public Class Calculations
         Else
             Throw New Exception("Adatbázis hiba")
         End If
-        cpipe = DatabaseManager.bk.Item("connectivity.connid")
+        cpipe = DatabaseManager.Instance.Item("connectivity.connid")
         If (cpipe IsNot Nothing) Then
             Dim cindex As Table.Index = cpipe.GetIndex("rec_no", "rec_no")
             cindex.SetFilter(c0_1)
@@ -258,7 +258,7 @@ Public Class Calculations
                 'ugy rakjuk össze a hatteret hogy az id-f-d0-d1 és a max atmero legyen az kulcs
                 '7-0-SPU-65--
                 'második sor 7-0-sp-20-40
-                cpipe = DatabaseManager.bk.Item("coupling")
+                cpipe = DatabaseManager.Instance.Item("coupling")
                 If (cpipe IsNot Nothing) Then
                     Dim cindex As Table.Index = cpipe.GetIndex("Something", "family", "connectivity0", "connectivity1", "diameter0", "diameter1")
                     cindex.SetFilter(f, item.ToString(), itm.ToString(), d0, d1)
@@ -314,7 +314,7 @@ Public Class Calculations
     ''' </summary>
     Public Shared Sub GetFitCouplingsByDiamsAndFamily(ByVal d0 As String, ByVal d1 As String, ByVal f As Integer, ByRef tid As String)
         tid = ""
-        Dim cpipe As Table = DatabaseManager.bk.Item("coupling")
+        Dim cpipe As Table = DatabaseManager.Instance.Item("coupling")
         Dim cindex As Table.Index
         If (cpipe IsNot Nothing) Then
             cindex = cpipe.GetIndex("Something", "family", "diameter0", "diameter1")
@@ -356,7 +356,7 @@ Public Class Calculations
     ''' </summary>
     Public Shared Function GetSitingSunValue(ByVal id As Integer) As Double
         Try
-            Dim cpipe As Table = DatabaseManager.bk.Item("siting")
+            Dim cpipe As Table = DatabaseManager.Instance.Item("siting")
             Dim cindex As Table.Index = cpipe.GetIndex("id", "id")
             cindex.SetFilter(id)
             If cindex.FilterDataSet.RecordCount > 0 Then

@@ -33,7 +33,7 @@ Public Class DisciplineDataPage
         Set(ByVal value)
 
             If ComboBox_BuildingType.Items.Count = 0 Then
-                FillComboBox(ComboBox_BuildingType, DatabaseManager.bk("buildingtype"), "id",
+                FillComboBox(ComboBox_BuildingType, DatabaseManager.Instance("buildingtype"), "id",
                              Nothing, "name", True)
             End If
 
@@ -295,7 +295,7 @@ Public Class DisciplineDataPage
         End Get
         Set(ByVal value)
             If ComboBox_Refrigerant.Items.Count = 0 Then
-                FillComboBox(ComboBox_Refrigerant, DatabaseManager.bk("fluids"), "id", Nothing,
+                FillComboBox(ComboBox_Refrigerant, DatabaseManager.Instance("fluids"), "id", Nothing,
                   "name", True)
             End If
             ' Unlike the other setters, Nothing leaves the current selection untouched instead of
@@ -364,7 +364,7 @@ Public Class DisciplineDataPage
 
         '----------------------------------------------------------
         If ComboBox_BuildingType.Items.Count = 0 Then
-            FillComboBox(ComboBox_BuildingType, DatabaseManager.bk("buildingtype"), "id", Nothing,
+            FillComboBox(ComboBox_BuildingType, DatabaseManager.Instance("buildingtype"), "id", Nothing,
                          "name", True)
         End If
         ' Selecting the first building type raises SelectedIndexChanged, which also fills the
@@ -375,7 +375,7 @@ Public Class DisciplineDataPage
         ' Hűtőközeg
         '----------------------------------------------------------
         If ComboBox_Refrigerant.Items.Count = 0 Then
-            FillComboBox(ComboBox_Refrigerant, DatabaseManager.bk("fluids"), "id", Nothing,
+            FillComboBox(ComboBox_Refrigerant, DatabaseManager.Instance("fluids"), "id", Nothing,
             "name", True)
         End If
         If ComboBox_Refrigerant.SelectedIndex = -1 And ComboBox_Refrigerant.Items.Count > 0 Then
@@ -586,7 +586,7 @@ Public Class DisciplineDataPage
         Try
             ' Looks up the selected building type by id in the building type table to prefill the
             ' daily water use.
-            Dim typeTable As Table = DatabaseManager.bk("buildingtype")
+            Dim typeTable As Table = DatabaseManager.Instance("buildingtype")
             Dim idIndex As Table.Index
             idIndex = typeTable.GetIndex("id", "id")
             idIndex.SetFilter(GetComboValueInt(ComboBox_BuildingType))
@@ -608,7 +608,7 @@ Public Class DisciplineDataPage
     Private Sub ComboBox_Refrigerant_SelectedIndexChanged(sender As Object, e As EventArgs) Handles ComboBox_Refrigerant.SelectedIndexChanged
         ' Any failure in the lookup is ignored, and the consumption box is left unchanged.
         Try
-            Dim fluidTable As Table = DatabaseManager.bk("fluids")
+            Dim fluidTable As Table = DatabaseManager.Instance("fluids")
             Dim idIndex As Table.Index
             idIndex = fluidTable.GetIndex("id", "id")
 

@@ -66,7 +66,7 @@ Public Class DrawField
 	''' </summary>
 	Private Function GetNameByTypeId(typeId As String, namelangtype As String) As String
 		Dim ret As String
-		Dim table As Database.Table = DatabaseManager.dict("namelang")
+		Dim table As Database.Table = DatabaseManager.Instance("namelang")
 		If table IsNot Nothing Then
 			If table.Fields.FieldByName("HUN".ToLower()) IsNot Nothing Then
 				Dim index As Database.Table.Index = table.GetIndex("type_typeid", "type", "typeid")
@@ -100,7 +100,7 @@ Public Class DrawField
 
 			wf.SetValue("TypeId", form.PanelType)
 			Dim panelTypeId As String = form.PanelType
-			Dim Table As Database.Table = DatabaseManager.dict("drypanel")
+			Dim Table As Database.Table = DatabaseManager.Instance("drypanel")
 			Dim index As Database.Table.Index = Table.GetIndex("typeid", "typeid")
 			index.SetFilter(panelTypeId)
 			' Catalogue data is copied only when the panel type exists in drypanel. Otherwise the
@@ -132,7 +132,7 @@ Public Class DrawField
 		End If
 		wf.SetValue("TypeId", form.PanelType)
 			Dim panelTypeId As String = form.PanelType
-			Dim Table As Database.Table = DatabaseManager.dict("drypanel")
+			Dim Table As Database.Table = DatabaseManager.Instance("drypanel")
 			Dim index As Database.Table.Index = Table.GetIndex("typeid", "typeid")
 			index.SetFilter(panelTypeId)
 			If index.FilterDataSet.RecordCount > 0 Then

@@ -326,7 +326,7 @@ Public Class EQFittingBaseUserControl
 
         Try
 
-            Dim db As Database.Table = Database.DatabaseManager.bk.Item("picture")
+            Dim db As Database.Table = Database.DatabaseManager.Instance.Item("picture")
             Dim idx As Database.Table.Index = db.GetIndex("family_typeid_primary", "family", "typeid", "primary")
             ' Cleared before the lookup, so a type without a picture row shows nothing.
             PictureBox.Image = Nothing

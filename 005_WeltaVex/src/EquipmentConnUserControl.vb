@@ -96,9 +96,9 @@ Public Class EquipmentConnUserControl
     ''' </summary>
     Private Sub UpdateDatabase()
         Try
-            Dim fam_table As Table = DatabaseManager.Db("conn_processed")
+            Dim fam_table As Table = DatabaseManager.Instance("conn_processed")
             If fam_table Is Nothing Then
-                fam_table = DatabaseManager.Db.AddTable("conn_processed")
+                fam_table = DatabaseManager.Instance.AddTable("conn_processed")
                 With fam_table
                     .Fields.Add("name", GetType(String))
                     .Fields.Add("idx", GetType(Integer))
@@ -106,9 +106,9 @@ Public Class EquipmentConnUserControl
                 End With
             End If
 
-            Dim kind_table As Table = DatabaseManager.Db("conn_kind")
+            Dim kind_table As Table = DatabaseManager.Instance("conn_kind")
             If kind_table Is Nothing Then
-                kind_table = DatabaseManager.Db.AddTable("conn_kind")
+                kind_table = DatabaseManager.Instance.AddTable("conn_kind")
                 With kind_table
                     .Fields.Add("name", GetType(String))
                     .Fields.Add("idx", GetType(Integer))
@@ -118,9 +118,9 @@ Public Class EquipmentConnUserControl
                 End With
             End If
 
-            Dim fam_conn_table As Table = DatabaseManager.Db("conn_family")
+            Dim fam_conn_table As Table = DatabaseManager.Instance("conn_family")
             If fam_conn_table Is Nothing Then
-                fam_conn_table = DatabaseManager.Db.AddTable("conn_family")
+                fam_conn_table = DatabaseManager.Instance.AddTable("conn_family")
                 With fam_conn_table
                     .Fields.Add("name", GetType(String))
                     .Fields.Add("idx", GetType(Integer))
@@ -131,9 +131,9 @@ Public Class EquipmentConnUserControl
                 End With
             End If
 
-            Dim tid_table As Table = DatabaseManager.Db("conn_typeid")
+            Dim tid_table As Table = DatabaseManager.Instance("conn_typeid")
             If tid_table Is Nothing Then
-                tid_table = DatabaseManager.Db.AddTable("conn_typeid")
+                tid_table = DatabaseManager.Instance.AddTable("conn_typeid")
                 With tid_table
                     .Fields.Add("name", GetType(String))
                     .Fields.Add("idx", GetType(Integer))
@@ -160,9 +160,9 @@ Public Class EquipmentConnUserControl
             If processed_index.FilterDataSet.RecordCount = 0 Then
                 For Each t As Type In Objects.Fitting.FittingTypes
                     Dim type_table_name As String = t.Name.ToLower()
-                    If DatabaseManager.Db.Tables.Contains(type_table_name) Then
-                        Dim current As Table = DatabaseManager.Db(type_table_name)
-                        Dim var_table As Table = DatabaseManager.Db("namelang")
+                    If DatabaseManager.Instance.Tables.Contains(type_table_name) Then
+                        Dim current As Table = DatabaseManager.Instance(type_table_name)
+                        Dim var_table As Table = DatabaseManager.Instance("namelang")
 
                         If Not current Is Nothing Then
                             ' collect families
@@ -246,7 +246,7 @@ Public Class EquipmentConnUserControl
                             ' rows.
                             If families.Count <> 0 Then
                                 For Each ff As Integer In families
-                                    Dim family_table As Table = DatabaseManager.Db("family")
+                                    Dim family_table As Table = DatabaseManager.Instance("family")
                                     If Not family_table Is Nothing Then
                                         Dim idx As Table.Index = family_table.GetIndex("id", "id")
                                         If Not idx Is Nothing Then
@@ -313,7 +313,7 @@ Public Class EquipmentConnUserControl
     Private Sub LoadKinds()
         UpdateDatabase()
         KindComboBox.Items.Clear()
-        Dim name_table As Table = DatabaseManager.Db("conn_kind")
+        Dim name_table As Table = DatabaseManager.Instance("conn_kind")
         If Not name_table Is Nothing Then
             Dim name_index As Table.Index = name_table.GetIndex("name_idx", "name", "idx")
             name_index.SetFilter(m_Name, m_Index)
@@ -334,7 +334,7 @@ Public Class EquipmentConnUserControl
     Private Sub LoadFamilies()
         UpdateDatabase()
         FamilyComboBox.Items.Clear()
-        Dim name_table As Table = DatabaseManager.Db("conn_family")
+        Dim name_table As Table = DatabaseManager.Instance("conn_family")
         If Not name_table Is Nothing Then
             Dim sclist As New Dictionary(Of String, IComparer)
             sclist.Add("type", New TypeComparer())
@@ -357,7 +357,7 @@ Public Class EquipmentConnUserControl
     Private Sub LoadTypeIds()
         UpdateDatabase()
         TypeIdComboBox.Items.Clear()
-        Dim tid_table As Table = DatabaseManager.Db("conn_typeid")
+        Dim tid_table As Table = DatabaseManager.Instance("conn_typeid")
         If Not tid_table Is Nothing Then
             Dim sclist As New Dictionary(Of String, IComparer)
             sclist.Add("type", New TypeComparer())
@@ -392,7 +392,7 @@ Public Class EquipmentConnUserControl
         ' Index is zero-based and shown from 1; a system record with a name replaces this default
         ' text.
         ConnectedCheckBox.Text = (Index + 1).ToString() & ". kapcsolat"
-        Dim systable As Table = DatabaseManager.Db("system")
+        Dim systable As Table = DatabaseManager.Instance("system")
         If Not systable Is Nothing Then
             Dim idx As Table.Index = systable.GetIndex("id", "id")
             If Not idx Is Nothing Then

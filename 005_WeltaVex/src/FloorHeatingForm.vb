@@ -269,9 +269,9 @@ Public Class FloorHeatingForm
         AreaTextBox.Text = r.Area.ToString
 
 
-        FillComboBox(PipeDistanceComboBox, DatabaseManager.Tables("pipedistance"), "id", Nothing, "value", False)
-        FillComboBox(PlacingModeComboBox, DatabaseManager.Tables("placingmode"), "id", Nothing, "name", True)
-        FillComboBox(FlooringTypeComboBox, DatabaseManager.Tables("flooringmaterial"), "id", Nothing, "name", True)
+        FillComboBox(PipeDistanceComboBox, DatabaseManager.Instance("pipedistance"), "id", Nothing, "value", False)
+        FillComboBox(PlacingModeComboBox, DatabaseManager.Instance("placingmode"), "id", Nothing, "name", True)
+        FillComboBox(FlooringTypeComboBox, DatabaseManager.Instance("flooringmaterial"), "id", Nothing, "name", True)
 
         PlacingMode = m_SavePlacingMode
         PipeDistance = m_SavePipeDistance
@@ -280,7 +280,7 @@ Public Class FloorHeatingForm
         ' no SelectedIndexChanged.
         FlooringChanged()
 
-        FillComboBox(ZoneTypeComboBox, DatabaseManager.Tables("zonetype"), "id", Nothing, "name", False)
+        FillComboBox(ZoneTypeComboBox, DatabaseManager.Instance("zonetype"), "id", Nothing, "name", False)
         ZoneType = m_SaveZoneType
         ' Bathrooms always get the wet zone, which overrides the saved zone type.
         If r.RoomType = RoomTypeEnum.BathRoom Then ZoneType = ZoneTypeEnum.WetZone
@@ -527,7 +527,7 @@ Public Class FloorHeatingForm
         ' clears its child list and restores the session-saved selection after refilling.
         DiameterComboBox.Items.Clear()
         If FamilyComboBox.SelectedIndex <> -1 Then
-            Dim t As Table = DatabaseManager.Tables("floorheatingpipe_1")
+            Dim t As Table = DatabaseManager.Instance("floorheatingpipe_1")
             Dim i As Table.Index = t.GetIndex("familyid", "familyid")
             i.SetFilter(GetComboValue(FamilyComboBox))
             FillComboBox(DiameterComboBox, i.FilterDataSet, "diameter", Nothing, "", True)
@@ -538,7 +538,7 @@ Public Class FloorHeatingForm
     Private Sub DiameterComboBox_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs) Handles DiameterComboBox.SelectedIndexChanged
         TypeIdComboBox.Items.Clear()
         If FamilyComboBox.SelectedIndex <> -1 And DiameterComboBox.SelectedIndex <> -1 Then
-            Dim t As Table = DatabaseManager.Tables("floorheatingpipe_2")
+            Dim t As Table = DatabaseManager.Instance("floorheatingpipe_2")
             Dim i As Table.Index = t.GetIndex("familyid_diameter", "familyid", "diameter")
             i.SetFilter(Family, Diameter)
             FillComboBox(TypeIdComboBox, i.FilterDataSet, "typeid", Nothing, "", True)
@@ -550,7 +550,7 @@ Public Class FloorHeatingForm
         FixingModeComboBox.Items.Clear()
         If FamilyComboBox.SelectedIndex <> -1 And DiameterComboBox.SelectedIndex <> -1 _
             And TypeIdComboBox.SelectedIndex <> -1 Then
-            Dim t As Table = DatabaseManager.Tables("floorheatingpipe_3")
+            Dim t As Table = DatabaseManager.Instance("floorheatingpipe_3")
             Dim i As Table.Index = t.GetIndex("familyid_diameter_typeid", "familyid", "diameter", "typeid")
             i.SetFilter(Family, Diameter, TypeId)
             FillComboBox(FixingModeComboBox, i.FilterDataSet, "fixingmode", "fixingmode", "", True)
@@ -561,7 +561,7 @@ Public Class FloorHeatingForm
     Private Function GetFlooringMaterialValue() As Double
         Try
             Dim id As Integer = GetComboValueInt(FlooringTypeComboBox)
-            Dim i As Table.Index = DatabaseManager.Tables("flooringmaterial").GetIndex("id", "id")
+            Dim i As Table.Index = DatabaseManager.Instance("flooringmaterial").GetIndex("id", "id")
             i.SetFilter(id)
             ' The value is read only when a matching record exists and its localized name is not
             ' Nothing.

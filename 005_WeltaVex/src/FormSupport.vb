@@ -76,7 +76,7 @@ Public Module FormSupport
 	''' </summary>
 	Public Function GetValueOfDomainObj(ByVal domain As String, ByVal key As Object, Optional ByVal keyField As String = "", Optional ByVal valueField As String = "") As Object
 		If key IsNot Nothing Then
-			Dim Table As Database.Table = DatabaseManager.bk(domain)
+			Dim Table As Database.Table = DatabaseManager.Instance(domain)
 			If Table IsNot Nothing Then
 				If keyField.Equals("") Then
 					keyField = "id"
@@ -272,8 +272,8 @@ Public Module FormSupport
 	''' If the table is missing, the list is left empty, but the sorted setting is still applied.
 	''' </summary>
 	Public Sub FillComboBox(ByVal c As ComboBox, ByVal table As String, ByVal id As String, Optional ByVal domain As String = Nothing, Optional ByVal sorted As Boolean = True)
-		If DatabaseManager.bk.Tables.Contains(table) Then
-			Dim ds As DataSetBase = DatabaseManager.bk(table)
+		If DatabaseManager.Instance.Tables.Contains(table) Then
+			Dim ds As DataSetBase = DatabaseManager.Instance(table)
 			FillComboBox(c, ds, id, domain, "", sorted)
 		Else
 			c.Items.Clear()
@@ -303,7 +303,7 @@ Public Module FormSupport
 				If lufield = "" Then
 					lufield = id
 				End If
-				Dim lookupTable As Table = DatabaseManager.bk(domain)
+				Dim lookupTable As Table = DatabaseManager.Instance(domain)
 				lookupDS = DatabaseSupport.LookupDataSet(ds, lufield, lookupTable)
 				idField = lookupDS.Fields.FieldByName("id")
 				lookupDS = DatabaseSupport.LookupDataSet(ds, lufield, lookupTable)
@@ -342,7 +342,7 @@ Public Module FormSupport
 				' The Hungarian name is looked up by NameLangType and the id as text. If namelang
 				' exists but has no matching row, the text stays empty and showField is not used.
 				If ByNameLang Then
-					Dim namelangtable As Database.Table = DatabaseManager.bk("namelang")
+					Dim namelangtable As Database.Table = DatabaseManager.Instance("namelang")
 					If namelangtable IsNot Nothing Then
 						Dim f As Field = namelangtable.Fields.FieldByName("HUN".ToLower)
 						If f IsNot Nothing Then
@@ -414,7 +414,7 @@ Public Module FormSupport
 					Dim val As Object = showFields(i).Value
 					listitem(i) = ""
 					If ByNameLang And i = 0 Then
-						Dim namelangtable As Database.Table = DatabaseManager.bk("namelang")
+						Dim namelangtable As Database.Table = DatabaseManager.Instance("namelang")
 						If namelangtable IsNot Nothing Then
 							Dim f As Field = namelangtable.Fields.FieldByName("HUN".ToLower)
 							If f IsNot Nothing Then
@@ -455,7 +455,7 @@ Public Module FormSupport
 	Public Sub LoadFamiliesToComboBox(ByVal c As ComboBox, ByVal typ As System.Type)
 		c.Items.Clear()
 
-		Dim familyTable As Table = Database.DatabaseManager.bk("family")
+		Dim familyTable As Table = Database.DatabaseManager.Instance("family")
 		If familyTable Is Nothing Then Exit Sub
 		Dim GroupedType As Table
 
@@ -467,7 +467,7 @@ Public Module FormSupport
 			Dim famList As New Dictionary(Of Integer, String)
 
 			Dim tableName As String = typ.Name.ToLower()
-			GroupedType = Database.DatabaseManager.bk(tableName)
+			GroupedType = Database.DatabaseManager.Instance(tableName)
 
 			If GroupedType IsNot Nothing Then
 				familyTable.First()
@@ -532,9 +532,9 @@ Public Module FormSupport
 		Else
 			If Not typ.IsSubclassOf(GetType(WeltaVex.Objects.Wrapper)) Then Exit Sub
 			Dim tableName As String = typ.Name.ToLower()
-			If DatabaseManager.bk.Tables.Contains(tableName) Then
-				GroupedType = Database.DatabaseManager.bk(tableName)
-				Dim nlt As Table = Database.DatabaseManager.bk("namelang")
+			If DatabaseManager.Instance.Tables.Contains(tableName) Then
+				GroupedType = Database.DatabaseManager.Instance(tableName)
+				Dim nlt As Table = Database.DatabaseManager.Instance("namelang")
 				If Not GroupedType Is Nothing Then
 					' A missing index is created here and stays on the table for later calls.
 					Dim familyIndex As Table.Index = GroupedType("family")
@@ -618,9 +618,9 @@ Public Module FormSupport
 		If Not typ.IsSubclassOf(GetType(WeltaVex.Objects.Wrapper)) Then Exit Sub
 
 		Dim tableName As String = typ.Name.ToLower()
-		If Not DatabaseManager.bk.Tables.Contains(tableName) Then Exit Sub
+		If Not DatabaseManager.Instance.Tables.Contains(tableName) Then Exit Sub
 
-		Dim GroupedType As Table = Database.DatabaseManager.bk(tableName)
+		Dim GroupedType As Table = Database.DatabaseManager.Instance(tableName)
 
 		If GroupedType Is Nothing Then Exit Sub
 

@@ -36,7 +36,7 @@ Public Class HeatingCalc
     Private Function getaparam(ByVal id As Integer) As Integer
         Dim bt As Integer
         Dim t As Table
-        t = DatabaseManager.bk("buildingtype")
+        t = DatabaseManager.Instance("buildingtype")
         If Not t Is Nothing Then
             Dim i As Table.Index = t.GetIndex("family", "id")
             i.SetFilter(id)
@@ -62,7 +62,7 @@ Public Class HeatingCalc
         Dim i As Table.Index
         Dim t As Table
         Try
-            t = DatabaseManager.bk("radiatorvalve")
+            t = DatabaseManager.Instance("radiatorvalve")
             i = t.GetIndex("name", "name")
             i.SetFilter(valvename)
             If i.FilterDataSet.RecordCount > 0 Then

@@ -266,7 +266,7 @@ Public Class LevelHeights
         DiameterComboBox.Items.Clear()
         If FamilyComboBox.SelectedIndex <> -1 Then
             Dim tIndex As Database.Table.Index
-            With Database.DatabaseManager.bk
+            With Database.DatabaseManager.Instance
                 Dim t1 As Database.Table = .TableWithAdd("pipefamily_diameter")
                 tIndex = t1.GetIndex("familyid", "familyid")
             End With
@@ -278,7 +278,7 @@ Public Class LevelHeights
         SystemComboBox.Items.Clear()
         If FamilyComboBox.SelectedIndex <> -1 Then
             Dim tIndex1 As Database.Table.Index
-            With Database.DatabaseManager.bk
+            With Database.DatabaseManager.Instance
                 Dim t1 As Database.Table = .TableWithAdd("pipefamily_system")
                 tIndex1 = t1.GetIndex("familyid", "familyid")
             End With

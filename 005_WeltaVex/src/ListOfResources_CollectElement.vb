@@ -160,7 +160,7 @@ Public Class ListOfResources_CollectElement
                                 If Not p_fittings_data.ContainsKey(coupling) Then
                                     p_fittings_data.Add(coupling, New List(Of String))
                                     p_fittings_data(coupling).Add(SoilCalc.GetFamilyName(dwg.Family))
-                                    p_fittings_data(coupling).Add(Database.DatabaseManager.TypeNames.GetTypeNameById(coupling)) 'Type
+                                    p_fittings_data(coupling).Add(Database.DatabaseManager.Instance.GetTypeNameById(coupling)) 'Type
                                     p_fittings_data(coupling).Add("10") 'Dn1
                                     p_fittings_data(coupling).Add("10") 'Dn2
                                     p_fittings_data(coupling).Add("") 'Dn3
@@ -283,7 +283,7 @@ Public Class ListOfResources_CollectElement
                                 If Not p_fittings_data.ContainsKey(CoupId) Then
                                     p_fittings_data.Add(CoupId, New List(Of String))
                                     p_fittings_data(CoupId).Add(SoilCalc.GetFamilyName(dwg.Family))
-                                    p_fittings_data(CoupId).Add(Database.DatabaseManager.TypeNames.GetTypeNameById(CoupId)) 'Type
+                                    p_fittings_data(CoupId).Add(Database.DatabaseManager.Instance.GetTypeNameById(CoupId)) 'Type
                                     p_fittings_data(CoupId).Add("10") 'Dn1
                                     p_fittings_data(CoupId).Add(dwg.Diameter) 'Dn2
                                     p_fittings_data(CoupId).Add("") 'Dn3
@@ -310,7 +310,7 @@ Public Class ListOfResources_CollectElement
                             If Not p_fittings_data.ContainsKey(TeeId) Then
                                 p_fittings_data.Add(TeeId, New List(Of String))
                                 p_fittings_data(TeeId).Add(SoilCalc.GetFamilyName(dwg.Family))
-                                p_fittings_data(TeeId).Add(Database.DatabaseManager.TypeNames.GetTypeNameById(TeeId)) 'Type
+                                p_fittings_data(TeeId).Add(Database.DatabaseManager.Instance.GetTypeNameById(TeeId)) 'Type
                                 p_fittings_data(TeeId).Add(DiamyLaterals)
                                 p_fittings_data(TeeId).Add("10")
                                 p_fittings_data(TeeId).Add(DiamyLaterals)
@@ -341,7 +341,7 @@ Public Class ListOfResources_CollectElement
                         If Not p_fittings_data.ContainsKey(fitting.TypeId) Then
                             p_fittings_data.Add(fitting.TypeId, New List(Of String))
                             p_fittings_data(fitting.TypeId).Add(SoilCalc.GetFamilyName(CType(wr.PipeSystem, Objects.Fitting).Family))
-                            Dim Fittingnam As String = Database.DatabaseManager.TypeNames.GetTypeNameById(fitting.TypeId)
+                            Dim Fittingnam As String = Database.DatabaseManager.Instance.GetTypeNameById(fitting.TypeId)
                             p_fittings_data(fitting.TypeId).Add(Fittingnam) 'Type
                             Dim i As Integer
                             ' Up to three connection diameters are stored. After this loop i
@@ -458,7 +458,7 @@ Public Class ListOfResources_CollectElement
                             If TransferBox.AutoManifoldConnection Then
                                 Dim manifoldFixed As Boolean = False
 
-                                Dim tb As Database.Table = Database.DatabaseManager.TypeNames("floorHeatingManifold")
+                                Dim tb As Database.Table = Database.DatabaseManager.Instance("floorHeatingManifold")
 
                                 If tb IsNot Nothing Then
 

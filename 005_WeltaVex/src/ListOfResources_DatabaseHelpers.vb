@@ -11,7 +11,7 @@ Public Class ListOfResources_DatabaseHelpers
     ''' </summary>
     Public Shared Function GetAttByID(id As Integer, tablename As String, att As String) As String
         Try
-            Dim tb As Table = DatabaseManager.tables(tablename)
+            Dim tb As Table = DatabaseManager.Instance(tablename)
             If tb IsNot Nothing Then
                 Dim ind As Table.Index = tb.GetIndex("id", New String() {"id"})
                 ind.SetFilter(New Object() {id})
@@ -38,7 +38,7 @@ Public Class ListOfResources_DatabaseHelpers
     ''' FieldByNameLang is used here instead of FieldByName.
     ''' </summary>
     Public Shared Function GetFixingMode(id As Integer) As String
-        Dim tb As Table = DatabaseManager.tables("fixingmode")
+        Dim tb As Table = DatabaseManager.Instance("fixingmode")
         If tb IsNot Nothing Then
             Dim ind As Table.Index = tb.GetIndex("id", New String() {"id"})
             ind.SetFilter(New Object() {id})
@@ -60,7 +60,7 @@ Public Class ListOfResources_DatabaseHelpers
     ''' index order wins.
     ''' </summary>
     Public Shared Function GetFastening(f As Integer) As String
-        Dim tb As Table = DatabaseManager.tables("fastening")
+        Dim tb As Table = DatabaseManager.Instance("fastening")
         If tb IsNot Nothing Then
             Dim ind As Table.Index = tb.GetIndex("family", New String() {"family"})
             ind.SetFilter(New Object() {f})
@@ -82,7 +82,7 @@ Public Class ListOfResources_DatabaseHelpers
     ''' form has to match the stored value.
     ''' </summary>
     Public Shared Function GetEuroconus(f As Integer, d As String) As String
-        Dim tb As Table = DatabaseManager.tables("euroconus")
+        Dim tb As Table = DatabaseManager.Instance("euroconus")
         If tb IsNot Nothing Then
             Dim ind As Table.Index = tb.GetIndex("family_diameter", New String() {"family", "diameter"})
             ind.SetFilter(New Object() {f, d})
@@ -106,7 +106,7 @@ Public Class ListOfResources_DatabaseHelpers
     ''' </summary>
     Public Shared Sub GetTypeID_Pack_By_Diameter_Family(p_family As Integer, p_diameter As String, ByRef p_typeids As ArrayList, ByRef p_lengths As ArrayList,
                                                         p_FloorheatingPipe As Boolean, Optional p_WallheatingPipe As Boolean = False, Optional p_IsIndustrialFloorPipe As Boolean = False)
-        Dim tb As Table = DatabaseManager.tables("pipetypeids")
+        Dim tb As Table = DatabaseManager.Instance("pipetypeids")
         If tb IsNot Nothing Then
             Dim ind As Table.Index = tb.GetIndex("Something", New String() {"family", "diameter"})
             ind.SetFilter(New Object() {p_family, p_diameter})

@@ -84,7 +84,7 @@ Public Class ListOfResources_PipeHelpers
                     If Not p_fittings_data.ContainsKey(p_fittingtypeid) Then
                         p_fittings_data.Add(p_fittingtypeid, New Generic.List(Of String))
                         p_fittings_data(p_fittingtypeid).Add(SoilCalc.GetFamilyName(p_PipeSystem.Family))
-                        p_fittings_data(p_fittingtypeid).Add(Database.DatabaseManager.bv.GetTypeNameById(p_fittingtypeid))
+                        p_fittings_data(p_fittingtypeid).Add(Database.DatabaseManager.Instance.GetTypeNameById(p_fittingtypeid))
                         p_fittings_data(p_fittingtypeid).Add(CType(p_PipeSystem, Pipe).Diameter)
                         p_fittings_data(p_fittingtypeid).Add(CType(p_PipeSystem, Pipe).Diameter)
                         p_fittings_data(p_fittingtypeid).Add("")

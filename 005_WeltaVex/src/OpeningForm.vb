@@ -63,7 +63,7 @@ Public Class OpeningForm
         UValueLabel.Text = ""
 
 
-        FormSupport.FillComboBox(OpeningTypeComboBox, DatabaseManager.bk("openingtype"), "id", Nothing, "name", True)
+        FormSupport.FillComboBox(OpeningTypeComboBox, DatabaseManager.Instance("openingtype"), "id", Nothing, "name", True)
 
         ' The dictionary must be filled before the list view, which is built from it.
         FillOpeningStrs()
@@ -111,7 +111,7 @@ Public Class OpeningForm
     ''' </summary>
     Private Sub FillOpeningStrs()
         Try
-            Dim tabl As WeltaVex.Database.Table = DatabaseManager.bk.UserTable("openings")
+            Dim tabl As WeltaVex.Database.Table = DatabaseManager.Instance.UserTable("openings")
             Dim OpeningStr As OpeningStr
 
             openingcounter = 0
@@ -160,7 +160,7 @@ Public Class OpeningForm
     ''' nothing matches.
     ''' </summary>
     Private Function GetOpeningType(ByVal id As Integer) As String
-        Dim tabl As WeltaVex.Database.Table = DatabaseManager.bk("openingtype")
+        Dim tabl As WeltaVex.Database.Table = DatabaseManager.Instance("openingtype")
         If tabl Is Nothing = False Then
             Dim ind As WeltaVex.Database.Table.Index = tabl.GetIndex("id", "id")
             ind.SetFilter(id)
@@ -228,7 +228,7 @@ Public Class OpeningForm
         Dim insp As OpeningStr
 
 
-        tabl = DatabaseManager.bk.UserTable("openings")
+        tabl = DatabaseManager.Instance.UserTable("openings")
 
         ' All ids are gathered in a full pass before any delete, so no delete runs during this
         ' cursor walk.
@@ -355,7 +355,7 @@ Public Class OpeningForm
         Try
             Dim tabl As WeltaVex.Database.Table
             Dim ind As WeltaVex.Database.Table.Index
-            tabl = DatabaseManager.bk("openingtype")
+            tabl = DatabaseManager.Instance("openingtype")
             ind = tabl.GetIndex("id", "id")
             ind.SetFilter(FormSupport.GetComboValueInt(OpeningTypeComboBox))
 

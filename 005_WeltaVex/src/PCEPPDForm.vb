@@ -82,7 +82,7 @@ Public Class PCEPPDForm
 #End Region
 	' Rendszer, kapcsolatszám, átmérő táblák létrehozása
 	Private Sub InnerCreateSCD(ByVal prfx As String, ByRef dict As Dictionary(Of Integer, Dictionary(Of Integer, List(Of String))))
-        Dim ts As Table = DatabaseManager.Drawing(prfx & "pipe.system")
+        Dim ts As Table = DatabaseManager.Instance(prfx & "pipe.system")
         If ts Is Nothing Then
             Return
         End If
@@ -93,7 +93,7 @@ Public Class PCEPPDForm
             pis.AddField("rec_no")
         End If
 
-        Dim tp As Table = DatabaseManager.Drawing(prfx & "pipe")
+        Dim tp As Table = DatabaseManager.Instance(prfx & "pipe")
         tp.First()
         While Not tp.Eof()
             ' Aktuális cső valamely rendszer első kapcsolatszáma
@@ -156,18 +156,18 @@ Public Class PCEPPDForm
     Private Sub CreateSCD()
         ' The tables are built once per drawing; when TABLE_SC already exists nothing is
         ' recomputed from the pipe data.
-        If DatabaseManager.Drawing.Tables.Contains(TABLE_SC) Then
+        If DatabaseManager.Instance.Tables.Contains(TABLE_SC) Then
             Return
         End If
 
         ' Rendszer, kapcsolatszám tábla létrehozása
-        Dim sct As Table = DatabaseManager.Drawing.AddTable(TABLE_SC)
+        Dim sct As Table = DatabaseManager.Instance.AddTable(TABLE_SC)
         sct.Fields.Add("systemid", GetType(Integer))
         sct.Fields.Add("connectivityid", GetType(Integer))
         sct.Fields.Add("connectivityname", GetType(String))
 
         ' Rendszer, kapcsolatszám, átmérő tábla létrehozása
-        Dim scdt As Table = DatabaseManager.Drawing.AddTable(TABLE_SCD)
+        Dim scdt As Table = DatabaseManager.Instance.AddTable(TABLE_SCD)
         scdt.Fields.Add("systemid", GetType(Integer))
         scdt.Fields.Add("connectivityid", GetType(Integer))
         scdt.Fields.Add("diameter", GetType(String))
@@ -268,7 +268,7 @@ Public Class PCEPPDForm
 		If SystemComboBox.SelectedIndex = -1 Then
 			Exit Sub
 		End If
-        Dim ts As Table = DatabaseManager.Drawing(TABLE_SC)
+        Dim ts As Table = DatabaseManager.Instance(TABLE_SC)
         Dim ind As Table.Index = ts("systemid")
 		If ind Is Nothing Then
             ind = ts.AddIndex("systemid")
@@ -289,7 +289,7 @@ Public Class PCEPPDForm
 		If ConnectivityComboBox.SelectedIndex = -1 OrElse SystemComboBox.SelectedIndex = -1 Then
 			Exit Sub
 		End If
-        Dim scd As Table = DatabaseManager.Drawing(TABLE_SCD)
+        Dim scd As Table = DatabaseManager.Instance(TABLE_SCD)
         Dim ind As Table.Index = scd("systemid_connectivityid")
         If ind Is Nothing Then
             ind = scd.AddIndex("systemid_connectivityid")

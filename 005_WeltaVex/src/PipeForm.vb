@@ -320,7 +320,7 @@ Partial Public Class PipeForm
         If FamilyComboBox.SelectedIndex <> -1 Then
             Dim iiDiameter, iiSystem As Table.Index
 
-            Dim tDiameter As Table = DatabaseManager.Tables("pipefamily_diameter")
+            Dim tDiameter As Table = DatabaseManager.Instance("pipefamily_diameter")
             iiDiameter = tDiameter.GetIndex("familyid", "familyid")
             iiDiameter.SetFilter(FormSupport.GetComboValue(FamilyComboBox))
             FormSupport.FillComboBox(DiameterComboBox, iiDiameter.FilterDataSet, "diameter", Nothing, "", False, "", "", Nothing, "", False)
@@ -331,7 +331,7 @@ Partial Public Class PipeForm
             If SaveDiameter.ContainsKey(SaveFamily) Then diaValue = SaveDiameter(SaveFamily)
             FormSupport.SetComboValue(DiameterComboBox, diaValue)
 
-            Dim tSystem As Table = DatabaseManager.Tables("pipefamily_system")
+            Dim tSystem As Table = DatabaseManager.Instance("pipefamily_system")
             iiSystem = tSystem.GetIndex("familyid", "familyid")
             iiSystem.SetFilter(FormSupport.GetComboValue(FamilyComboBox))
             FormSupport.FillComboBox(SystemComboBox, iiSystem.FilterDataSet, "systemid", "system", "", True)
@@ -356,7 +356,7 @@ Partial Public Class PipeForm
             Exit Sub
         End If
         Dim elcobindex As Table.Index
-        Dim tableElbow As Table = DatabaseManager.Tables("elbow")
+        Dim tableElbow As Table = DatabaseManager.Instance("elbow")
         elcobindex = tableElbow.GetIndex("newElbow", New String() {"family", "diameter0", "angle", "material"})
         elcobindex.SetFilter(FormSupport.GetComboValue(FamilyComboBox), FormSupport.GetComboValue(DiameterComboBox), angle, material)
         If elcobindex.FilterDataSet.RecordCount > 0 Then
@@ -375,7 +375,7 @@ Partial Public Class PipeForm
             Exit Sub
         End If
         Dim teeindex As Table.Index
-        Dim tableTee As Table = DatabaseManager.Tables("tee")
+        Dim tableTee As Table = DatabaseManager.Instance("tee")
         ' The tee table is searched through an index also named "newElbow", with the same four key
         ' columns.
         teeindex = tableTee.GetIndex("newElbow", New String() {"family", "diameter0", "angle", "material"})
@@ -402,7 +402,7 @@ Partial Public Class PipeForm
             SaveDiameter(FormSupport.GetComboValue(FamilyComboBox)) = CType(DiameterComboBox.SelectedItem, ComboItem).Id
 
             ' flexibilis beiteni vagy sem?
-            Dim tPipeDiam As Table = DatabaseManager.Tables("pipefamily_diameter")
+            Dim tPipeDiam As Table = DatabaseManager.Instance("pipefamily_diameter")
             tElbowIndex = tPipeDiam.GetIndex("familyid_diameter", New String() {"familyid", "diameter"})
             tElbowIndex.SetFilter(FormSupport.GetComboValue(FamilyComboBox), FormSupport.GetComboValue(DiameterComboBox))
             If tElbowIndex.FilterDataSet.RecordCount > 0 Then
@@ -434,7 +434,7 @@ Partial Public Class PipeForm
             Dim fixedNoTypeElbow As Boolean = Me.Elbow.Equals("")
             If Not fixedNoTypeElbow Then
                 ' elbow
-                Dim tableElbow As Table = DatabaseManager.Tables("elbow")
+                Dim tableElbow As Table = DatabaseManager.Instance("elbow")
 
                 If Not tableElbow Is Nothing Then
                     tElbowIndex = tableElbow.GetIndex("id", New String() {"typeid"})
@@ -448,7 +448,7 @@ Partial Public Class PipeForm
             ElbowComboBox.Items.Clear()
 
             ' könyök default beállítása
-            Dim tablePipeElbow As Table = DatabaseManager.Tables("pipeelbow")
+            Dim tablePipeElbow As Table = DatabaseManager.Instance("pipeelbow")
             If Not tablePipeElbow Is Nothing Then
                 tElbowIndex = tablePipeElbow.GetIndex("family_diameter", New String() {"family", "diameter"})
                 tElbowIndex.SetFilter(FormSupport.GetComboValue(FamilyComboBox), FormSupport.GetComboValue(DiameterComboBox))
@@ -469,7 +469,7 @@ Partial Public Class PipeForm
             ' looked up by angle.
             If Not fixedNoTypeElbow Then
                 ' tee
-                Dim tableTee As Table = DatabaseManager.Tables("tee")
+                Dim tableTee As Table = DatabaseManager.Instance("tee")
 
                 If Not tableTee Is Nothing Then
                     tElbowIndex = tableTee.GetIndex("id", New String() {"typeid"})
@@ -482,7 +482,7 @@ Partial Public Class PipeForm
             TeeComboBox.Items.Clear()
 
             ' T-idom default beállítása
-            Dim tablePipeTee As Table = DatabaseManager.Tables("pipetee")
+            Dim tablePipeTee As Table = DatabaseManager.Instance("pipetee")
             If Not tablePipeTee Is Nothing Then
                 tElbowIndex = tablePipeTee.GetIndex("family_diameter", New String() {"family", "diameter"})
                 tElbowIndex.SetFilter(FormSupport.GetComboValue(FamilyComboBox), FormSupport.GetComboValue(DiameterComboBox))
@@ -516,7 +516,7 @@ Partial Public Class PipeForm
             SaveSystem(FormSupport.GetComboValue(FamilyComboBox)) = CType(SystemComboBox.SelectedItem, ComboItem).Id
 
             Dim flex As Boolean = False
-            Dim tableWaterPipe As Table = DatabaseManager.Tables("waterpipe")
+            Dim tableWaterPipe As Table = DatabaseManager.Instance("waterpipe")
             If Not tableWaterPipe Is Nothing Then
                 Dim tIndex As Table.Index = tableWaterPipe.GetIndex("famdiam", New String() {"family", "diameter"})
                 tIndex.SetFilter(FormSupport.GetComboValue(FamilyComboBox), FormSupport.GetComboValue(DiameterComboBox))

@@ -100,7 +100,7 @@ Public Class PlanPipeForm
         Me.DiameterComboBox.Items.Clear()
         If Me.FamilyComboBox.SelectedIndex <> -1 Then
             Dim i As Database.Table.Index
-            i = Database.DatabaseManager.bk("pipefamily_diameter").GetIndex("familyid", "familyid")
+            i = Database.DatabaseManager.Instance("pipefamily_diameter").GetIndex("familyid", "familyid")
             i.SetFilter(FormSupport.GetComboValue(Me.FamilyComboBox))                ' Csak az adott family-hez tartozó diameterek érdekelnek
             FormSupport.FillComboBox(Me.DiameterComboBox, i.FilterDataSet, "diameter", Nothing, "", True)
             FormSupport.SetComboValue(Me.DiameterComboBox, SaveDiameter)
@@ -109,7 +109,7 @@ Public Class PlanPipeForm
         Me.SystemComboBox.Items.Clear()
         If Me.FamilyComboBox.SelectedIndex <> -1 Then
             Dim i As Database.Table.Index
-            i = Database.DatabaseManager.bk("pipefamily_system").GetIndex("familyid", "familyid")
+            i = Database.DatabaseManager.Instance("pipefamily_system").GetIndex("familyid", "familyid")
             i.SetFilter(FormSupport.GetComboValue(Me.FamilyComboBox))                 ' Csak az adott family-hez tartozó systemak érdekelnek
             FormSupport.FillComboBox(Me.SystemComboBox, i.FilterDataSet, "systemid", "system", "", True)
             FormSupport.SetComboValue(Me.SystemComboBox, SaveSystem)
@@ -122,7 +122,7 @@ Public Class PlanPipeForm
         If Me.DiameterComboBox.SelectedItem IsNot Nothing Then
             SaveDiameter = CStr(CType(Me.DiameterComboBox.SelectedItem, ComboItem).Id)
             Dim i As Database.Table.Index
-            i = Database.DatabaseManager.bk("pipefamily_diameter").GetIndex("familyid_diameter", "familyid", "diameter")
+            i = Database.DatabaseManager.Instance("pipefamily_diameter").GetIndex("familyid_diameter", "familyid", "diameter")
             i.SetFilter(FormSupport.GetComboValue(Me.FamilyComboBox), FormSupport.GetComboValue(Me.DiameterComboBox))
             If i.FilterDataSet.RecordCount > 0 Then
                 i.FilterDataSet.First()

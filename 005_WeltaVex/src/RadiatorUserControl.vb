@@ -198,7 +198,7 @@ Partial Public Class RadiatorUserControl
 		Dim connectTable As Database.Table
 
 		ConnectTypeComboBox.Items.Clear()
-		connectTable = DatabaseManager.Tables.Item("connecttype")
+		connectTable = DatabaseManager.Instance.Item("connecttype")
 		If connectTable Is Nothing Then Exit Sub
 
 		connectTable.First()
@@ -356,7 +356,7 @@ Partial Public Class RadiatorUserControl
 	''' </summary>
 	Private Function GetRadiatorPower(ByVal id As String) As Double
 		Try
-			Dim radiatorTable As Database.Table = DatabaseManager.Tables.Item("radiator")
+			Dim radiatorTable As Database.Table = DatabaseManager.Instance.Item("radiator")
 			Dim typeIdIndex As Database.Table.Index = radiatorTable.GetIndex("typeid", "typeid")
 
 			typeIdIndex.SetFilter(id)

@@ -113,7 +113,7 @@ Public Class RadiatorValveForm
 	End Sub
   Private Sub LoadManufacturers()
     ManufacturerComboBox.Items.Clear()
-    Dim t As Table = DatabaseManager.bk("radiatormanufacturer")
+    Dim t As Table = DatabaseManager.Instance("radiatormanufacturer")
     If t Is Nothing Then
       Return
     End If
@@ -149,7 +149,7 @@ Public Class RadiatorValveForm
     GroupComboBox.Items.Clear()
     If ManufacturerComboBox.SelectedItem Is Nothing Then Return
     Dim manufacturerId As Integer = CType(CType(ManufacturerComboBox.SelectedItem, ComboItem).Id, Integer)
-    Dim t As Table = DatabaseManager.bk("radiatormanufacturergroup")
+    Dim t As Table = DatabaseManager.Instance("radiatormanufacturergroup")
     If t Is Nothing Then
       Return
     End If
@@ -185,7 +185,7 @@ Public Class RadiatorValveForm
     Dim manufacturerId As Integer = CType(CType(ManufacturerComboBox.SelectedItem, ComboItem).Id, Integer)
     If GroupComboBox.SelectedItem Is Nothing Then Return
     Dim groupId As Integer = CType(CType(GroupComboBox.SelectedItem, ComboItem).Id, Integer)
-    Dim t As Table = DatabaseManager.bk("radiatorvalve")
+    Dim t As Table = DatabaseManager.Instance("radiatorvalve")
     If t IsNot Nothing Then
       ' The filter keeps only valves of the selected manufacturer and group that are enabled for
       ' this index.

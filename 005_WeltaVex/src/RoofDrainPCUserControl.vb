@@ -161,7 +161,7 @@ Public Class RoofDrainPCUserControl
         Diameter1ComboBox.Enabled = False
         HeightTextBox.Enabled = False
 
-        Dim tekn As Table = DatabaseManager.Tables("roofdrainpc")
+        Dim tekn As Table = DatabaseManager.Instance("roofdrainpc")
         Dim indx As Table.Index = tekn.GetIndex("typeid", "typeid")
         indx.SetFilter(TypeId)
 
@@ -196,7 +196,7 @@ Public Class RoofDrainPCUserControl
     Private Sub FillFamilyCombo(ByVal idx As Integer, _
         ByVal ds As DataSetBase, ByVal cb As ComboBox, ByVal dcb As ComboBox)
         ' Picks "roofdrainpc.family0" or "roofdrainpc.family1" by connection index.
-        Dim tekn As Table = DatabaseManager.Tables("roofdrainpc.family" & idx.ToString)
+        Dim tekn As Table = DatabaseManager.Instance("roofdrainpc.family" & idx.ToString)
         Dim indx As Table.Index = tekn.GetIndex("rec_no", "rec_no")
         indx.SetFilter(ds.Fields.RecordID)
 
@@ -211,13 +211,13 @@ Public Class RoofDrainPCUserControl
         Dim fIndx3 As Table.Index
         Dim ftekn3 As Table
 
-        ftekn3 = DatabaseManager.Tables("vacuumpipe")
+        ftekn3 = DatabaseManager.Instance("vacuumpipe")
         fIndx3 = ftekn3.GetIndex("family", "family")
 
-        ftekn2 = DatabaseManager.Tables("waterpipe")
+        ftekn2 = DatabaseManager.Instance("waterpipe")
         fIndx2 = ftekn2.GetIndex("family", "family")
 
-        ftekn1 = DatabaseManager.Tables("soilpipe")
+        ftekn1 = DatabaseManager.Instance("soilpipe")
         fIndx1 = ftekn1.GetIndex("family", "family")
 
         indx.FilterDataSet.First()
@@ -225,7 +225,7 @@ Public Class RoofDrainPCUserControl
 
             ' The id is read from the table's own fields, not from the filtered data set.
             Dim famId As Integer = tekn.Fields.FieldByName("id").Value
-            Dim ftekn As Table = DatabaseManager.Tables("family")
+            Dim ftekn As Table = DatabaseManager.Instance("family")
             Dim fIndx As Table.Index = ftekn.GetIndex("id", "id")
             fIndx.SetFilter(famId)
 

@@ -53,7 +53,7 @@ Public Class RoofForm
             ' This setter can run before Load, so the list is filled here first. Load fills it
             ' only if it is still empty.
             If ComboBox_RoofType.Items.Count = 0 Then
-                FillComboBox(ComboBox_RoofType, DatabaseManager.bk.GetTable("runoffcoefficients"), "id", Nothing, "name", True)
+                FillComboBox(ComboBox_RoofType, DatabaseManager.Instance.GetTable("runoffcoefficients"), "id", Nothing, "name", True)
             End If
             SetComboValue(ComboBox_RoofType, value)
         End Set
@@ -262,7 +262,7 @@ Public Class RoofForm
         RoofPlusRainLabel.Text = "Plusz vízmennyiség:"
 
         If ComboBox_RoofType.Items.Count = 0 Then
-            FillComboBox(ComboBox_RoofType, DatabaseManager.bk.GetTable("runoffcoefficients"), "id", Nothing, "name", True)
+            FillComboBox(ComboBox_RoofType, DatabaseManager.Instance.GetTable("runoffcoefficients"), "id", Nothing, "name", True)
         End If
 
     End Sub
@@ -345,7 +345,7 @@ Public Class RoofForm
     Private Sub ComboBox_RoofType_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ComboBox_RoofType.SelectedIndexChanged
         Try
             ''automatic set roof coefficient
-            Dim t As Table = DatabaseManager.bk.GetTable("runoffcoefficients")
+            Dim t As Table = DatabaseManager.Instance.GetTable("runoffcoefficients")
             Dim index As Table.Index = t.GetIndex("id", "id")
             index.SetFilter(GetComboValueInt(ComboBox_RoofType))
             If index.FilterDataSet.RecordCount > 0 Then

@@ -10,15 +10,15 @@ Partial Public Class RoomForm
     Inherits System.Windows.Forms.Form
 
     Public Sub Initialize()
-        Dim t As Database.DataSet = DatabaseSupport.Join(DatabaseManager.bk.UserTable("laminatedstructures"), "type", {"*"}, DatabaseManager.bk("laminatedstructuretype"), "id", New String() {"walltype"}, Nothing, Nothing)
+        Dim t As Database.DataSet = DatabaseSupport.Join(DatabaseManager.Instance.UserTable("laminatedstructures"), "type", {"*"}, DatabaseManager.Instance("laminatedstructuretype"), "id", New String() {"walltype"}, Nothing, Nothing)
         ' Floor and roof take structures of wall type 0, while the wall structure combo takes
         ' types 1 and 2.
         FormSupport.FillComboBox(FloorComboBox, t, "id", "", "name", False, "", "walltype", {0}, "", True)
         FormSupport.FillComboBox(RoofComboBox, t, "id", "", "name", False, "", "walltype", {0}, "", True)
-        FormSupport.FillComboBox(FiltrationComboBox, DatabaseManager.bk("roomfiltration"), "id", Nothing, "name", True)
+        FormSupport.FillComboBox(FiltrationComboBox, DatabaseManager.Instance("roomfiltration"), "id", Nothing, "name", True)
         FormSupport.FillComboBox(LaminatedComboBox, t, "id", "", "name", False, "", "walltype", {1, 2}, "", True)
-        FormSupport.FillComboBox(SitingComboBox, DatabaseManager.bk("siting"), "id", Nothing, "name", True)
-        FormSupport.FillComboBox(TypeComboBox, DatabaseManager.bk("roomtype"), "id", Nothing, "name", True)
+        FormSupport.FillComboBox(SitingComboBox, DatabaseManager.Instance("siting"), "id", Nothing, "name", True)
+        FormSupport.FillComboBox(TypeComboBox, DatabaseManager.Instance("roomtype"), "id", Nothing, "name", True)
 
         WallRemoveButton.Enabled = False
         OpeningRemoveButton.Enabled = False
@@ -209,7 +209,7 @@ Partial Public Class RoomForm
         Else
             Dim o As OpeningStruct = w.m_Openings(idx)
             OpeningComboBox.Enabled = True
-            FormSupport.FillComboBox(OpeningComboBox, DatabaseManager.bk.UserTable("openings"), "id", "", "name", False, "", "", Nothing, "", True)
+            FormSupport.FillComboBox(OpeningComboBox, DatabaseManager.Instance.UserTable("openings"), "id", "", "name", False, "", "", Nothing, "", True)
             OpeningComboBox.Text = o.OpeningType
             OpeningWidthTextBox.Enabled = True
             ' NaN marks a value not entered yet, and it is shown as an empty box.

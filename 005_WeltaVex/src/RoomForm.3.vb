@@ -397,7 +397,7 @@ Partial Public Class RoomForm
     ''' the table is missing. The loop returns on its first pass.
     ''' </summary>
     Private Function WallType(index As Integer) As Integer
-        Dim table As Database.Table = DatabaseManager.bk("laminatedstructuretype")
+        Dim table As Database.Table = DatabaseManager.Instance("laminatedstructuretype")
         If table IsNot Nothing Then
             Dim idx As Database.Table.Index = table.GetIndex("id", New String() {"id"})
             idx.SetFilter(New Object() {index})
@@ -417,7 +417,7 @@ Partial Public Class RoomForm
     ''' Same lookup on the laminatedstructures user table, returning its type field.
     ''' </summary>
     Private Function LamiType(index As Integer) As Integer
-        Dim table As Database.Table = DatabaseManager.bk.UserTable("laminatedstructures")
+        Dim table As Database.Table = DatabaseManager.Instance.UserTable("laminatedstructures")
         If table IsNot Nothing Then
             Dim idx As Database.Table.Index = table.GetIndex("id", New String() {"id"})
             idx.SetFilter(New Object() {index})
@@ -478,8 +478,8 @@ Partial Public Class RoomForm
         ShowModal(form, True)
         ' Rebuilt after the dialog closes, so the combo lists the structures as they stand at that
         ' point. Each structure is joined by type to laminatedstructuretype to get its walltype.
-        Dim ds As Database.DataSet = DatabaseSupport.Join(DatabaseManager.bk.UserTable("laminatedstructures"), "type", New String() {"*"},
-                                   DatabaseManager.bk("laminatedstructuretype"), "id", New String() {"walltype"}, Nothing, Nothing)
+        Dim ds As Database.DataSet = DatabaseSupport.Join(DatabaseManager.Instance.UserTable("laminatedstructures"), "type", New String() {"*"},
+                                   DatabaseManager.Instance("laminatedstructuretype"), "id", New String() {"walltype"}, Nothing, Nothing)
         FillComboBox(Me.LaminatedComboBox, ds, "id", "", "name", False, "", "walltype", New Object() {1, 2}, "", True)
     End Sub
 
@@ -490,7 +490,7 @@ Partial Public Class RoomForm
             Dim widx As Integer = WallListView.SelectedIndices(0)
             Dim wtag As Integer = WallListView.Items(widx).Tag
             Dim w As WallStruct = m_Walls.Item(wtag)
-            FillComboBox(Me.OpeningComboBox, DatabaseManager.bk.UserTable("openings"), "id", "", "name", False, "", "", Nothing, "", True)
+            FillComboBox(Me.OpeningComboBox, DatabaseManager.Instance.UserTable("openings"), "id", "", "name", False, "", "", Nothing, "", True)
         End If
     End Sub
 
@@ -511,7 +511,7 @@ Partial Public Class RoomForm
                     w.m_Openings.Remove(otag)
                     w.m_Openings.Add(otag, o)
                     Try
-                        Dim table As Database.Table = DatabaseManager.bk.UserTable("openings")
+                        Dim table As Database.Table = DatabaseManager.Instance.UserTable("openings")
                         Dim idx As Database.Table.Index = table.GetIndex("id", New String() {"id"})
                         idx.SetFilter(New Object() {GetComboValueInt(OpeningComboBox)})
                         If idx.FilterDataSet.RecordCount > 0 Then
@@ -548,7 +548,7 @@ Partial Public Class RoomForm
     ''' </summary>
     Private Function GetU(id As Integer) As Double
         Try
-            Dim table As Database.Table = DatabaseManager.bk.UserTable("laminatedstructures")
+            Dim table As Database.Table = DatabaseManager.Instance.UserTable("laminatedstructures")
             Dim idx As Database.Table.Index = table.GetIndex("id", "id")
             idx.SetFilter(id)
             If idx.FilterDataSet.RecordCount > 0 Then
@@ -566,7 +566,7 @@ Partial Public Class RoomForm
     ''' </summary>
     Public Function RoomTypeByID(id As Integer) As String
         Try
-            Dim table As Database.Table = DatabaseManager.bk("roomtype")
+            Dim table As Database.Table = DatabaseManager.Instance("roomtype")
             Dim idx As Database.Table.Index = table.GetIndex("id", "id")
             idx.SetFilter(id)
             If idx.FilterDataSet.RecordCount > 0 Then

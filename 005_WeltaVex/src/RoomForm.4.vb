@@ -143,7 +143,7 @@ Partial Public Class RoomForm
         Try
             Dim num As Integer
             num = GetComboValueInt(TypeComboBox)
-            With DatabaseManager.bk("roomtype")
+            With DatabaseManager.Instance("roomtype")
                 Dim index As Table.Index
                 index = .GetIndex("id", "id")
                 index.SetFilter(num)

@@ -1413,7 +1413,7 @@ Public Class SectionPlanGenerator
         Try
 
 
-            Dim t1 As Database.Table = DatabaseManager.Tables("radiator")
+            Dim t1 As Database.Table = DatabaseManager.Instance("radiator")
             Dim idx As Database.Table.Index = t1.GetIndex("typeid", "typeid")
             idx.SetFilter(tid)
             If idx.FilterDataSet.RecordCount > 0 Then

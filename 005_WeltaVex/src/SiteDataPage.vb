@@ -48,7 +48,7 @@ Public Class SiteDataPage
             ' Read can run before this page is entered, so the list is filled on first set.
             ' Otherwise SetComboValue would have no items to match.
             If Me.tbCountry.Items.Count = 0 Then
-                FormSupport.FillComboBox(Me.tbCountry, DatabaseManager.bk.countries, "id", , "name")
+                FormSupport.FillComboBox(Me.tbCountry, DatabaseManager.Instance.countries, "id", , "name")
             End If
             FormSupport.SetComboValue(Me.tbCountry, value)
         End Set

@@ -27,7 +27,7 @@ Public Class SoilCalc
         Dim s As String
         s = "Unknown"
         Dim t As Database.Table
-        t = Database.DatabaseManager.Tables("family")
+        t = Database.DatabaseManager.Instance("family")
         If Not t Is Nothing Then
             Dim idx As Database.Table.Index
             idx = t.GetIndex("ID", "ID")
@@ -52,7 +52,7 @@ Public Class SoilCalc
     ''' </summary>
     Private Function getkparam(ByVal id As Integer) As Double
         Dim t As Database.Table
-        t = Database.DatabaseManager.Tables("buildingtype")
+        t = Database.DatabaseManager.Instance("buildingtype")
         If Not t Is Nothing Then
             Dim idx As Database.Table.Index
             idx = t.GetIndex("family", "id")
@@ -1098,7 +1098,7 @@ letYourempathyflow:
     Public Sub GetFit1FittingsDiametersConns(ByVal tablename As String, ByVal f As Integer, ByRef typeids As ArrayList, ByRef diameters As ArrayList, ByVal c0 As Integer)
 
         Dim t As Database.Table
-        t = Database.DatabaseManager.Tables(tablename)
+        t = Database.DatabaseManager.Instance(tablename)
         If Not t Is Nothing Then
             Dim idx As Database.Table.Index
             idx = t.GetIndex("family_connectivity0", "family", "connectivity0")
@@ -1129,7 +1129,7 @@ letYourempathyflow:
                                ByRef typeids As ArrayList, ByRef diameters0 As ArrayList, ByRef diameters1 As ArrayList, ByVal c0 As Integer, ByVal c1 As Integer, Optional ByVal newdiameterrequiredlist As Dictionary(Of Integer, String) = Nothing)
 
         Dim t As Database.Table
-        t = Database.DatabaseManager.Tables(tablename)
+        t = Database.DatabaseManager.Instance(tablename)
         If Not t Is Nothing Then
             Dim idx As Database.Table.Index
             Dim idxname As String = "family"
@@ -1209,7 +1209,7 @@ letYourempathyflow:
     Public Sub GetFit2FittingsDiametersConnsNEMDBSZINTENACONN(ByVal reqd As ArrayList, ByVal tablename As String, ByVal f As Integer, ByVal a As Double, ByRef typeids As ArrayList, ByRef diameters0 As ArrayList, ByRef diameters1 As ArrayList, ByVal c0 As Integer, ByVal c1 As Integer)
 
         Dim t As Database.Table
-        t = Database.DatabaseManager.Tables(tablename)
+        t = Database.DatabaseManager.Instance(tablename)
         If Not t Is Nothing Then
             Dim idx As Database.Table.Index
             idx = t.GetIndex("family_angle_connectivity0", "family", "angle", "connectivity0")
@@ -1246,7 +1246,7 @@ letYourempathyflow:
     Public Sub GetFit3FittingsDiametersConns(ByVal tablename As String, ByVal f As Integer, ByVal a As Double, ByVal a1 As Double, ByRef typeids As ArrayList, ByRef diameters0 As ArrayList, ByRef diameters1 As ArrayList, ByRef diameters2 As ArrayList, ByVal c0 As Integer, ByVal c1 As Integer, ByVal c2 As Integer, ByVal newdiameterrequiredlist As Dictionary(Of Integer, String))
 
         Dim t As Database.Table
-        t = Database.DatabaseManager.Tables(tablename)
+        t = Database.DatabaseManager.Instance(tablename)
         If Not t Is Nothing Then
             Dim idx As Database.Table.Index
             Dim diameterstr As String = ""
@@ -1314,7 +1314,7 @@ letYourempathyflow:
     Public Sub GetFit4FittingsDiametersConns(ByVal tablename As String, ByVal f As Integer, ByVal a0 As Double, ByVal a1 As Double, ByVal a2 As Double, ByRef typeids As ArrayList, ByRef diameters0 As ArrayList, ByRef diameters1 As ArrayList, ByRef diameters2 As ArrayList, ByRef diameters3 As ArrayList, ByVal c0 As Integer, ByVal c1 As Integer, ByVal c2 As Integer, ByVal c3 As Integer, ByVal newdiameterrequiredlist As Dictionary(Of Integer, String))
 
         Dim t As Database.Table
-        t = Database.DatabaseManager.Tables(tablename)
+        t = Database.DatabaseManager.Instance(tablename)
         If Not t Is Nothing Then
             Dim idx As Database.Table.Index
             Dim diameterstr As String = ""

@@ -36,7 +36,7 @@ Public Class SoilPipeForm
         If SaveGradient <> 0 Then GradientTextBox.Text = SaveGradient.ToString
 
         Label_FixHold.Text = "Rögzítési mód:"
-        Dim dt As Table = DatabaseManager.bk("FixHold")
+        Dim dt As Table = DatabaseManager.Instance("FixHold")
         FillComboBox(ComboBox_FixHold, dt, "id", "FixHold", "", False, "", "", Nothing, "", False)
 
         ' Must stay before reading the project property below, which needs an open project.

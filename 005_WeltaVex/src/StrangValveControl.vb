@@ -51,8 +51,8 @@ Public Class StrangValveControl
             Dim t As FormSupport.TagStruct = DirectCast(DirectCast(TypeIdComboBox.SelectedItem, ComboItem).Tag, FormSupport.TagStruct)
 
             ' Per-type table name, e.g. type "StrangValve" gives "strangvalve.system".
-            Dim tb As Database.Table = Database.DatabaseManager.bk(t.Type.Name.ToLower & ".system")
-            Dim tbsys = Database.DatabaseManager.bk("system")
+            Dim tb As Database.Table = Database.DatabaseManager.Instance(t.Type.Name.ToLower & ".system")
+            Dim tbsys = Database.DatabaseManager.Instance("system")
 
             If tb IsNot Nothing And tbsys IsNot Nothing Then
                 Dim idx As Database.Table.Index = tb("rec_no")

@@ -118,11 +118,11 @@ Public Class StructureUserControl
     Public Sub Initialize()
         'Initialization of all the comboboxes
 
-        FillComboBox(TypeComboBox, DatabaseManager.bk.Item("laminatedstructuretype"), "id", Nothing, "name", True)
+        FillComboBox(TypeComboBox, DatabaseManager.Instance.Item("laminatedstructuretype"), "id", Nothing, "name", True)
 
-        FillComboBox(NameComboBox, DatabaseManager.bk.UserTable("laminatedstructures"), "id", Nothing, "name", True)
+        FillComboBox(NameComboBox, DatabaseManager.Instance.UserTable("laminatedstructures"), "id", Nothing, "name", True)
 
-        FillComboBox(LaminatedMainGroupComboBox, DatabaseManager.bk.Item("laminatedmaingroup"), "id", Nothing, "name", True)
+        FillComboBox(LaminatedMainGroupComboBox, DatabaseManager.Instance.Item("laminatedmaingroup"), "id", Nothing, "name", True)
         ' Selecting the first main group fires its handler, which fills the group box and, through
         ' that, the part list.
         If LaminatedMainGroupComboBox.Items.Count > 0 Then
@@ -222,7 +222,7 @@ Public Class StructureUserControl
     Private Sub CalcType()
         UCalc()
         Try
-            Dim laminatedtypetable = DatabaseManager.bk.Item("laminatedstructuretype")
+            Dim laminatedtypetable = DatabaseManager.Instance.Item("laminatedstructuretype")
             Dim laminatedtypeindex = laminatedtypetable.GetIndex("id", New String() {"id"})
             laminatedtypeindex.SetFilter(New Object() {GetComboValueInt(TypeComboBox)})
             If laminatedtypeindex.FilterDataSet.RecordCount > 0 Then
@@ -259,7 +259,7 @@ Public Class StructureUserControl
     End Sub
 
     Sub GetAlphas(ByVal id As Integer, ByRef alphae As Double, ByRef alphai As Double)
-        Dim table = DatabaseManager.bk.Item("laminatedstructuretype")
+        Dim table = DatabaseManager.Instance.Item("laminatedstructuretype")
         If table IsNot Nothing Then
             ' Table found
 
@@ -309,8 +309,8 @@ Public Class StructureUserControl
 
     Private Sub NameComboBox_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs) Handles NameComboBox.SelectedIndexChanged
         AllClear()
-        Dim table = DatabaseManager.bk.UserTable("laminatedstructures")
-        Dim table2 = DatabaseManager.bk.UserTable("laminatedstructuresdetails")
+        Dim table = DatabaseManager.Instance.UserTable("laminatedstructures")
+        Dim table2 = DatabaseManager.Instance.UserTable("laminatedstructuresdetails")
         If table IsNot Nothing Then
             ' Get index for sorting and search
             Dim i As Table.Index
@@ -356,7 +356,7 @@ Public Class StructureUserControl
                 While Not i.FilterDataSet.Eof
                     Dim nname As String = ""
 
-                    Dim t = DatabaseManager.bk.Item("namelang")
+                    Dim t = DatabaseManager.Instance.Item("namelang")
                     Dim index As Table.Index
                     index = t.GetIndex("type_typeid", New String() {"type", "typeid"})
                     index.SetFilter(New Object() {"Laminated", i.FilterDataSet.Fields.FieldByName("partid").Value.ToString()})
@@ -397,8 +397,8 @@ Public Class StructureUserControl
     End Sub
 
     Private Sub DeleteRecord(ByVal rid As Integer)
-        Dim t2 As Table = DatabaseManager.bk.UserTable("laminatedstructures")
-        Dim t3 As Table = DatabaseManager.bk.UserTable("laminatedstructuresdetails")
+        Dim t2 As Table = DatabaseManager.Instance.UserTable("laminatedstructures")
+        Dim t3 As Table = DatabaseManager.Instance.UserTable("laminatedstructuresdetails")
 
         'Record törlése
 
@@ -438,8 +438,8 @@ Public Class StructureUserControl
             DeleteRecord(rid)
         End If
 
-        Dim t2 As Table = DatabaseManager.bk.UserTable("laminatedstructures")
-        Dim t3 As Table = DatabaseManager.bk.UserTable("laminatedstructuresdetails")
+        Dim t2 As Table = DatabaseManager.Instance.UserTable("laminatedstructures")
+        Dim t3 As Table = DatabaseManager.Instance.UserTable("laminatedstructuresdetails")
 
         t2.Insert()
         Try
@@ -492,7 +492,7 @@ Public Class StructureUserControl
             End Try
         Next
 
-        FillComboBox(NameComboBox, DatabaseManager.bk.UserTable("laminatedstructures"), "id", Nothing, "name", True)
+        FillComboBox(NameComboBox, DatabaseManager.Instance.UserTable("laminatedstructures"), "id", Nothing, "name", True)
         ' Reselecting the entry may reload it through NameComboBox_SelectedIndexChanged.
         SetComboValue(NameComboBox, rid)
 
@@ -702,7 +702,7 @@ Public Class StructureUserControl
 
         NameComboBox.Text = ""
 
-        FillComboBox(NameComboBox, DatabaseManager.bk.UserTable("laminatedstructures"), "id", Nothing, "name", True)
+        FillComboBox(NameComboBox, DatabaseManager.Instance.UserTable("laminatedstructures"), "id", Nothing, "name", True)
 
 
         SetMode(0)
@@ -714,7 +714,7 @@ Public Class StructureUserControl
 
         ' Only groups belonging to the selected main group are listed. The first one is selected
         ' so the part list follows.
-        FillComboBox(LaminatedGroupComboBox, DatabaseManager.bk.Item("laminatedgroup"), "id", Nothing, "name", False, "", "laminatedmaingroup", New Object() {GetComboValueInt(LaminatedMainGroupComboBox)}, "", True)
+        FillComboBox(LaminatedGroupComboBox, DatabaseManager.Instance.Item("laminatedgroup"), "id", Nothing, "name", False, "", "laminatedmaingroup", New Object() {GetComboValueInt(LaminatedMainGroupComboBox)}, "", True)
 
         If LaminatedGroupComboBox.Items.Count > 0 Then
             LaminatedGroupComboBox.SelectedIndex = 0
@@ -727,7 +727,7 @@ Public Class StructureUserControl
 
         ' Columns come in the order name, thickness, id, thermalfact, which is what
         ' PartListView_MouseDoubleClick indexes.
-        FillListView(PartListView, DatabaseManager.bk.Item("laminated"), "id", {"name", "thickness", "id", "thermalfact"}, True, "Laminated", "laminatedgroup", CStr(GetComboValueInt(LaminatedGroupComboBox)))
+        FillListView(PartListView, DatabaseManager.Instance.Item("laminated"), "id", {"name", "thickness", "id", "thermalfact"}, True, "Laminated", "laminatedgroup", CStr(GetComboValueInt(LaminatedGroupComboBox)))
 
     End Sub
 
@@ -785,7 +785,7 @@ Public Class StructureUserControl
     ''' </summary>
     Public Sub GetThermalRes(ByVal id As Integer, ByVal thickness As Double, ByRef res As Double)
         'csak 1től 5ig közel, nem pontos
-        Dim table = DatabaseManager.bk.Item("laminatedthermalres")
+        Dim table = DatabaseManager.Instance.Item("laminatedthermalres")
         Dim i As Table.Index
         Dim dif As Double
         If table IsNot Nothing Then

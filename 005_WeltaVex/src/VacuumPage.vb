@@ -44,7 +44,7 @@ Public Class VacuumPage
             If ComboBox_VacuumBuildingType.Items.Count = 0 Then
                 ' Fills the list here as well as in OnPageEnter, so a value set before the page is
                 ' entered still finds its item.
-                FormSupport.FillComboBox(ComboBox_VacuumBuildingType, DatabaseManager.bk.CreateDataSet("buildingriskfacttype"), "id", Nothing, "name", True)
+                FormSupport.FillComboBox(ComboBox_VacuumBuildingType, DatabaseManager.Instance.CreateDataSet("buildingriskfacttype"), "id", Nothing, "name", True)
             End If
 
             FormSupport.SetComboValue(ComboBox_VacuumBuildingType, value)
@@ -93,7 +93,7 @@ Public Class VacuumPage
 
             ' Fills the list only when it is empty, so that SetComboValue has items to match.
             If ComboBox_RoofFixMode.Items.Count = 0 Then
-                FormSupport.FillComboBox(ComboBox_RoofFixMode, DatabaseManager.bk.CreateDataSet("FixHold"), "id", "FixHold")
+                FormSupport.FillComboBox(ComboBox_RoofFixMode, DatabaseManager.Instance.CreateDataSet("FixHold"), "id", "FixHold")
             End If
 
             FormSupport.SetComboValue(ComboBox_RoofFixMode, value)
@@ -130,11 +130,11 @@ Public Class VacuumPage
         MyBase.OnPageEnter()
 
         If ComboBox_VacuumBuildingType.Items.Count = 0 Then
-            FormSupport.FillComboBox(ComboBox_VacuumBuildingType, DatabaseManager.bk.CreateDataSet("buildingriskfacttype"), "id", Nothing, "name", True)
+            FormSupport.FillComboBox(ComboBox_VacuumBuildingType, DatabaseManager.Instance.CreateDataSet("buildingriskfacttype"), "id", Nothing, "name", True)
         End If
 
         If ComboBox_RoofFixMode.Items.Count = 0 Then
-            Dim tbl As Table = DatabaseManager.bk.Item("FixHold")
+            Dim tbl As Table = DatabaseManager.Instance.Item("FixHold")
             FormSupport.FillComboBox(ComboBox_RoofFixMode, tbl, "id", "FixHold")
         End If
 
@@ -226,7 +226,7 @@ Public Class VacuumPage
             Dim tbl As Table
             Dim idx As Table.Index
 
-            tbl = DatabaseManager.bk.Item("buildingriskfacttype")
+            tbl = DatabaseManager.Instance.Item("buildingriskfacttype")
             idx = tbl.GetIndex("id", "id")
             ' Filters the building risk table to the row whose id matches the selected item.
             idx.SetFilter(FormSupport.GetComboValueInt(ComboBox_VacuumBuildingType))

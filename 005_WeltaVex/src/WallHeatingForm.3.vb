@@ -273,7 +273,7 @@ Partial Public Class WallHeatingForm
         ComboBox_Diameter.Items.Add(ci)
         Diameter = m_SaveDiameter
 
-        FillComboBox(Me.ComboBox_Cladding, DatabaseManager.Databases("wallmaterial"), "id", Nothing, "name", True)
+        FillComboBox(Me.ComboBox_Cladding, DatabaseManager.Instance("wallmaterial"), "id", Nothing, "name", True)
         Cladding = m_SaveCladding
 
         ' A saved thermal factor of zero or less is ignored, which keeps whatever ThermalFactor

@@ -71,7 +71,7 @@ Partial Public Class WallHeatingForm
         Try
             Dim cid As Integer = GetComboValueInt(Me.ComboBox_Cladding)
 
-            Dim t As Database.Table = Database.DatabaseManager.Tables("wallmaterial")
+            Dim t As Database.Table = Database.DatabaseManager.Instance("wallmaterial")
             Dim idxname As Database.Table.Index = t.GetIndex("id", "id")
             idxname.SetFilter(cid)
             ' Returns 0 when no row matches, the name is Nothing, or the lookup throws.
@@ -93,7 +93,7 @@ Partial Public Class WallHeatingForm
     Private Function GetDryFieldSizeNumber(ByVal tid As String) As String
         Try
 
-            Dim t As Database.Table = Database.DatabaseManager.Tables("drypanel")
+            Dim t As Database.Table = Database.DatabaseManager.Instance("drypanel")
             Dim idxtid As Database.Table.Index = t.GetIndex("typeid", "typeid")
             idxtid.SetFilter(tid)
             If idxtid.FilterDataSet.RecordCount > 0 Then

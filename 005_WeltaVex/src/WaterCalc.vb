@@ -42,7 +42,7 @@ Public Class WaterCalc
     ''' The loop returns on its first pass. With no matching record the function returns 0.
     ''' </summary>
     Private Function getaparam(ByVal id As Integer) As Integer
-        Dim table_BuildingType = DatabaseManager.Tables.Item("buildingtype")
+        Dim table_BuildingType = DatabaseManager.Instance.Item("buildingtype")
         If (table_BuildingType IsNot Nothing) Then
             Dim indextable_BuildingType = table_BuildingType.GetIndex("family", "id")
             indextable_BuildingType.SetFilter(id)
@@ -61,7 +61,7 @@ Public Class WaterCalc
     ''' the hashtables never see a duplicate key.
     ''' </summary>
     Public Sub GetDiameter_Y0_Grad(ByVal f As Integer, ByVal isCold As Boolean, ByRef diameterlist As ArrayList, ByRef parameterlist As Hashtable, ByRef parameterlist2 As Hashtable)
-        Dim table_PipeGraph = DatabaseManager.Tables.Item("pipegraph")
+        Dim table_PipeGraph = DatabaseManager.Instance.Item("pipegraph")
         If (table_PipeGraph IsNot Nothing) Then
             Dim indextable_PipeGraph = table_PipeGraph.GetIndex("family_iscold", "family", "iscold")
             indextable_PipeGraph.SetFilter(f, isCold)

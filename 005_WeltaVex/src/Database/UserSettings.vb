@@ -136,10 +136,10 @@ Module UserSettings
 	''' <param name="name">Имя таблицы</param>
 	''' <returns>Найденная таблица</returns>
 	Private Function GetUserTable(ByVal name As String) As Table
-		Dim t As Table = DatabaseManager.bk.UserTable(name)
+		Dim t As Table = DatabaseManager.Instance.UserTable(name)
 		' A table is created with the group, key and value columns on first access.
 		If (t Is Nothing) Then
-			t = DatabaseManager.bk.AddUserTable(name)
+			t = DatabaseManager.Instance.AddUserTable(name)
 			t.Fields.Add("group", GetType(String))
 			t.Fields.Add("key", GetType(String))
 			t.Fields.Add("value", GetType(Object))

@@ -55,7 +55,7 @@ Namespace Drawing
                     Dim p1 As Objects.PipeSystemConnection = ps(p0.ConnectedIndex)
                     If p1 IsNot Nothing Then
                         If Not p1.Diameter.Equals(p0.Diameter) Then
-                            Dim tbl As Database.Table = WeltaVex.Database.DatabaseManager.DB("coupling")
+                            Dim tbl As Database.Table = WeltaVex.Database.DatabaseManager.Instance("coupling")
                             If tbl Is Nothing Then
                                 Return False
                             End If
@@ -3095,7 +3095,7 @@ connectjump:
                         ' The system lookup is built once and reused for the other connections of
                         ' f.
                         If rs Is Nothing Then
-                            Dim rst As Database.Table = WeltaVex.Database.DatabaseManager.DB(f.TableName.ToLower())
+                            Dim rst As Database.Table = WeltaVex.Database.DatabaseManager.Instance(f.TableName.ToLower())
                             If rst Is Nothing Then
                                 Return False
                             End If
@@ -3111,7 +3111,7 @@ connectjump:
 
                             rs.FilterDataSet.First()
 
-                            Dim syst As Database.Table = WeltaVex.Database.DatabaseManager.DB(f.TableName.ToLower() & ".system")
+                            Dim syst As Database.Table = WeltaVex.Database.DatabaseManager.Instance(f.TableName.ToLower() & ".system")
                             If syst Is Nothing Then
                                 Return False
                             End If
@@ -3383,7 +3383,7 @@ connectjump:
         ''' the table cursor on the match.
         ''' </summary>
         Public Shared Function RoomTypeFromDatabase(ByVal actualroomtype As String) As Integer ' alakítsa át a Dem táblából szedett stringet hozzá tartozó intre
-            Dim RoomTypeTable As Database.Table = WeltaVex.Database.DatabaseManager.DB("roomtype")
+            Dim RoomTypeTable As Database.Table = WeltaVex.Database.DatabaseManager.Instance("roomtype")
             Dim idx As Integer = -1
             If (RoomTypeTable IsNot Nothing) Then
                 RoomTypeTable.First()

@@ -185,7 +185,7 @@ Namespace Drawing
                         ' A connection of another system is accepted if the family allows that
                         ' system. The run then adopts it, and pieces created later read m_System,
                         ' so they use that system.
-                        Dim t As WeltaVex.Database.Table = DatabaseManager.bk("pipefamily_system")
+                        Dim t As WeltaVex.Database.Table = DatabaseManager.Instance("pipefamily_system")
                         If Not t Is Nothing Then
                             Dim i1 As WeltaVex.Database.Table.Index = t.GetIndex("familyid_systemid", "familyid", "systemid")
                             If Not i1 Is Nothing Then
@@ -202,9 +202,9 @@ Namespace Drawing
                     End If
                 Next
 
-                Dim tFamily As WeltaVex.Database.Table = DatabaseManager.bk("pipefamily")
-                Dim tSystem As WeltaVex.Database.Table = DatabaseManager.bk("pipefamily_system")
-                Dim tDiameter As WeltaVex.Database.Table = DatabaseManager.bk("pipefamily_diameter")
+                Dim tFamily As WeltaVex.Database.Table = DatabaseManager.Instance("pipefamily")
+                Dim tSystem As WeltaVex.Database.Table = DatabaseManager.Instance("pipefamily_system")
+                Dim tDiameter As WeltaVex.Database.Table = DatabaseManager.Instance("pipefamily_diameter")
 
                 ' If a lookup table is missing, Nothing is returned with cancel still True.
                 If tFamily Is Nothing Or tSystem Is Nothing Or tDiameter Is Nothing Then
@@ -1318,7 +1318,7 @@ Namespace Drawing
             ''' to 5 when no row matches or the value is null.
             ''' </summary>
             Private Function GetRadiusMult() As Double
-                Dim dt As WeltaVex.Database.Table = DatabaseManager.bk(m_Owner.m_Table)
+                Dim dt As WeltaVex.Database.Table = DatabaseManager.Instance(m_Owner.m_Table)
                 Dim idx As WeltaVex.Database.Table.Index = dt.GetIndex("family_diameter", "family", "diameter")
                 idx.SetFilter(m_Owner.m_Family, m_Owner.m_Diameter)
                 If Not idx.FilterDataSet.RecordCount <= 0 AndAlso Not idx.FilterDataSet.Fields.FieldByName("radiusmult").Value Is Nothing Then

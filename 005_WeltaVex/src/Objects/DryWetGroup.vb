@@ -108,7 +108,7 @@ Public Class DryWetGroup
             ' Looks up the cladding id in the wallmaterial table and returns the localized name of
             ' the matching record.
             Dim Tbl As Database.Table
-            Tbl = Database.DatabaseManager.Tables.Item("wallmaterial")
+            Tbl = Database.DatabaseManager.Instance.Item("wallmaterial")
             If Not Tbl Is Nothing Then
                 Dim id As Database.Table.Index = Tbl.GetIndex("id", "id")
                 id.SetFilter(_cladding)

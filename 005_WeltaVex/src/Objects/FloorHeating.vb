@@ -241,7 +241,7 @@ Public Class FloorHeating
     ''' </summary>
     Protected Function GetInnerDiameter(ByVal f As Integer, ByVal d As String, Optional ByVal tableName As String = "waterpipe") As Double
         Dim ret As Double
-        Dim tbl As WeltaVex.Database.Table = WeltaVex.Database.DatabaseManager.Tables(tableName)
+        Dim tbl As WeltaVex.Database.Table = WeltaVex.Database.DatabaseManager.Instance(tableName)
         If tbl IsNot Nothing Then
             Dim idx As WeltaVex.Database.Table.Index
             idx = tbl.GetIndex("family_diameter", New String() {"family", "diameter"})
@@ -266,7 +266,7 @@ Public Class FloorHeating
     ''' </summary>
     Private Function GetConnectivity() As Integer
         Dim idx As WeltaVex.Database.Table.Index
-        Dim tbl As WeltaVex.Database.Table = WeltaVex.Database.DatabaseManager.Tables("waterpipe")
+        Dim tbl As WeltaVex.Database.Table = WeltaVex.Database.DatabaseManager.Instance("waterpipe")
         idx = tbl.GetIndex("family_diameter", New String() {"family", "diameter"})
         idx.SetFilter(New Object() {Me.Family, Me.Diameter})
         If idx.FilterDataSet.RecordCount > 0 Then
@@ -291,7 +291,7 @@ Public Class FloorHeating
         Get
             Dim idx As WeltaVex.Database.Table.Index
             Dim fieldValue As Object
-            Dim tbl As WeltaVex.Database.Table = WeltaVex.Database.DatabaseManager.Tables("pipedistance")
+            Dim tbl As WeltaVex.Database.Table = WeltaVex.Database.DatabaseManager.Instance("pipedistance")
             idx = tbl.GetIndex("id", "id")
             idx.SetFilter(Me.PipeDistance)
             fieldValue = idx.FilterDataSet.Fields.FieldByName("value").Value

@@ -156,7 +156,7 @@ Public MustInherit Class NonPipe
         m_TypeId = typeId
         ' The table key is the lowercased class name, not TableName. For example, class Valve
         ' reads table "valve".
-        tsz = DatabaseManager.Tables(Me.GetType().Name.ToLower())
+        tsz = DatabaseManager.Instance(Me.GetType().Name.ToLower())
         i = tsz("typeid")
 
         ' The typeid index is built on first use and reused afterwards.

@@ -163,7 +163,7 @@ Public Class Pipe
 
 
 	Public Shared Function GetTable(ByVal f As Integer) As String
-		Dim tb As Database.Table = DatabaseManager.Tables("pipefamily")
+		Dim tb As Database.Table = DatabaseManager.Instance("pipefamily")
 		Dim ind As Database.Table.Index = tb.GetIndex("familyid", "familyid")
 		ind.SetFilter(f)
 		If ind.FilterDataSet.RecordCount > 0 Then
@@ -368,7 +368,7 @@ Public Class Pipe
 	''' missing it returns 0 and leaves innerd untouched.
 	''' </summary>
 	Public Overloads Shared Function GetInnerOuterDiameters(ByVal f As Integer, ByVal d As String, ByVal table As String, ByRef innerd As Double) As Double
-		Dim tb As Database.Table = DatabaseManager.Tables(table)
+		Dim tb As Database.Table = DatabaseManager.Instance(table)
         If tb Is Nothing Then Return 0
 		Dim ind As Database.Table.Index = tb.GetIndex("family_diameter", New String(1) {"family", "diameter"})
 		ind.SetFilter(New Object(1) {f, d})
@@ -406,7 +406,7 @@ Public Class Pipe
 		conn1.Vector = New Geometry.Vector3d(-1, 0, 0)
 		m_Connections.Add(conn1)
 
-		Dim tb As Database.Table = DatabaseManager.Tables(TableName)
+		Dim tb As Database.Table = DatabaseManager.Instance(TableName)
 		' Without the catalogue table, the coupling data and the Inner/OuterDiameter values keep
 		' their earlier values, and so does m_Fixed.
 		If tb Is Nothing Then Exit Sub

@@ -346,7 +346,7 @@ Namespace Objects
         End Function
 
         Private Function GetSiting(ByVal id As Integer) As Object
-            Dim t As WeltaVex.Database.Table = WeltaVex.Database.DatabaseManager.Instance.Table("siting")
+            Dim t As WeltaVex.Database.Table = WeltaVex.Database.DatabaseManager.Instance.Item("siting")
             Dim i As WeltaVex.Database.Table.Index = t.GetIndex("id", "id")
 
             i.SetFilter(id)
@@ -360,7 +360,7 @@ Namespace Objects
 
         Private Function GetSitingSunValue(ByVal id As Integer) As Double
             Try
-                Dim t As WeltaVex.Database.Table = WeltaVex.Database.DatabaseManager.Instance.Table("siting")
+                Dim t As WeltaVex.Database.Table = WeltaVex.Database.DatabaseManager.Instance.Item("siting")
                 Dim i As WeltaVex.Database.Table.Index = t.GetIndex("id", "id")
 
                 i.SetFilter(id)

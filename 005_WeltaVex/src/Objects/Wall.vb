@@ -540,7 +540,7 @@ Namespace Objects
       ' Owner must be an Equipment, otherwise p is Nothing and the table lookup fails.
       Dim p As Equipment = TryCast(Owner, Equipment)
       Dim idx As WeltaVex.Database.Table.Index
-      Dim t As WeltaVex.Database.Table = WeltaVex.Database.DatabaseManager.Tables(p.TableName.ToLower)
+      Dim t As WeltaVex.Database.Table = WeltaVex.Database.DatabaseManager.Instance(p.TableName.ToLower)
       idx = t.GetIndex("typeid", "typeid")
       ' Radiators always read their plan offsets from the catalogue row with type "R1", whatever
       ' their own type. Every other table filters by its own MainTypeId. Under Option Compare Text

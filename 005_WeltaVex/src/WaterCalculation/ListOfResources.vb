@@ -978,7 +978,7 @@ Namespace WaterCalculation
                     If Not Me._fittings_data.ContainsKey(coup) Then
                         Me._fittings_data.Add(coup, New List(Of String))
                         Me._fittings_data(coup).Add(SoilCalc.GetFamilyName(psr.PipeSystem.Family))
-                        Me._fittings_data(coup).Add(CStr(DatabaseManager.bk.GetTypeNameById(coup)))
+                        Me._fittings_data(coup).Add(CStr(DatabaseManager.Instance.GetTypeNameById(coup)))
                         Me._fittings_data(coup).Add(longpipe.Diameter)
                         Me._fittings_data(coup).Add(longpipe.Diameter)
                         Me._fittings_data(coup).Add("")
@@ -1216,7 +1216,7 @@ Namespace WaterCalculation
                                     If Not Me._fittings_data.ContainsKey(coup) Then
                                         Me._fittings_data.Add(coup, New List(Of String))
                                         Me._fittings_data(coup).Add(SoilCalc.GetFamilyName(dryg.Family))
-                                        Me._fittings_data(coup).Add(CStr(DatabaseManager.bk.GetTypeNameById(coup)))
+                                        Me._fittings_data(coup).Add(CStr(DatabaseManager.Instance.GetTypeNameById(coup)))
                                         Me._fittings_data(coup).Add("10")
                                         Me._fittings_data(coup).Add("10")
                                         Me._fittings_data(coup).Add("")
@@ -1320,7 +1320,7 @@ Namespace WaterCalculation
                                 If Not Me._fittings_data.ContainsKey(coup) Then
                                     Me._fittings_data.Add(coup, New List(Of String))
                                     Me._fittings_data(coup).Add(SoilCalc.GetFamilyName(dwg.Family))
-                                    Me._fittings_data(coup).Add(CStr(DatabaseManager.bk.GetTypeNameById(coup)))
+                                    Me._fittings_data(coup).Add(CStr(DatabaseManager.Instance.GetTypeNameById(coup)))
                                     Me._fittings_data(coup).Add("10")
                                     Me._fittings_data(coup).Add(dwg.Diameter)
                                     Me._fittings_data(coup).Add("")
@@ -1351,7 +1351,7 @@ Namespace WaterCalculation
                                 If Not Me._fittings_data.ContainsKey(fittingboxTypeId) Then
                                     Me._fittings_data.Add(fittingboxTypeId, New List(Of String))
                                     Me._fittings_data(fittingboxTypeId).Add(SoilCalc.GetFamilyName(dwg.Family))
-                                    Me._fittings_data(fittingboxTypeId).Add(CStr(DatabaseManager.bk.GetTypeNameById(fittingboxTypeId)))
+                                    Me._fittings_data(fittingboxTypeId).Add(CStr(DatabaseManager.Instance.GetTypeNameById(fittingboxTypeId)))
                                     Me._fittings_data(fittingboxTypeId).Add(pipe_diameter)
                                     Me._fittings_data(fittingboxTypeId).Add("10")
                                     Me._fittings_data(fittingboxTypeId).Add(pipe_diameter)
@@ -1392,7 +1392,7 @@ Namespace WaterCalculation
                             If Not _fittings_data.ContainsKey(fitting.TypeId) Then
                                 Me._fittings_data.Add(fitting.TypeId, New List(Of String))
                                 Me._fittings_data(fitting.TypeId).Add(SoilCalc.GetFamilyName(DirectCast(wr.PipeSystem, Fitting).Family))
-                                Dim type_name As String = CStr(DatabaseManager.bk.GetTypeNameById(fitting.TypeId))
+                                Dim type_name As String = CStr(DatabaseManager.Instance.GetTypeNameById(fitting.TypeId))
                                 Me._fittings_data(fitting.TypeId).Add(type_name)
                                 For i As Integer = 0 To fitting.ConnectionCount - 1
                                     If i < 3 Then
@@ -1785,7 +1785,7 @@ Namespace WaterCalculation
             Try
                 Dim tblpipes As WeltaVex.Database.Table
                 Dim indexpipes As WeltaVex.Database.Table.Index
-                tblpipes = DatabaseManager.bk(tablename)
+                tblpipes = DatabaseManager.Instance(tablename)
 
                 If Not tblpipes Is Nothing Then
                     indexpipes = tblpipes.GetIndex("id", "id")
@@ -1905,7 +1905,7 @@ Namespace WaterCalculation
         Private Function GetFixingMode(ByVal id As Integer) As String
             Dim tbl As WeltaVex.Database.Table = Nothing
 
-            tbl = DatabaseManager.bk("fixingmode")
+            tbl = DatabaseManager.Instance("fixingmode")
 
             If Not tbl Is Nothing Then
                 Dim index As WeltaVex.Database.Table.Index = tbl.GetIndex("id", "id")
@@ -1932,7 +1932,7 @@ Namespace WaterCalculation
 
             Dim _tbl As WeltaVex.Database.Table = Nothing
 
-            _tbl = DatabaseManager.bk("pipetypeids")
+            _tbl = DatabaseManager.Instance("pipetypeids")
 
             If Not _tbl Is Nothing Then
 
@@ -1975,7 +1975,7 @@ Namespace WaterCalculation
         Private Function GetFastening(ByVal f As Integer) As String
             Dim _tbl As WeltaVex.Database.Table = Nothing
 
-            _tbl = DatabaseManager.bk("fastening")
+            _tbl = DatabaseManager.Instance("fastening")
 
             If Not _tbl Is Nothing Then
 
@@ -2012,7 +2012,7 @@ Namespace WaterCalculation
         Private Function GetEuroconus(ByVal f As Integer, ByVal d As String) As String
             Dim _tbl As WeltaVex.Database.Table = Nothing
 
-            _tbl = DatabaseManager.bk("euroconus")
+            _tbl = DatabaseManager.Instance("euroconus")
 
             If Not _tbl Is Nothing Then
 
