@@ -570,9 +570,9 @@ Public Class DocumentReplacer
                             ' The group's list holds pairs, parameter then room name: one pair
                             ' per distinct parameter, keeping the first room. Example:
                             ' parameters A, A, B give [A, room of first A, B, room of B].
-                            If wr IsNot Nothing AndAlso Not Objects_Properties.Item(nps).Contains(DirectCast(wr, DryWetField).Parameter(doc)) Then
+                            If wr IsNot Nothing AndAlso Not Objects_Properties.Item(nps).Contains(DirectCast(wr, DryWetField).RoomNumber(doc)) Then
 
-                                Objects_Properties.Item(nps).Add(DirectCast(wr, DryWetField).Parameter(doc))
+                                Objects_Properties.Item(nps).Add(DirectCast(wr, DryWetField).RoomNumber(doc))
                                 Objects_Properties.Item(nps).Add(DirectCast(wr, DryWetField).RoomName(doc))
 
                             End If
