@@ -13,6 +13,7 @@ Namespace Objects
         ReadOnly Property Get_Handle_I() As Handle
         ReadOnly Property Get_Conns_I() As List(Of PipeSystemConnection)
         ReadOnly Property ConnectionCount_I() As Integer
+        ReadOnly Property Family() As Integer
     End Interface
 
     ''' <summary>

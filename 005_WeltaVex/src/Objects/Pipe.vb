@@ -357,7 +357,7 @@ Public Class Pipe
 		End Get
 	End Property
 
-	Public Shadows ReadOnly Property Family() As Integer
+	Public Shadows ReadOnly Property Family() As Integer Implements ILabelable.Family
 		Get
 			Return MyBase.Family
 		End Get
