@@ -29,6 +29,32 @@ Public Class Calculations
     End Function
 
     ''' <summary>
+    ''' Volume flow [l/s] that carries power [W] between the supply and return temperatures, as
+    ''' FloorHeating.Flow computes it. The industrial floor heating passes flow mode 1 (l/s).
+    ''' </summary>
+    Public Shared Function CalcFlow(ByVal power As Double, ByVal specificHeat As Double, ByVal supplyTemp As Double, ByVal returnTemp As Double, ByVal density As Double, ByVal flowMode As Integer) As Double
+        Return power * 1000 / (specificHeat * (supplyTemp - returnTemp) * density)
+    End Function
+
+    ''' <summary>
+    ''' Friction loss of one register: the flow [l/s] through the inner diameter along the length
+    ''' [m] shared out among the registers, as the dry and wet groups count it.
+    ''' </summary>
+    Public Shared Function Pressuredrop_calc_direct(ByVal flow As Double, ByVal ttable As TemperatureTable, ByVal supplyTemp As Double, ByVal returnTemp As Double, ByVal innerDiameter As Double, ByVal registerCount As Integer, ByVal length As Double) As Double
+        Return PipePressureCalc(flow, innerDiameter, length * 1000 / registerCount, ttable)
+    End Function
+
+    ''' <summary>
+    ''' Equivalent pipe lengths (zeta * D / lambda, lambda 0.025) of the fittings the material list
+    ''' counts for an industrial soil heating. Key: the base line [mm], its two elbows (zeta 1.0)
+    ''' and the run of two tees per register (zeta 0.5). Value: the registers [m], the branches of
+    ''' those tees (zeta 1.5).
+    ''' </summary>
+    Public Shared Function Pressuredrop_calc_fittings_industrial_heating(ByVal baseDiameter As Double, ByVal diameter As Double, ByVal registerCount As Integer) As KeyValuePair(Of Double, Double)
+        Return New KeyValuePair(Of Double, Double)((2 * 1.0 + 2 * registerCount * 0.5) * baseDiameter / 0.025, 2 * registerCount * 1.5 * diameter / 0.025 / 1000)
+    End Function
+
+    ''' <summary>
     ''' Loads the diameters of family f into mainlist(f), and each inner diameter into
     ''' paramlist(f)(dn)(0). It runs only when mainlist lacks f, so each family is read once per
     ''' dictionary pair.
