@@ -262,6 +262,17 @@ Namespace Objects
 #Region "Methods"
 
         ''' <summary>
+        ''' Takes the placed soil heating block as this object's entity, as FloorHeating.SetBlock
+        ''' does with a block reference.
+        ''' </summary>
+        Public Sub SetIndustrialSoilBlock(ByVal h As Autodesk.AutoCAD.DatabaseServices.Handle, ByVal position As Autodesk.AutoCAD.Geometry.Point3d, ByVal normal As Autodesk.AutoCAD.Geometry.Vector3d, ByVal rotation As Double)
+            Me.m_Handle = h
+            Me.SetValue("Position", position)
+            Me.SetValue("Normal", normal)
+            Me.SetValue("Rotation", rotation)
+        End Sub
+
+        ''' <summary>
         ''' Copies the form state through SetValue, one name at a time. HeatingPower,
         ''' HeatingPowerPerArea and AverageTemperature are taken from the form as they are, not
         ''' recomputed. BaseLineLength is not set here and keeps its current value, which is 0 on a
