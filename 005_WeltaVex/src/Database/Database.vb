@@ -625,6 +625,106 @@ Namespace Database
     End Class
 #End Region
 
+#Region "Rekord puffer"
+    ''' <summary>
+    ''' One record: the values by field name (the case of the name does not matter). RecordID is
+    ''' unique in the running program and is not written to the stream, so a loaded record gets a
+    ''' new one. Copy keeps the RecordID, so the indexes find the record an Edit snapshot stands for.
+    ''' </summary>
+    <Serializable()> Public Class RecordBuffer
+        Private Shared s_LastID As Integer = 0
+        <NonSerialized()> Private m_RecordID As Integer = 0
+        Private m_Values As New Dictionary(Of String, Object)(StringComparer.OrdinalIgnoreCase)
+
+        'Mező értéke (hiányzó mező: Nothing)
+        Default Public Property Item(ByVal name As String) As Object
+            Get
+                Dim v As Object = Nothing
+                m_Values.TryGetValue(name, v)
+                Return (v)
+            End Get
+            Set(ByVal value As Object)
+                m_Values(name) = value
+            End Set
+        End Property
+
+        'Mező név és érték párja
+        Public ReadOnly Property Fields(ByVal name As String) As KeyValuePair(Of String, Object)
+            Get
+                Return (New KeyValuePair(Of String, Object)(name, Item(name)))
+            End Get
+        End Property
+
+        'Rekord azonosító
+        Public ReadOnly Property RecordID() As Integer
+            Get
+                If m_RecordID = 0 Then m_RecordID = Threading.Interlocked.Increment(s_LastID)
+                Return (m_RecordID)
+            End Get
+        End Property
+
+        'Másolat
+        Public Function Copy() As RecordBuffer
+            Dim rb As New RecordBuffer
+            rb.m_RecordID = RecordID
+            For Each kv As KeyValuePair(Of String, Object) In m_Values
+                rb.m_Values.Add(kv.Key, kv.Value)
+            Next
+            Return (rb)
+        End Function
+    End Class
+#End Region
+
+    'Adatbázis hibák őse
+    Public Class DBException
+        Inherits Exception
+        Public Sub New(ByVal message As String)
+            MyBase.New(message)
+        End Sub
+    End Class
+
+    Public Class EDataSetNotOpened
+        Inherits DBException
+        Public Sub New()
+            MyBase.New("Az adathalmaz nincs megnyitva!")
+        End Sub
+    End Class
+
+    Public Class EDataSetNotBrowse
+        Inherits DBException
+        Public Sub New()
+            MyBase.New("Az adathalmaz nem tallózó állapotban van!")
+        End Sub
+    End Class
+
+    Public Class EDataSetCanNotModifying
+        Inherits DBException
+        Public Sub New()
+            MyBase.New("Az adathalmaz nincs szerkesztő vagy beszúró állapotban!")
+        End Sub
+    End Class
+
+    Public Class EDataSetNoRecordForEdit
+        Inherits DBException
+        Public Sub New()
+            MyBase.New("Nincs szerkeszthető rekord!")
+        End Sub
+    End Class
+
+    Public Class ECanNotModifyReadOnlyDataset
+        Inherits DBException
+        Public Sub New()
+            MyBase.New("Az adathalmaz csak olvasható!")
+        End Sub
+    End Class
+
+    Public Class EFieldMustHaveValue
+        Inherits DBException
+        Public Sub New(ByVal name As String)
+            MyBase.New(String.Format("A mezőnek ({0:G}) értéket kell kapnia!", name))
+        End Sub
+    End Class
+
     Public Class EDataSetIsNothing
         Inherits DBException
         Public Sub New()

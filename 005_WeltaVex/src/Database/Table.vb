@@ -101,7 +101,7 @@ Public Class Table
         ''' values are cleared and Filtered becomes False, but the view stays as a new, empty data
         ''' set. With an empty tree, Filtered is True and the view is empty.
         ''' </summary>
-        Public Sub SetFilter(ByVal values() As Object)
+        Public Sub SetFilter(ByVal ParamArray values() As Object)
             m_FilterValues = values
             CreateFilterDataset()
             If Not (m_ParentNode Is Nothing) Then
@@ -303,6 +303,10 @@ Public Class Table
                 For i As Integer = 0 To ds.DomainFieldCount - 1
                     AddDomainField(ds(i))
                 Next
+            End Sub
+
+            Public Sub JumpRecord(ByVal No As Integer)
+                GotoRecord(No)
             End Sub
 
             Friend Sub AddRecord(ByVal rb As RecordBuffer)
@@ -540,7 +544,7 @@ Public Class Table
         End Get
     End Property
 
-    Public Function GetIndex(ByVal name As String, ByVal fields() As String) As Index
+    Public Function GetIndex(ByVal name As String, ByVal ParamArray fields() As String) As Index
         Return GetIndex(name, fields, Nothing)
     End Function
 
