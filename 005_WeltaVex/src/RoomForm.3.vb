@@ -352,7 +352,7 @@ Partial Public Class RoomForm
             End If
         End If
     End Sub
-    Private Sub TextBox_Roof_Validating(sender As Object, e As CancelEventArgs)
+    Private Sub TextBox_Roof_Validating(sender As Object, e As CancelEventArgs) Handles TextBox_Roof.Validating
         ErrorProvider.Clear()
         If TextBox_Roof.Enabled Then
             If Not CheckTextBoxInteger(ErrorProvider, TextBox_Roof, "Az értéknek egész számnak kell lennie", False) Then
@@ -361,7 +361,7 @@ Partial Public Class RoomForm
             End If
         End If
     End Sub
-    Private Sub CheckBox_Beside_CheckedChanged(sender As Object, e As EventArgs)
+    Private Sub CheckBox_Beside_CheckedChanged(sender As Object, e As EventArgs) Handles CheckBox_Beside.CheckedChanged
         If Not m_Updating Then
             If WallListView.SelectedIndices.Count > 0 Then
                 Dim widx As Integer = WallListView.SelectedIndices(0)
@@ -383,7 +383,7 @@ Partial Public Class RoomForm
             TextBox_Beside.Enabled = True
         End If
     End Sub
-    Private Sub TextBox_Beside_Validating(sender As Object, e As CancelEventArgs)
+    Private Sub TextBox_Beside_Validating(sender As Object, e As CancelEventArgs) Handles TextBox_Beside.Validating
         ErrorProvider.Clear()
         If TextBox_Beside.Enabled Then
             If Not CheckTextBoxInteger(ErrorProvider, TextBox_Beside, "Az értéknek egész számnak kell lennie", False) Then
@@ -434,7 +434,7 @@ Partial Public Class RoomForm
         Return -1
     End Function
 
-    Private Sub TextBox_Beside_TextChanged(sender As Object, e As EventArgs)
+    Private Sub TextBox_Beside_TextChanged(sender As Object, e As EventArgs) Handles TextBox_Beside.TextChanged
         If Not m_Updating Then
             If WallListView.SelectedIndices.Count > 0 Then
                 Dim widx As Integer = WallListView.SelectedIndices(0)
@@ -473,7 +473,7 @@ Partial Public Class RoomForm
             End If
         End If
     End Function
-    Private Sub LaminatedStructureButton_Click(sender As Object, e As EventArgs)
+    Private Sub LaminatedStructureButton_Click(sender As Object, e As EventArgs) Handles LaminatedStructureButton.Click
         Dim form As New LaminatedForm
         ShowModal(form, True)
         ' Rebuilt after the dialog closes, so the combo lists the structures as they stand at that
@@ -483,7 +483,7 @@ Partial Public Class RoomForm
         FillComboBox(Me.LaminatedComboBox, ds, "id", "", "name", False, "", "walltype", New Object() {1, 2}, "", True)
     End Sub
 
-    Private Sub OpeningButton_Click(sender As Object, e As EventArgs)
+    Private Sub OpeningButton_Click(sender As Object, e As EventArgs) Handles OpeningButton.Click
         Dim form As New OpeningForm
         ShowModal(form, True)
         If WallListView.SelectedIndices.Count > 0 Then
@@ -494,7 +494,7 @@ Partial Public Class RoomForm
         End If
     End Sub
 
-    Private Sub OpeningComboBox_SelectedIndexChanged(sender As Object, e As EventArgs)
+    Private Sub OpeningComboBox_SelectedIndexChanged(sender As Object, e As EventArgs) Handles OpeningComboBox.SelectedIndexChanged
         If Not m_Updating Then
             If WallListView.SelectedIndices.Count > 0 Then
                 If OpeningListView.SelectedIndices.Count > 0 Then
@@ -578,7 +578,7 @@ Partial Public Class RoomForm
             Return ""
         End Try
     End Function
-    Private Sub FloorHeightTextBox_Validating(sender As Object, e As CancelEventArgs)
+    Private Sub FloorHeightTextBox_Validating(sender As Object, e As CancelEventArgs) Handles FloorHeightTextBox.Validating
         ErrorProvider.Clear()
         If Not CheckTextBoxDouble(ErrorProvider, FloorHeightTextBox, "Az értéknek pozitív számnak kell lennie", True, 0, "") Then
             FloorHeightTextBox.Select()
@@ -586,7 +586,7 @@ Partial Public Class RoomForm
         End If
     End Sub
 
-    Private Sub FloorHeightTextBox_TextChanged(sender As Object, e As EventArgs)
+    Private Sub FloorHeightTextBox_TextChanged(sender As Object, e As EventArgs) Handles FloorHeightTextBox.TextChanged
         If Not Me.m_Updating Then
             If WallListView.SelectedIndices.Count > 0 Then
                 Dim idx As Integer = WallListView.SelectedIndices(0)
@@ -615,7 +615,7 @@ Partial Public Class RoomForm
         RoofU = GetU(GetComboValueInt(RoofComboBox))
     End Sub
 
-    Private Sub InclinationTextBox_Validating(sender As Object, e As CancelEventArgs)
+    Private Sub InclinationTextBox_Validating(sender As Object, e As CancelEventArgs) Handles InclinationTextBox.Validating
         ErrorProvider.Clear()
         If Not CheckTextBoxInteger(ErrorProvider, InclinationTextBox, "Az értéknek pozitív egész számnak kell lennie (0-180)", True) Then
             InclinationTextBox.Select()
@@ -630,7 +630,7 @@ Partial Public Class RoomForm
         End If
     End Sub
 
-    Private Sub InclinationTextBox_TextChanged(sender As Object, e As EventArgs)
+    Private Sub InclinationTextBox_TextChanged(sender As Object, e As EventArgs) Handles InclinationTextBox.TextChanged
         If Not m_Updating Then
             If WallListView.SelectedIndices.Count > 0 Then
                 Dim idx As Integer = WallListView.SelectedIndices(0)
@@ -647,7 +647,7 @@ Partial Public Class RoomForm
             End If
         End If
     End Sub
-    Private Sub PieceTextBox_Validating(sender As Object, e As CancelEventArgs)
+    Private Sub PieceTextBox_Validating(sender As Object, e As CancelEventArgs) Handles PieceTextBox.Validating
         ErrorProvider.Clear()
         If Not CheckTextBoxInteger(ErrorProvider, PieceTextBox, "Az értéknek pozitív egész számnak kell lennie", True) Then
             PieceTextBox.Select()

@@ -109,7 +109,7 @@ Partial Public Class RoomForm
 
     End Sub
 
-    Private Sub OkButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub OkButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OkButton.Click
 
     End Sub
 
@@ -160,7 +160,7 @@ Partial Public Class RoomForm
         End Try
     End Sub
 
-    Private Sub FiltrationPersonTextBox_Validating(ByVal sender As System.Object, ByVal e As System.ComponentModel.CancelEventArgs)
+    Private Sub FiltrationPersonTextBox_Validating(ByVal sender As System.Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles FiltrationPersonTextBox.Validating
         ' Clears every error on the shared provider, not only this box's.
         ErrorProvider.Clear()
         If CheckTextBoxInteger(ErrorProvider, FiltrationPersonTextBox, "Az értéknek pozitív egész számnak kell lennie", True) = False Then
@@ -174,7 +174,7 @@ Partial Public Class RoomForm
 
     End Sub
 
-    Private Sub HeatLoadValidating(ByVal sender As System.Object, ByVal e As System.ComponentModel.CancelEventArgs)
+    Private Sub HeatLoadValidating(ByVal sender As System.Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles txtHeatLoad.Validating
 
         ErrorProvider.Clear()
         If CheckTextBoxInteger(ErrorProvider, txtHeatLoad, "Az értéknek pozitív egész számnak kell lennie", True) = False Then
@@ -183,7 +183,7 @@ Partial Public Class RoomForm
         End If
     End Sub
 
-    Private Sub TextBox_CoolingTemp_Validating(ByVal sender As System.Object, ByVal e As System.ComponentModel.CancelEventArgs)
+    Private Sub TextBox_CoolingTemp_Validating(ByVal sender As System.Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles TextBox_CoolingTemp.Validating
 
         ErrorProvider.Clear()
         If CheckTextBoxInteger(ErrorProvider, TextBox_CoolingTemp, "Az értéknek pozitív egész számnak kell lennie", True) = False Then
