@@ -20,7 +20,7 @@ Public Class FittingUserControl
 
     Public Overrides Sub Initialize(ByVal form As EQFittingBaseForm, ByVal t As Type)
         MyBase.Initialize(form, t)
-        FormSupport.FillComboBox(SystemComboBox, Database.DatabaseManager.bk("system"), "id", Nothing, "name")
+        FormSupport.FillComboBox(SystemComboBox, Database.DatabaseManager.Instance("system"), "id", Nothing, "name")
         FormSupport.SetComboValue(SystemComboBox, SaveSystem)
     End Sub
 

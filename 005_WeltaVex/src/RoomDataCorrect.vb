@@ -19,7 +19,7 @@ Public Class RoomDataCorrect
     ''' Fills the controls from the number and name set before; the room type is selected on load.
     ''' </summary>
     Public Sub Initialize()
-        FormSupport.FillComboBox(TypeComboBox, DatabaseManager.bk("roomtype"), "id", Nothing, "name", True)
+        FormSupport.FillComboBox(TypeComboBox, DatabaseManager.Instance("roomtype"), "id", Nothing, "name", True)
         NumberTextBox.Text = RoomDataCorrect_RoomNumber
         NameTextBox.Text = RoomDataCorrect_RoomName
         FloorTemperatureTextBox.Text = RoomDataCorrect_FloorTemperature
