@@ -267,7 +267,7 @@ Public Class LevelHeights
         If FamilyComboBox.SelectedIndex <> -1 Then
             Dim tIndex As Database.Table.Index
             With Database.DatabaseManager.Instance
-                Dim t1 As Database.Table = .TableWithAdd("pipefamily_diameter")
+                Dim t1 As Database.Table = .Item("pipefamily_diameter")
                 tIndex = t1.GetIndex("familyid", "familyid")
             End With
             tIndex.SetFilter(FormSupport.GetComboValue(FamilyComboBox))
@@ -279,7 +279,7 @@ Public Class LevelHeights
         If FamilyComboBox.SelectedIndex <> -1 Then
             Dim tIndex1 As Database.Table.Index
             With Database.DatabaseManager.Instance
-                Dim t1 As Database.Table = .TableWithAdd("pipefamily_system")
+                Dim t1 As Database.Table = .Item("pipefamily_system")
                 tIndex1 = t1.GetIndex("familyid", "familyid")
             End With
             tIndex1.SetFilter(FormSupport.GetComboValue(FamilyComboBox))
