@@ -475,7 +475,7 @@ Partial Public Class RoomForm
     End Function
     Private Sub LaminatedStructureButton_Click(sender As Object, e As EventArgs) Handles LaminatedStructureButton.Click
         Dim form As New LaminatedForm
-        ShowModal(form, True)
+        Base.ShowModal(form, True)
         ' Rebuilt after the dialog closes, so the combo lists the structures as they stand at that
         ' point. Each structure is joined by type to laminatedstructuretype to get its walltype.
         Dim ds As Database.DataSet = DatabaseSupport.Join(DatabaseManager.Instance.UserTable("laminatedstructures"), "type", New String() {"*"},
@@ -485,7 +485,7 @@ Partial Public Class RoomForm
 
     Private Sub OpeningButton_Click(sender As Object, e As EventArgs) Handles OpeningButton.Click
         Dim form As New OpeningForm
-        ShowModal(form, True)
+        Base.ShowModal(form, True)
         If WallListView.SelectedIndices.Count > 0 Then
             Dim widx As Integer = WallListView.SelectedIndices(0)
             Dim wtag As Integer = WallListView.Items(widx).Tag
