@@ -627,13 +627,14 @@ Namespace Database
 
 #Region "Rekord puffer"
     ''' <summary>
-    ''' One record: the values by field name (the case of the name does not matter). RecordID is
-    ''' unique in the running program and is not written to the stream, so a loaded record gets a
-    ''' new one. Copy keeps the RecordID, so the indexes find the record an Edit snapshot stands for.
+    ''' One record: the values by field name (the case of the name does not matter). RecordID is the
+    ''' record's number in its table: a catalogue row gets its row number from the loader (child
+    ''' tables refer to it in "rec_no"), a new record the next free number. Copy keeps the RecordID,
+    ''' so the indexes find the record an Edit snapshot stands for.
     ''' </summary>
     <Serializable()> Public Class RecordBuffer
         Private Shared s_LastID As Integer = 0
-        <NonSerialized()> Private m_RecordID As Integer = 0
+        Private m_RecordID As Integer = 0
         Private m_Values As New Dictionary(Of String, Object)(StringComparer.OrdinalIgnoreCase)
 
         'Mező értéke (hiányzó mező: Nothing)
@@ -656,12 +657,21 @@ Namespace Database
         End Property
 
         'Rekord azonosító
-        Public ReadOnly Property RecordID() As Integer
+        Public Property RecordID() As Integer
             Get
                 If m_RecordID = 0 Then m_RecordID = Threading.Interlocked.Increment(s_LastID)
                 Return (m_RecordID)
             End Get
+            Friend Set(ByVal value As Integer)
+                m_RecordID = value
+                If s_LastID < value Then s_LastID = value
+            End Set
         End Property
+
+        'Betöltés után a következő új rekord száma a betöltöttek fölött marad
+        <System.Runtime.Serialization.OnDeserialized()> Private Sub Deserialized(ByVal context As System.Runtime.Serialization.StreamingContext)
+            If s_LastID < m_RecordID Then s_LastID = m_RecordID
+        End Sub
 
         'Másolat
         Public Function Copy() As RecordBuffer

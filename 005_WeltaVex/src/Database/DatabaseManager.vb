@@ -6,7 +6,9 @@ Namespace Database
     ''' catalogue table from the Catalogue folder next to the plug-in: one file per table, named
     ''' after the table, with a header line of "field:Type" cells (Type is a System type name:
     ''' Int32, Double, String, Boolean) and one line per record, cells separated by ";" and numbers
-    ''' written with a decimal point. An empty cell is Nothing.
+    ''' written with a decimal point. An empty cell is Nothing. The n-th record of a file gets
+    ''' RecordID n, which the "rec_no" field of a child table (such as "connectivity.connid" or
+    ''' "coupling.system") refers to.
     ''' User tables (usersettings_*, laminatedstructures, laminatedstructuresdetails, openings) are
     ''' written by SerializeUserTables with the tables' own serialization into UserFolder, one
     ''' "name.bin" a table, and read back by the first Deserialize. A user table that has no such
@@ -175,10 +177,13 @@ Namespace Database
                 t.Fields.Add(p(0).Trim, Type.GetType("System." & p(1).Trim, True))
             Next
             t.Open()
+            Dim n As Integer = 0
             For r As Integer = 1 To lines.Length - 1
                 If lines(r).Trim = "" Then Continue For
                 Dim cells() As String = lines(r).Split(";"c)
                 t.Insert()
+                n += 1
+                t.RecordBuffer.RecordID = n
                 For i As Integer = 0 To Math.Min(cells.Length, head.Length) - 1
                     If cells(i) <> "" Then
                         Dim f As Field = t.Fields(i)

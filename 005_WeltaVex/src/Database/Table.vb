@@ -598,6 +598,17 @@ Public Class Table
         Next
     End Sub
 
+    Protected Overrides Sub BeforeCancel()
+        ' Cancel of an Edit puts the snapshot in place of the live record, which the indexes hold:
+        ' they get the snapshot too (found under its own values, by the RecordID both share).
+        If State = DataSetState.Edit Then
+            For Each idx As Index In m_Indexes.Values
+                idx.RemoveElement(m_StoreRecord, refresh:=False)
+                idx.InsertElement(m_StoreRecord)
+            Next
+        End If
+    End Sub
+
     Protected Overrides Sub BeforeDelete()
         For Each idx As Index In m_Indexes.Values
             ' The view is not rebuilt here, so an open filter view keeps the deleted row until the
