@@ -66,12 +66,12 @@ Public Class CatalogueTests
     Public Sub CancelledEditThroughAFilterLeavesTableAndIndexAsTheyWere()
         Dim t As Table = Start(NewFolder())("roomtype")
         Dim idx As Table.Index = t.GetIndex("id", "id")
-        idx.SetFilter(4)
+        idx.SetFilter(3)
         idx.FilterDataSet.First()
         idx.FilterDataSet.Edit()
         idx.FilterDataSet.Fields.FieldByName("temperature").Value = 30.0
         idx.FilterDataSet.Cancel()
-        idx.SetFilter(4)
+        idx.SetFilter(3)
         Assert.Equal(24.0, idx.FilterDataSet.Fields.FieldByName("temperature").Value)
         Assert.Equal(DataSetBase.DataSetState.Browse, t.State)
     End Sub
