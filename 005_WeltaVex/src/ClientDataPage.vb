@@ -91,7 +91,7 @@ Public Class ClientDataPage
             ' SetComboValue needs the list filled first, and this setter can run from Read before
             ' Load or OnPageEnter has filled it.
             If tbCountry.Items.Count = 0 Then
-                FillComboBox(tbCountry, bk("countries"), "id", , "name")
+                FillComboBox(tbCountry, DatabaseManager.Instance("countries"), "id", , "name")
             End If
             SetComboValue(tbCountry, value)
         End Set
@@ -161,7 +161,7 @@ Public Class ClientDataPage
         PathLabel.Text = "Projekt útvonal:"
         DescriptionLabel.Text = "Leírás:"
         '----- initialize fields suggestions
-        If tbCountry.Items.Count = 0 Then FillComboBox(tbCountry, bk("countries"), "id", , "name")
+        If tbCountry.Items.Count = 0 Then FillComboBox(tbCountry, DatabaseManager.Instance("countries"), "id", , "name")
     End Sub
 
     Private Sub ProjectPathButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ProjectPathButton.Click
@@ -174,7 +174,7 @@ Public Class ClientDataPage
 
     Friend Overrides Sub OnPageEnter()
         MyBase.OnPageEnter()
-        If tbCountry.Items.Count = 0 Then FillComboBox(tbCountry, bk("countries"), "id", , "name")
+        If tbCountry.Items.Count = 0 Then FillComboBox(tbCountry, DatabaseManager.Instance("countries"), "id", , "name")
     End Sub
 
     ''' <summary>
