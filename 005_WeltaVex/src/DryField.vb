@@ -9,6 +9,14 @@ Imports Autodesk.AutoCAD.Geometry
 ''' </summary>
 Public MustInherit Class DryField
   Inherits WeltaVex.DryWetField
+
+  ''' <summary>
+  ''' Dry panel kinds for the pipe length; NotSet counts the length from the spacing alone.
+  ''' </summary>
+  Public Enum PanelTypeEnum
+    NotSet = 0
+  End Enum
+
 #Region " Private variables "
   Private _area As Double
   Private _pipeLength As Integer

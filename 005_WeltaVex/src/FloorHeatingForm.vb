@@ -14,6 +14,17 @@ Imports WeltaVex.Drawing
 Public Class FloorHeatingForm
 
     ''' <summary>
+    ''' The industrial floor heating kinds IndustrialFloorHeatingForm offers; Invalid when it was
+    ''' not accepted.
+    ''' </summary>
+    Public Enum eFloorHeatingType
+        Invalid = -1
+        Industrial_Wet
+        Industrial_Dry
+        Industrial_Soil
+    End Enum
+
+    ''' <summary>
     ''' These are shared, so the last accepted choices carry over to every later instance of the
     ''' dialog for the life of the process.
     ''' </summary>

@@ -21,7 +21,7 @@ Public Class FloorHeatingSchedule
 				Sheets.Start()
 				Try
 					For Each levelname As String In Sheets.Sheets
-						Dim s As DrawingReplacer = Sheets.Item(levelname)
+						Dim s As Autodesk.AutoCAD.ApplicationServices.Document = Sheets(levelname)
 						Pipe.JoinPipes(s)
 					Next
 					

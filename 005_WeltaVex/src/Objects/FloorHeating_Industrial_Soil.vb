@@ -337,7 +337,7 @@ Namespace Objects
 
             ' Pipe length is refreshed from area and spacing on every call, before the power. The
             ' pressure drop later reads this length.
-            m_PipeLength = CalculatePipeLength(Area, PipeDistance, PanelTypeEnum.NotSet)
+            m_PipeLength = CalculatePipeLength(Area, PipeDistance, DryField.PanelTypeEnum.NotSet)
 
             ' Cleared first so that an exception in the calculation below does not leave the old
             ' power in place.

@@ -22,6 +22,15 @@ Namespace Objects
         Inherits Wrapper
         Implements IListBackDoorUpdateable
 
+        ''' <summary>
+        ''' Waterproofing of the roof, which decides the rain drain parts of the material list.
+        ''' </summary>
+        Public Enum m_eRoofIsolationType
+            PVC = 0
+            FPO = 1
+            Bitumen = 2
+        End Enum
+
 #Region "Public members"
 
         Public Sub New()
