@@ -94,7 +94,7 @@ Public Class Commands
                 Dim resPipes As PromptEntityResult = ed.GetEntity(optPipes)
                 If resPipes.Status <> PromptStatus.OK Then Exit Sub
 
-                Dim oldDwg As Document = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
+                Dim oldDwg As Autodesk.AutoCAD.ApplicationServices.Document = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
                 ' The cache opened on each drawing must be ended on success or aborted on error.
                 ' Each Catch aborts and rethrows so the outer handler can report the error.
                 WeltaVex.Objects.WrapperCache.Instance.StartCache(oldDwg)
@@ -110,7 +110,7 @@ Public Class Commands
 
                     Using docr As New DocumentReplacer(myProject, oldDwg, sctPipe)
 
-                        Dim newDwg As Document = SectionPlanGenerator.CreateAndOpenDrawing(myProject, False)
+                        Dim newDwg As Autodesk.AutoCAD.ApplicationServices.Document = SectionPlanGenerator.CreateAndOpenDrawing(myProject, False)
 
                         ' The new drawing is locked explicitly because the command runs in session
                         ' context.

@@ -13,7 +13,7 @@ Public Class HCLabel
     Private Shared defaultFontSize As Integer = 100
     <CommandMethod("HCAD_HCROOMLABEL")> _
     Public Sub HCRoomLabel()
-        Using db As Document = AcadExtension.GetCurrentDocument
+        Using db As Autodesk.AutoCAD.ApplicationServices.Document = AcadExtension.GetCurrentDocument
             Dim selectedRoom As Room = db.PromptUser(Of Room)("Válasszon egy helyiséget")
             If selectedRoom Is Nothing Then Exit Sub
             Dim fontSizeOptions As New PromptIntegerOptions("Betű mérete:")
@@ -28,7 +28,7 @@ Public Class HCLabel
 
     <CommandMethod("HCAD_HCWETLABEL")> _
     Public Sub HCWetLabel()
-        Using db As Document = AcadExtension.GetCurrentDocument
+        Using db As Autodesk.AutoCAD.ApplicationServices.Document = AcadExtension.GetCurrentDocument
             Dim dwgroup As DryWetGroup = db.PromptUser(Of DryWetGroup)("Válasszon egy hűtési/fűtési csoportot!")
             If dwgroup Is Nothing Then Exit Sub
             WrapperCache.CreateLayer(db.document, "_PL_LABEL_SURFACE", System.Drawing.Color.Magenta)

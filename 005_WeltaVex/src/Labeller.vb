@@ -8,7 +8,7 @@ Public Class Labeller
 
   <CommandMethod("HCAD_LABELRADIATOR")> _
   Public Sub LabelRadiator()
-    Dim doc As Document = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
+    Dim doc As Autodesk.AutoCAD.ApplicationServices.Document = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
 
     Try
       Objects.WrapperCache.Instance.StartCache(doc)
@@ -76,7 +76,7 @@ Public Class Labeller
 
   <CommandMethod("HCAD_LABELEQUIPMENT")> _
   Public Sub LabelEquipment()
-    Dim doc As Document = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
+    Dim doc As Autodesk.AutoCAD.ApplicationServices.Document = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
 
     Objects.WrapperCache.Instance.StartCache(doc)
 

@@ -173,8 +173,8 @@ Public Class ProjectManUserControl
     ''' default drawing and no document is read from disk, and it belongs to the caller.
     ''' </summary>
     Private Function GetDatabaseFromFile(ByVal filename As String) As Autodesk.AutoCAD.DatabaseServices.Database
-        Dim Database As Database
-        For Each doc As Document In Core.Application.DocumentManager
+        Dim Database As Autodesk.AutoCAD.DatabaseServices.Database
+        For Each doc As Autodesk.AutoCAD.ApplicationServices.Document In Core.Application.DocumentManager
             If doc.Database.Filename IsNot Nothing Then
                 If doc.Database.Filename.Equals("") Then
                     Continue For
@@ -187,7 +187,7 @@ Public Class ProjectManUserControl
             End If
         Next
 
-        Database = New Database(False, True)
+        Database = New Autodesk.AutoCAD.DatabaseServices.Database(False, True)
         Database.ReadDwgFile(filename, System.IO.FileShare.Read, False, "")
         Return Database
     End Function
@@ -564,7 +564,7 @@ Public Class ProjectManUserControl
 
             If DialogResult.OK = Me.OpenDialog.ShowDialog Then
                 If Not Me.OpenDialog.FileName.Equals("") Then
-                    Dim DB As Database = GetDatabaseFromFile(Me.OpenDialog.FileName)
+                    Dim DB As Autodesk.AutoCAD.DatabaseServices.Database = GetDatabaseFromFile(Me.OpenDialog.FileName)
 
                     Try
                         Dim sheetForm As New NewSheetForm
@@ -771,7 +771,7 @@ Public Class ProjectManUserControl
 
                             ' The sheet's drawing is opened only to read its summary author
                             ' fields.
-                            Dim db As Database = GetDatabaseFromFile(sheet.GetLayout.GetFileName)
+                            Dim db As Autodesk.AutoCAD.DatabaseServices.Database = GetDatabaseFromFile(sheet.GetLayout.GetFileName)
                             Try
                                 Me.DetailsTextBox.AppendText("Szerző: " & db.SummaryInfo.Author & vbCrLf)
                                 Me.DetailsTextBox.AppendText("Utoljára szerkesztette: " & db.SummaryInfo.LastSavedBy & vbCrLf)

@@ -88,7 +88,7 @@ Public Class SectionPlanGenerator
             Return Nothing
         End If
         Try
-            Dim doc As Document
+            Dim doc As Autodesk.AutoCAD.ApplicationServices.Document
             Dim result As List(Of ObjectId) = Nothing
             doc = CreateAndOpenDrawing(p_project, True)
             Cursor.Current = Cursors.WaitCursor
@@ -140,7 +140,7 @@ Public Class SectionPlanGenerator
     ''' </summary>
     Public Shared Function CreateAndOpenDrawing(ByVal p_project As Project, ByVal Recreate As Boolean) As Autodesk.AutoCAD.ApplicationServices.Document
         Dim asm As System.Reflection.Assembly = System.Reflection.Assembly.GetAssembly(GetType(SectionPlanGenerator))
-        Dim doc As Document
+        Dim doc As Autodesk.AutoCAD.ApplicationServices.Document
         Dim filename As String
         Dim sheet As IAcSmSheet
         Dim subset As IAcSmSubset = p_project.SelectSubSet(p_project.GetProperty("DocHandle").ToString(), Nothing)
@@ -151,7 +151,7 @@ Public Class SectionPlanGenerator
         doc = Nothing
         While comp IsNot Nothing
             If comp.GetName() = "Függőleges csőterv" Then
-                For Each open_doc As Document In Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager
+                For Each open_doc As Autodesk.AutoCAD.ApplicationServices.Document In Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager
                     If open_doc.Name.Contains("Függőleges csőterv.dwg") Then
                         Try
                             open_doc.CloseAndDiscard()
@@ -180,10 +180,10 @@ Public Class SectionPlanGenerator
     End Function
 
     Private Function GetFloorDocs(ByVal p_project As Project) As List(Of List(Of Autodesk.AutoCAD.ApplicationServices.Document))
-        Dim result As New List(Of List(Of Document))
+        Dim result As New List(Of List(Of Autodesk.AutoCAD.ApplicationServices.Document))
         For Each floor As Project.Floor In p_project.Floors
             Dim sheets As List(Of Project.Sheet) = p_project.Sheets(floor.Handle)
-            Dim docs As New List(Of Document)
+            Dim docs As New List(Of Autodesk.AutoCAD.ApplicationServices.Document)
             For Each sheet As Project.Sheet In sheets
                 docs.Add(p_project.GetDocumentOfSheet(sheet.Handle))
             Next

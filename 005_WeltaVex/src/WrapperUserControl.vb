@@ -315,7 +315,7 @@ Public Class WrapperUserControl
         Next
 
 
-        Dim doc As Document = DrawingManager.Instance.Document
+        Dim doc As Autodesk.AutoCAD.ApplicationServices.Document = DrawingManager.Instance.Document
 
         For Each curSelected As SelectedObject In objs
             ' Objects that are already shown keep their existing grid instance.

@@ -288,7 +288,7 @@ Namespace Base
 		''' returned.
 		''' </summary>
 		Friend Function SetLayer(layerName As String) As ObjectId
-			Dim db As Database = document.Database
+			Dim db As Autodesk.AutoCAD.DatabaseServices.Database = document.Database
 			Dim trans As Transaction = WrapperCache.Instance.GetTransaction(document)
 			Dim ltTable As LayerTable = CType(trans.GetObject(db.LayerTableId, _
 				OpenMode.ForRead), LayerTable)
@@ -303,7 +303,7 @@ Namespace Base
 		End Function
 
 		Friend Sub SetLayer(objectId As ObjectId)
-			Dim db As Database = document.Database
+			Dim db As Autodesk.AutoCAD.DatabaseServices.Database = document.Database
 			Dim trans As Transaction = WrapperCache.Instance.GetTransaction(document)
 			Dim ltTable As LayerTable = CType(trans.GetObject(db.LayerTableId, _
 				OpenMode.ForRead), LayerTable)
@@ -459,7 +459,7 @@ Namespace Base
 		''' </summary>
 		Private Sub Transform(entityHandle As Handle, transformation As Matrix3d)
 			Dim trans As Transaction = WrapperCache.Instance.GetTransaction(document)
-			Dim db As Database = document.Database
+			Dim db As Autodesk.AutoCAD.DatabaseServices.Database = document.Database
 			Dim element As Entity = CType(trans.GetObject(db.GetObjectId(False, entityHandle, _
 				0), OpenMode.ForWrite), Entity)
 			element.TransformBy(transformation)
@@ -547,7 +547,7 @@ Namespace Base
 		''' </param>
 		Friend Function CreateBlock(ByRef handle As Handle()) As Handle
 			Dim trans As Transaction = WrapperCache.Instance.GetTransaction(document)
-			Dim db As Database = document.Database
+			Dim db As Autodesk.AutoCAD.DatabaseServices.Database = document.Database
 
 			Dim btId As ObjectId
 			Dim blkNo As Integer

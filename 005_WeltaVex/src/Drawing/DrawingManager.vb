@@ -891,7 +891,7 @@ Namespace Drawing
         Public Sub DrawRadiator(ByVal family As Integer, ByVal r As Objects.Room)
             Dim form As RadiatorForm = New RadiatorForm
             Dim ctrl As RadiatorUserControl = CType(form.UserControl, RadiatorUserControl)
-            Dim doc As Document = Instance.Document
+            Dim doc As Autodesk.AutoCAD.ApplicationServices.Document = Instance.Document
 
             Objects.WrapperCache.Instance.StartCache(doc)
             Try
@@ -2365,7 +2365,7 @@ connectjump:
         ''' </summary>
         Public Sub DrawFloorHeating(ByVal r As Objects.Room)
             Dim form As FloorHeatingForm = New FloorHeatingForm
-            Dim doc As Document = Instance.Document
+            Dim doc As Autodesk.AutoCAD.ApplicationServices.Document = Instance.Document
 
             Objects.WrapperCache.Instance.StartCache(doc)
             Try
@@ -2487,7 +2487,7 @@ connectjump:
         ''' the default Handle, and errors return Handle(0). hatched selects the ZIGZAG pattern.
         ''' </summary>
         Public Function DrawCeilingHeating(ByVal r As Objects.Room, ByVal hatched As Boolean) As Handle
-            Dim doc As Document = Instance.Document
+            Dim doc As Autodesk.AutoCAD.ApplicationServices.Document = Instance.Document
             Dim block As BlockReference = Nothing
 
             Objects.WrapperCache.Instance.StartCache(doc)

@@ -723,7 +723,7 @@ Partial Public Class IsometricPlan
         Dim result As Double = -1
 
         Try
-            Using symdb As New Database(False, True)
+            Using symdb As New Autodesk.AutoCAD.DatabaseServices.Database(False, True)
                 symdb.ReadDwgFile(System.IO.Path.Combine(My.Application.Info.DirectoryPath, "Template\Template2.dwg"), System.IO.FileShare.Read, False, String.Empty)
 
                 ' The block is looked up in the document first and falls back to the template
@@ -766,7 +766,7 @@ Partial Public Class IsometricPlan
         Dim b As BlockReference = Nothing
 
         Try
-            Using symdb As New Database(False, True)
+            Using symdb As New Autodesk.AutoCAD.DatabaseServices.Database(False, True)
                 symdb.ReadDwgFile(System.IO.Path.Combine(My.Application.Info.DirectoryPath, "Template\Template2.dwg"), System.IO.FileShare.Read, False, String.Empty)
 
                 Dim btr As BlockTableRecord = WrapperCache.Instance.GetBlockTableRecord(newdoc, name)

@@ -286,7 +286,7 @@ Partial Public NotInheritable Class WrapperCache
     Public Function CreateBlock(ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document, ByVal Id As ObjectId, ByVal p As Autodesk.AutoCAD.Geometry.Point3d) As BlockReference
         Dim cache As WrapperCacheObject = TestCache(doc)
         Dim tr As Transaction = cache.Transaction
-        Dim db As Database = doc.Database
+        Dim db As Autodesk.AutoCAD.DatabaseServices.Database = doc.Database
         Dim blockRef As New BlockReference(p, Id)
         Using bt As BlockTable = CType(tr.GetObject(db.BlockTableId, OpenMode.ForRead), BlockTable)
             Using modelSpace As BlockTableRecord = CType(tr.GetObject(bt(BlockTableRecord.ModelSpace), OpenMode.ForWrite), BlockTableRecord)
@@ -304,7 +304,7 @@ Partial Public NotInheritable Class WrapperCache
     Public Function GetBlockTableRecord(ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document, ByVal name As String) As BlockTableRecord
         Dim cache As WrapperCacheObject = TestCache(doc)
         Dim tr As Transaction = cache.Transaction
-        Dim db As Database = doc.Database
+        Dim db As Autodesk.AutoCAD.DatabaseServices.Database = doc.Database
         Using bt As BlockTable = CType(tr.GetObject(db.BlockTableId, OpenMode.ForRead), BlockTable)
             name = ConvertToSystemString(name)
             If bt.Has(name) Then
@@ -322,7 +322,7 @@ Partial Public NotInheritable Class WrapperCache
     ''' </summary>
     Public Function CloneBlockFromTemplate(ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document, ByVal name As String) As Boolean
         ' Database(False, True) builds no default objects and attaches no document.
-        Using templateDb As New Database(False, True)
+        Using templateDb As New Autodesk.AutoCAD.DatabaseServices.Database(False, True)
             Try
                 templateDb.ReadDwgFile(My.Application.Info.DirectoryPath & "\Template\template.dwg", System.IO.FileShare.Read, False, "")
             Catch ex As Exception

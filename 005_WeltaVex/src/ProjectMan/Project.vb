@@ -133,7 +133,7 @@ Public Class Project
         Dim sheet As IAcSmSheet = GetComponentByHandle(handle)
         If sheet Is Nothing Then Return Nothing
 
-        For Each doc As Document In Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager
+        For Each doc As Autodesk.AutoCAD.ApplicationServices.Document In Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager
             ' Only the layout's own file name is required to be non-empty, not the document's.
             ' Both paths are normalised through FileInfo so that relative and absolute forms
             ' compare equal.
@@ -369,7 +369,7 @@ cont:
 
         For Each flr As Floor In Floors
             For Each sh As Sheet In Sheets(flr.Handle)
-                Dim d As Document = GetDocumentOfSheet(sh.Handle)
+                Dim d As Autodesk.AutoCAD.ApplicationServices.Document = GetDocumentOfSheet(sh.Handle)
                 If d Is Nothing Then GoTo cont
                 ' A document matches either by the same Database object or by the same file name.
                 If d.Database.Equals(doc.Database) Then
@@ -440,7 +440,7 @@ cont:
             ' name are closed without saving, and close errors are ignored.
             If sheet.GetName.Equals(filename) Then
 
-                For Each doc As Document In Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager
+                For Each doc As Autodesk.AutoCAD.ApplicationServices.Document In Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager
                     If doc.Name.Contains(filename) Then
                         Try
                             doc.CloseAndDiscard()

@@ -85,7 +85,7 @@ Namespace WaterCalculation
             Try
                 Dim lbl As New Label
 
-                Dim ac As Document = Application.DocumentManager.MdiActiveDocument
+                Dim ac As Autodesk.AutoCAD.ApplicationServices.Document = Application.DocumentManager.MdiActiveDocument
                 lbl.createLabel(PipeSys.Cold, ac)
 
             Catch et As System.Exception
@@ -98,7 +98,7 @@ Namespace WaterCalculation
             Try
                 Dim lbl As New Label
 
-                Dim ac As Document = Application.DocumentManager.MdiActiveDocument
+                Dim ac As Autodesk.AutoCAD.ApplicationServices.Document = Application.DocumentManager.MdiActiveDocument
                 lbl.createLabel(PipeSys.Hot, ac)
 
             Catch et As System.Exception
@@ -110,7 +110,7 @@ Namespace WaterCalculation
         Public Sub LabelSo()
             Try
                 Dim lbl As New Label
-                Dim ac As Document = Application.DocumentManager.MdiActiveDocument
+                Dim ac As Autodesk.AutoCAD.ApplicationServices.Document = Application.DocumentManager.MdiActiveDocument
                 lbl.createLabel(PipeSys.Soil, ac)
             Catch et As System.Exception
                 ErrorHandler.ErrorMessage(et)
@@ -121,7 +121,7 @@ Namespace WaterCalculation
         Public Sub LabelHe()
             Try
                 Dim lbl As New Label
-                Dim ac As Document = Application.DocumentManager.MdiActiveDocument
+                Dim ac As Autodesk.AutoCAD.ApplicationServices.Document = Application.DocumentManager.MdiActiveDocument
                 lbl.createLabel(PipeSys.HS, ac)
             Catch et As System.Exception
                 ErrorHandler.ErrorMessage(et)
@@ -134,7 +134,7 @@ Namespace WaterCalculation
         Public Sub Query()
             Try
                 Dim q As New Query
-                Dim acDoc As Document = Application.DocumentManager.MdiActiveDocument
+                Dim acDoc As Autodesk.AutoCAD.ApplicationServices.Document = Application.DocumentManager.MdiActiveDocument
                 ' The document stays locked for the whole query. The wrapper cache is ended on
                 ' success and aborted on failure, and the exception is then rethrown so the outer
                 ' handler reports it.
