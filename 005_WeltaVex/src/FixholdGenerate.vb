@@ -15,18 +15,18 @@ Public Class FixholdGenerate
     Public Shared Sub HCAD_FixHold()
         Dim ed As Autodesk.AutoCAD.EditorInput.Editor = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Editor
         Try
-            DrawingManager.StartDrawing()
+            DrawingManager.Instance.StartDrawing()
             ' The inner Catch cancels the drawing and rethrows, so a failed run is never ended as
             ' if complete, and the outer Catch reports the error once.
             Try
                 Sign.CreateSign(Of FixHold)(ed)
-                DrawingManager.EndDrawing()
+                DrawingManager.Instance.EndDrawing()
             Catch
-                DrawingManager.CancelDrawing()
+                DrawingManager.Instance.CancelDrawing()
                 Throw
             End Try
         Catch ex As System.Exception
-            ErrorHandler.ErrorMessage(ex, MsgBoxStyle.OkOnly)
+            ErrorHandler.Instance.ErrorMessage(ex, MsgBoxStyle.OkOnly)
         End Try
     End Sub
 
@@ -34,17 +34,17 @@ Public Class FixholdGenerate
     Public Shared Sub HCAD_GenerateFixHold()
         Dim ed As Autodesk.AutoCAD.EditorInput.Editor = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Editor
         Try
-            DrawingManager.StartDrawing()
+            DrawingManager.Instance.StartDrawing()
             Try
-                Generate(DrawingManager.Document)
-                DrawingManager.EndDrawing()
+                Generate(DrawingManager.Instance.Document)
+                DrawingManager.Instance.EndDrawing()
             Catch
-                DrawingManager.CancelDrawing()
+                DrawingManager.Instance.CancelDrawing()
                 Throw
             End Try
 
         Catch ex As System.Exception
-            ErrorHandler.ErrorMessage(ex, MsgBoxStyle.OkOnly)
+            ErrorHandler.Instance.ErrorMessage(ex, MsgBoxStyle.OkOnly)
         End Try
     End Sub
 
@@ -56,12 +56,12 @@ Public Class FixholdGenerate
         Dim m_roofdrains As New List(Of Handle)
         Dim m_Processed As New List(Of Handle)
 
-        Using bt As BlockTable = WrapperCache.GetDBObject(doc, doc.Database.BlockTableId)
-            Using btr As BlockTableRecord = WrapperCache.GetDBObject(doc, bt(BlockTableRecord.ModelSpace))
+        Using bt As BlockTable = WrapperCache.Instance.GetDBObject(doc, doc.Database.BlockTableId)
+            Using btr As BlockTableRecord = WrapperCache.Instance.GetDBObject(doc, bt(BlockTableRecord.ModelSpace))
                 For Each id As ObjectId In btr
                     If Not id.IsValid Then Continue For
                     If id.IsErased Then Continue For
-                    Dim w As Wrapper = WrapperCache.Retrieve(doc, id, False)
+                    Dim w As Wrapper = WrapperCache.Instance.Retrieve(doc, id, False)
                     If w IsNot Nothing Then
                         m_Wrappers.Add(w.Handle, w)
                         If TypeOf w Is RoofDrainPC Then

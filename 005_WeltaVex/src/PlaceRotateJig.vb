@@ -55,7 +55,7 @@ Public Class PlaceRotateJig
     Public Sub SetDrawAngle(elevation As Double)
         If Not elevation = 0 Then
             Dim v As Vector3d = m_Point.GetVectorTo(New Point3d(m_Point.X, m_Point.Y, elevation))
-            Using P As Entity = TryCast(WrapperCache.GetDBObject(_doc, m_Handle), Entity)
+            Using P As Entity = TryCast(WrapperCache.Instance.GetDBObject(_doc, m_Handle), Entity)
                 P.TransformBy(Matrix3d.Displacement(v))
             End Using
         End If
@@ -92,7 +92,7 @@ Public Class PlaceRotateJig
                 ' cursor only if it starts at the origin.
                 Dim v = m_Point.GetVectorTo(res.Value)
                 m_Point = res.Value
-                Using P As Entity = TryCast(WrapperCache.GetDBObject(_doc, m_Handle), Entity)
+                Using P As Entity = TryCast(WrapperCache.Instance.GetDBObject(_doc, m_Handle), Entity)
                     P.TransformBy(Matrix3d.Displacement(v))
                 End Using
                 Return SamplerStatus.OK
@@ -111,7 +111,7 @@ Public Class PlaceRotateJig
             If m_Angle.Equals(res.Value) Then
                 Return SamplerStatus.NoChange
             Else
-                Using P As Entity = TryCast(WrapperCache.GetDBObject(_doc, m_Handle), Entity)
+                Using P As Entity = TryCast(WrapperCache.Instance.GetDBObject(_doc, m_Handle), Entity)
                     ' Rotates by the change in angle (radians) around the Z axis through
                     ' m_Point. For example, 30° and then 45° adds a further 15°.
                     P.TransformBy(Matrix3d.Rotation(res.Value - m_Angle, New Vector3d(0, 0, 1), m_Point))
@@ -126,7 +126,7 @@ Public Class PlaceRotateJig
 
 
     Protected Overrides Function WorldDraw(ByVal draw As WorldDraw) As Boolean
-        Using Draggable As Drawable = WrapperCache.GetDBObject(_doc, m_Handle)
+        Using Draggable As Drawable = WrapperCache.Instance.GetDBObject(_doc, m_Handle)
             draw.Geometry.Draw(Draggable)
             Dim blk As BlockReference = TryCast(Draggable, BlockReference)
             ' The colored axes show only while the angle is picked.

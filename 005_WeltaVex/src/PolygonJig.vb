@@ -133,7 +133,7 @@ Public Class PolygonJig
         ' is not reset by defaults.
         Me.m_Text.SetDatabaseDefaults()
         Me.m_Text.TextHeight = size
-        DrawingManager.SetLayer(m_Text, m_System)
+        DrawingManager.Instance.SetLayer(m_Text, m_System)
     End Sub
 
     ''' <summary>
@@ -141,28 +141,28 @@ Public Class PolygonJig
     ''' be included.
     ''' </summary>
     Public Function CreateBlockTableRecord(name As String) As Autodesk.AutoCAD.DatabaseServices.BlockReference
-        Dim blkTblRec As BlockTableRecord = WrapperCache.CreateBlockTableRecord(DrawingManager.Document, name)
+        Dim blkTblRec As BlockTableRecord = WrapperCache.CreateBlockTableRecord(DrawingManager.Instance.Document, name)
 
         ' ByBlock color lets the block reference's color control the label and the outline.
         m_Text.Color = Color.FromColorIndex(ColorMethod.ByBlock, 0)
-        WrapperCache.AddToBlockTableRecord(DrawingManager.Document, blkTblRec, m_Text)
+        WrapperCache.AddToBlockTableRecord(DrawingManager.Instance.Document, blkTblRec, m_Text)
         If m_poly IsNot Nothing Then
             m_poly.Color = Color.FromColorIndex(ColorMethod.ByBlock, 0)
-            WrapperCache.AddToBlockTableRecord(DrawingManager.Document, blkTblRec, m_poly)
+            WrapperCache.AddToBlockTableRecord(DrawingManager.Instance.Document, blkTblRec, m_poly)
         End If
 
         ' The block's base point is the first picked vertex, and the reference is inserted at
         ' that same point.
         blkTblRec.Origin = startPoint
 
-        Return WrapperCache.CreateBlock(DrawingManager.Document, blkTblRec.ObjectId, startPoint)
+        Return WrapperCache.CreateBlock(DrawingManager.Instance.Document, blkTblRec.ObjectId, startPoint)
     End Function
 
     Public Sub CreatePoly()
         ' Closed=True joins the last vertex back to the first, which matches AcceptPoint not
         ' storing the closing pick.
         m_poly = New Polyline3d(Poly3dType.SimplePoly, Points, True)
-        DrawingManager.SetLayer(m_poly, m_System)
+        DrawingManager.Instance.SetLayer(m_poly, m_System)
     End Sub
 
 #End Region

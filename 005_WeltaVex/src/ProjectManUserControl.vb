@@ -595,7 +595,7 @@ Public Class ProjectManUserControl
                 End If
             End If
         Catch ex As Exception
-            ErrorHandler.ErrorMessage(ex, MsgBoxStyle.OkOnly)
+            ErrorHandler.Instance.ErrorMessage(ex, MsgBoxStyle.OkOnly)
         End Try
     End Sub
 
@@ -656,7 +656,7 @@ Public Class ProjectManUserControl
                         Me.SetActiveProject(Me.ActiveProject)
                 End Select
             Catch ex As Exception
-                ErrorHandler.ErrorMessage(ex, MsgBoxStyle.OkOnly)
+                ErrorHandler.Instance.ErrorMessage(ex, MsgBoxStyle.OkOnly)
             Finally
                 If Not Me.m_ActiveProject Is Nothing Then
                     Me.ComboBox.Text = Me.m_ActiveProject.Name
@@ -787,7 +787,7 @@ Public Class ProjectManUserControl
             Me.DetailsTextBox.SelectionStart = 0
             Me.DetailsTextBox.ScrollToCaret()
         Catch ex As Exception
-            ErrorHandler.ErrorMessage(ex, MsgBoxStyle.OkOnly)
+            ErrorHandler.Instance.ErrorMessage(ex, MsgBoxStyle.OkOnly)
         End Try
     End Sub
 
@@ -833,7 +833,7 @@ Public Class ProjectManUserControl
                 Core.Application.DocumentManager.Open(sheet.GetLayout.GetFileName, False)
             End If
         Catch ex As Exception
-            ErrorHandler.ErrorMessage(ex, MsgBoxStyle.OkOnly)
+            ErrorHandler.Instance.ErrorMessage(ex, MsgBoxStyle.OkOnly)
         End Try
     End Sub
 
@@ -845,7 +845,7 @@ Public Class ProjectManUserControl
                 Core.Application.DocumentManager.Open(sheet.GetLayout.GetFileName, True)
             End If
         Catch ex As Exception
-            ErrorHandler.ErrorMessage(ex, MsgBoxStyle.OkOnly)
+            ErrorHandler.Instance.ErrorMessage(ex, MsgBoxStyle.OkOnly)
         End Try
     End Sub
 
@@ -873,7 +873,7 @@ Public Class ProjectManUserControl
                 Me.m_ActiveProject.Unlock()
             End Try
         Catch ex As Exception
-            ErrorHandler.ErrorMessage(ex, MsgBoxStyle.OkOnly)
+            ErrorHandler.Instance.ErrorMessage(ex, MsgBoxStyle.OkOnly)
         End Try
     End Sub
 
@@ -905,7 +905,7 @@ Public Class ProjectManUserControl
                 End Try
             End If
         Catch ex As Exception
-            ErrorHandler.ErrorMessage(ex, MsgBoxStyle.OkOnly)
+            ErrorHandler.Instance.ErrorMessage(ex, MsgBoxStyle.OkOnly)
         End Try
     End Sub
 
@@ -914,7 +914,7 @@ Public Class ProjectManUserControl
             Dim selNode As WeltaVexTreeNode = TryCast(Me.ProjectElementsTreeView.SelectedNode, WeltaVexTreeNode)
             Me.PublishToDwf(selNode)
         Catch ex As Exception
-            ErrorHandler.ErrorMessage(ex, MsgBoxStyle.OkOnly)
+            ErrorHandler.Instance.ErrorMessage(ex, MsgBoxStyle.OkOnly)
         End Try
     End Sub
 
@@ -928,7 +928,7 @@ Public Class ProjectManUserControl
             Me.EditToolStripMenuItem.Enabled = b
             Me.TransformToolStripMenuItem.Enabled = Not b
         Catch ex As Exception
-            ErrorHandler.ErrorMessage(ex, MsgBoxStyle.OkOnly)
+            ErrorHandler.Instance.ErrorMessage(ex, MsgBoxStyle.OkOnly)
         End Try
     End Sub
 
@@ -941,7 +941,7 @@ Public Class ProjectManUserControl
             Me.m_OpenedProjects.Remove(Me.m_ActiveProject)
             Me.SetActiveProject(Nothing)
         Catch ex As Exception
-            ErrorHandler.ErrorMessage(ex, MsgBoxStyle.OkOnly)
+            ErrorHandler.Instance.ErrorMessage(ex, MsgBoxStyle.OkOnly)
         End Try
     End Sub
 
@@ -949,7 +949,7 @@ Public Class ProjectManUserControl
         Try
             Me.EditProject(Me.m_ActiveProject)
         Catch ex As Exception
-            ErrorHandler.ErrorMessage(ex, MsgBoxStyle.OkOnly)
+            ErrorHandler.Instance.ErrorMessage(ex, MsgBoxStyle.OkOnly)
         End Try
     End Sub
 
@@ -957,7 +957,7 @@ Public Class ProjectManUserControl
         Try
             Me.EditProject(Me.m_ActiveProject)
         Catch ex As Exception
-            ErrorHandler.ErrorMessage(ex, MsgBoxStyle.OkOnly)
+            ErrorHandler.Instance.ErrorMessage(ex, MsgBoxStyle.OkOnly)
         End Try
     End Sub
     Private Sub NewSubsetToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles NewSubsetToolStripMenuItem.Click
@@ -965,7 +965,7 @@ Public Class ProjectManUserControl
             Dim selNode As WeltaVexTreeNode = TryCast(Me.ProjectElementsTreeView.SelectedNode, WeltaVexTreeNode)
             Me.NewSubset(selNode)
         Catch ex As Exception
-            ErrorHandler.ErrorMessage(ex, MsgBoxStyle.OkOnly)
+            ErrorHandler.Instance.ErrorMessage(ex, MsgBoxStyle.OkOnly)
         End Try
     End Sub
 
@@ -974,7 +974,7 @@ Public Class ProjectManUserControl
             Dim selNode As WeltaVexTreeNode = TryCast(Me.ProjectElementsTreeView.SelectedNode, WeltaVexTreeNode)
             Me.NewSheet(selNode)
         Catch ex As Exception
-            ErrorHandler.ErrorMessage(ex, MsgBoxStyle.OkOnly)
+            ErrorHandler.Instance.ErrorMessage(ex, MsgBoxStyle.OkOnly)
         End Try
     End Sub
 
@@ -983,7 +983,7 @@ Public Class ProjectManUserControl
             Dim selNode As WeltaVexTreeNode = TryCast(Me.ProjectElementsTreeView.SelectedNode, WeltaVexTreeNode)
             Me.AddSheet(selNode)
         Catch ex As Exception
-            ErrorHandler.ErrorMessage(ex, MsgBoxStyle.OkOnly)
+            ErrorHandler.Instance.ErrorMessage(ex, MsgBoxStyle.OkOnly)
         End Try
     End Sub
 
@@ -992,7 +992,7 @@ Public Class ProjectManUserControl
             Dim selNode As WeltaVexTreeNode = TryCast(Me.ProjectElementsTreeView.SelectedNode, WeltaVexTreeNode)
             Me.NewSubset(selNode)
         Catch ex As Exception
-            ErrorHandler.ErrorMessage(ex, MsgBoxStyle.OkOnly)
+            ErrorHandler.Instance.ErrorMessage(ex, MsgBoxStyle.OkOnly)
         End Try
     End Sub
 
@@ -1001,7 +1001,7 @@ Public Class ProjectManUserControl
             Dim selNode As WeltaVexTreeNode = TryCast(Me.ProjectElementsTreeView.SelectedNode, WeltaVexTreeNode)
             Me.NewSheet(selNode)
         Catch ex As Exception
-            ErrorHandler.ErrorMessage(ex, MsgBoxStyle.OkOnly)
+            ErrorHandler.Instance.ErrorMessage(ex, MsgBoxStyle.OkOnly)
         End Try
     End Sub
 
@@ -1010,7 +1010,7 @@ Public Class ProjectManUserControl
             Dim selNode As WeltaVexTreeNode = TryCast(Me.ProjectElementsTreeView.SelectedNode, WeltaVexTreeNode)
             Me.AddSheet(selNode)
         Catch ex As Exception
-            ErrorHandler.ErrorMessage(ex, MsgBoxStyle.OkOnly)
+            ErrorHandler.Instance.ErrorMessage(ex, MsgBoxStyle.OkOnly)
         End Try
     End Sub
 
@@ -1034,7 +1034,7 @@ Public Class ProjectManUserControl
                 Me.m_ActiveProject.Unlock()
             End Try
         Catch ex As Exception
-            ErrorHandler.ErrorMessage(ex, MsgBoxStyle.OkOnly)
+            ErrorHandler.Instance.ErrorMessage(ex, MsgBoxStyle.OkOnly)
         End Try
     End Sub
 
@@ -1065,7 +1065,7 @@ Public Class ProjectManUserControl
                 End Try
             End If
         Catch ex As Exception
-            ErrorHandler.ErrorMessage(ex, MsgBoxStyle.OkOnly)
+            ErrorHandler.Instance.ErrorMessage(ex, MsgBoxStyle.OkOnly)
         End Try
     End Sub
 
@@ -1088,7 +1088,7 @@ Public Class ProjectManUserControl
                 Me.SetActiveProject(Me.m_ActiveProject)
             End If
         Catch ex As Exception
-            ErrorHandler.ErrorMessage(ex, MsgBoxStyle.OkOnly)
+            ErrorHandler.Instance.ErrorMessage(ex, MsgBoxStyle.OkOnly)
         End Try
     End Sub
 
@@ -1097,7 +1097,7 @@ Public Class ProjectManUserControl
             Dim selNode As WeltaVexTreeNode = TryCast(Me.ProjectElementsTreeView.SelectedNode, WeltaVexTreeNode)
             Me.NewSheet(selNode)
         Catch ex As Exception
-            ErrorHandler.ErrorMessage(ex, MsgBoxStyle.OkOnly)
+            ErrorHandler.Instance.ErrorMessage(ex, MsgBoxStyle.OkOnly)
         End Try
     End Sub
 
@@ -1106,7 +1106,7 @@ Public Class ProjectManUserControl
             Dim selNode As WeltaVexTreeNode = TryCast(Me.ProjectElementsTreeView.SelectedNode, WeltaVexTreeNode)
             Me.AddSheet(selNode)
         Catch ex As Exception
-            ErrorHandler.ErrorMessage(ex, MsgBoxStyle.OkOnly)
+            ErrorHandler.Instance.ErrorMessage(ex, MsgBoxStyle.OkOnly)
         End Try
     End Sub
 
@@ -1123,7 +1123,7 @@ Public Class ProjectManUserControl
                 End If
             End If
         Catch ex As Exception
-            ErrorHandler.ErrorMessage(ex, MsgBoxStyle.OkOnly)
+            ErrorHandler.Instance.ErrorMessage(ex, MsgBoxStyle.OkOnly)
         End Try
     End Sub
 
@@ -1139,9 +1139,9 @@ Public Class ProjectManUserControl
 
     Private Sub ConnectFloorsToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ConnectFloorsToolStripMenuItem.Click
         Try
-            ProjectMan.ProjectManager.ConnectFloors()
+            ProjectMan.ProjectManager.Instance.ConnectFloors()
         Catch ex As Exception
-            ErrorHandler.ErrorMessage(ex, MsgBoxStyle.OkOnly)
+            ErrorHandler.Instance.ErrorMessage(ex, MsgBoxStyle.OkOnly)
         End Try
     End Sub
 

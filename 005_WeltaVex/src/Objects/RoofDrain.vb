@@ -147,15 +147,15 @@ Public Class RoofDrain
       Get
          ' Retrieve runs inside a cache bracket. Finally ends the cache even if Retrieve throws.
          ' Returns Nothing when the handle does not resolve to a Roof.
-         WrapperCache.Instance.StartCache(WeltaVex.Drawing.DrawingManager.Document)
+         WrapperCache.Instance.StartCache(WeltaVex.Drawing.DrawingManager.Instance.Document)
          Try
-            Dim roofObj As Roof = TryCast(WrapperCache.Instance.Retrieve(WeltaVex.Drawing.DrawingManager.Document, Me.Roof, False), Roof)
+            Dim roofObj As Roof = TryCast(WrapperCache.Instance.Retrieve(WeltaVex.Drawing.DrawingManager.Instance.Document, Me.Roof, False), Roof)
             If roofObj IsNot Nothing Then
                Return roofObj
             End If
             Return Nothing
          Finally
-            WrapperCache.Instance.EndCache(WeltaVex.Drawing.DrawingManager.Document)
+            WrapperCache.Instance.EndCache(WeltaVex.Drawing.DrawingManager.Instance.Document)
          End Try
       End Get
    End Property

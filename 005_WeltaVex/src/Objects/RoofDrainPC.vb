@@ -160,7 +160,7 @@ Public Class RoofDrainPC
    Protected Overrides Sub CreateBlockTableRecord(ByVal btr As Autodesk.AutoCAD.DatabaseServices.BlockTableRecord, ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document)
       Dim h As BlockReference
       Dim bd As BlockTableRecord
-      WeltaVex.Drawing.DrawingManager.IsDrawing()
+      WeltaVex.Drawing.DrawingManager.Instance.IsDrawing()
       ' If the definition is missing or erased, it is cloned from the template and looked up
       ' again. If it is still unavailable, no reference is added, but the connection markers are
       ' still drawn.
@@ -185,11 +185,11 @@ Public Class RoofDrainPC
       For ix As Integer = 0 To ConnectionCount - 1
          ' rajzolunk egy kört a cső kezdete felé
          Using ci As Circle = New Circle(Me(ix).Point, Vector3d.ZAxis, 45)
-            WeltaVex.Drawing.DrawingManager.SetLayer(ci, WeltaVex.Database.LayerEnum.HydraulicNodeBlock)
+            WeltaVex.Drawing.DrawingManager.Instance.SetLayer(ci, WeltaVex.Database.LayerEnum.HydraulicNodeBlock)
             WrapperCache.Instance.AddToBlockTableRecord(doc, btr, ci)
          End Using
          Using Li As Line = New Line(Me(ix).Point, Me(ix).Point - 90 * Me(ix).Vector)
-            WeltaVex.Drawing.DrawingManager.SetLayer(Li, WeltaVex.Database.LayerEnum.HydraulicNodeBlock)
+            WeltaVex.Drawing.DrawingManager.Instance.SetLayer(Li, WeltaVex.Database.LayerEnum.HydraulicNodeBlock)
             WrapperCache.Instance.AddToBlockTableRecord(doc, btr, Li)
          End Using
       Next

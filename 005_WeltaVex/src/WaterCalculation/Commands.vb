@@ -26,7 +26,7 @@ Namespace WaterCalculation
             Try
                 calc(PipeSys.Cold)
             Catch et As System.Exception
-                ErrorHandler.ErrorMessage(et)
+                ErrorHandler.Instance.ErrorMessage(et)
             End Try
         End Sub
 
@@ -35,7 +35,7 @@ Namespace WaterCalculation
             Try
                 calc(PipeSys.Hot)
             Catch et As System.Exception
-                ErrorHandler.ErrorMessage(et)
+                ErrorHandler.Instance.ErrorMessage(et)
             End Try
         End Sub
 
@@ -44,7 +44,7 @@ Namespace WaterCalculation
             Try
                 calc(PipeSys.Soil)
             Catch et As System.Exception
-                ErrorHandler.ErrorMessage(et)
+                ErrorHandler.Instance.ErrorMessage(et)
             End Try
         End Sub
 
@@ -53,7 +53,7 @@ Namespace WaterCalculation
             Try
                 calc(PipeSys.Circulate)
             Catch et As System.Exception
-                ErrorHandler.ErrorMessage(et)
+                ErrorHandler.Instance.ErrorMessage(et)
             End Try
         End Sub
 
@@ -62,7 +62,7 @@ Namespace WaterCalculation
             Try
                 calc(PipeSys.HS)
             Catch et As System.Exception
-                ErrorHandler.ErrorMessage(et)
+                ErrorHandler.Instance.ErrorMessage(et)
             End Try
 
         End Sub
@@ -72,7 +72,7 @@ Namespace WaterCalculation
             Try
                 calc(PipeSys.FS)
             Catch ex As System.Exception
-                ErrorHandler.ErrorMessage(ex)
+                ErrorHandler.Instance.ErrorMessage(ex)
             End Try
         End Sub
 
@@ -89,7 +89,7 @@ Namespace WaterCalculation
                 lbl.createLabel(PipeSys.Cold, ac)
 
             Catch et As System.Exception
-                ErrorHandler.ErrorMessage(et)
+                ErrorHandler.Instance.ErrorMessage(et)
             End Try
         End Sub
 
@@ -102,7 +102,7 @@ Namespace WaterCalculation
                 lbl.createLabel(PipeSys.Hot, ac)
 
             Catch et As System.Exception
-                ErrorHandler.ErrorMessage(et)
+                ErrorHandler.Instance.ErrorMessage(et)
             End Try
         End Sub
 
@@ -113,7 +113,7 @@ Namespace WaterCalculation
                 Dim ac As Autodesk.AutoCAD.ApplicationServices.Document = Application.DocumentManager.MdiActiveDocument
                 lbl.createLabel(PipeSys.Soil, ac)
             Catch et As System.Exception
-                ErrorHandler.ErrorMessage(et)
+                ErrorHandler.Instance.ErrorMessage(et)
             End Try
         End Sub
 
@@ -124,7 +124,7 @@ Namespace WaterCalculation
                 Dim ac As Autodesk.AutoCAD.ApplicationServices.Document = Application.DocumentManager.MdiActiveDocument
                 lbl.createLabel(PipeSys.HS, ac)
             Catch et As System.Exception
-                ErrorHandler.ErrorMessage(et)
+                ErrorHandler.Instance.ErrorMessage(et)
             End Try
         End Sub
 
@@ -140,17 +140,17 @@ Namespace WaterCalculation
                 ' handler reports it.
                 Dim l As DocumentLock = acDoc.LockDocument()
                 Using l
-                    WrapperCache.StartCache(acDoc)
+                    WrapperCache.Instance.StartCache(acDoc)
                     Try
                         q.executeQuery(acDoc)
-                        WrapperCache.EndCache(acDoc)
+                        WrapperCache.Instance.EndCache(acDoc)
                     Catch
-                        WrapperCache.AbortCache(acDoc)
+                        WrapperCache.Instance.AbortCache(acDoc)
                         Throw
                     End Try
                 End Using
             Catch et As System.Exception
-                ErrorHandler.ErrorMessage(et)
+                ErrorHandler.Instance.ErrorMessage(et)
             End Try
         End Sub
 
@@ -159,7 +159,7 @@ Namespace WaterCalculation
             Try
                 collectmaterial(PipeSys.Cold)
             Catch et As System.Exception
-                ErrorHandler.ErrorMessage(et)
+                ErrorHandler.Instance.ErrorMessage(et)
             End Try
         End Sub
 
@@ -168,7 +168,7 @@ Namespace WaterCalculation
             Try
                 collectmaterial(PipeSys.Hot)
             Catch et As System.Exception
-                ErrorHandler.ErrorMessage(et)
+                ErrorHandler.Instance.ErrorMessage(et)
             End Try
         End Sub
 
@@ -177,7 +177,7 @@ Namespace WaterCalculation
             Try
                 collectmaterial(PipeSys.Soil)
             Catch et As System.Exception
-                ErrorHandler.ErrorMessage(et)
+                ErrorHandler.Instance.ErrorMessage(et)
             End Try
         End Sub
 
@@ -186,7 +186,7 @@ Namespace WaterCalculation
             Try
                 collectmaterial(PipeSys.HS)
             Catch et As System.Exception
-                ErrorHandler.ErrorMessage(et)
+                ErrorHandler.Instance.ErrorMessage(et)
             End Try
         End Sub
 
@@ -197,7 +197,7 @@ Namespace WaterCalculation
         ''' </summary>
         Private Sub calc(system__1 As PipeSys, Optional mode As Integer = 0)
             Try
-                If Not ProjectManager.CheckProject Then Return
+                If Not ProjectManager.Instance.CheckProject Then Return
 
                 ' Collects the label of every parameter that is not set, one per line.
                 Dim s As String = ""
@@ -207,29 +207,29 @@ Namespace WaterCalculation
                     Case PipeSys.HS
                         ' A value below 0.001 counts as not set. Replace strips the colon so each
                         ' label lists cleanly in the message.
-                        If CDbl(ProjectManager.Project.GetProperty("HC_Forw")) < 0.001 Then
+                        If CDbl(ProjectManager.Instance.Project.GetProperty("HC_Forw")) < 0.001 Then
                             s = s & Replace("Előremenő víz hőmérséklete: ", ":", "") & vbCrLf
                         End If
 
-                        If CDbl(ProjectManager.Project.GetProperty("HC_Bacw")) < 0.001 Then
+                        If CDbl(ProjectManager.Instance.Project.GetProperty("HC_Bacw")) < 0.001 Then
                             s = s & Replace("Visszatérő víz hőmérséklete: ", ":", "") & vbCrLf
                         End If
 
-                        If CDbl(ProjectManager.Project.GetProperty("HeatingCalcVelocity")) < 0.001 Then
+                        If CDbl(ProjectManager.Instance.Project.GetProperty("HeatingCalcVelocity")) < 0.001 Then
                             s = s & Replace("Méretezési sebesség: ", ":", "") & vbCrLf
                         End If
 
-                        If CDbl(ProjectManager.Project.GetProperty("HeatingStrangVelocity")) < 0.001 Then
+                        If CDbl(ProjectManager.Instance.Project.GetProperty("HeatingStrangVelocity")) < 0.001 Then
                             s = s & Replace("Strang sebesség:", ":", "") & vbCrLf
                         End If
 
                     Case PipeSys.Cold, PipeSys.Hot
 
-                        If CDbl(ProjectManager.Project.GetProperty("WaterCalcVelocity")) < 0.001 Then
+                        If CDbl(ProjectManager.Instance.Project.GetProperty("WaterCalcVelocity")) < 0.001 Then
                             s = s & Replace("Méretezési sebesség: ", ":", "") & vbCrLf
                         End If
 
-                        If CDbl(ProjectManager.Project.GetProperty("WaterStrangVelocity")) < 0.001 Then
+                        If CDbl(ProjectManager.Instance.Project.GetProperty("WaterStrangVelocity")) < 0.001 Then
                             s = s & Replace("Strang sebesség:", ":", "") & vbCrLf
                         End If
 
@@ -238,22 +238,22 @@ Namespace WaterCalculation
                         ' Nothing is tested first so that CInt is never reached with an unset
                         ' property. CInt rounds, with halves going to the even number: 0.4 and 0.5
                         ' give 0 and are rejected, 0.6 gives 1 and is accepted.
-                        If (ProjectManager.Project.GetProperty("HWTemperature") Is Nothing) OrElse
-                            CInt(ProjectManager.Project.GetProperty("HWTemperature")) < 0.9 Then
+                        If (ProjectManager.Instance.Project.GetProperty("HWTemperature") Is Nothing) OrElse
+                            CInt(ProjectManager.Instance.Project.GetProperty("HWTemperature")) < 0.9 Then
 
                             s = s & Replace("HMV hőmérséklet:", ":", "") & vbCrLf
                         End If
                     Case PipeSys.RainDrain
-                        If (ProjectManager.Project.GetProperty("RainStrength") Is Nothing) OrElse
-                            CInt(ProjectManager.Project.GetProperty("RainStrength")) < 0.9 Then
+                        If (ProjectManager.Instance.Project.GetProperty("RainStrength") Is Nothing) OrElse
+                            CInt(ProjectManager.Instance.Project.GetProperty("RainStrength")) < 0.9 Then
 
                             s = s & Replace("Esőintenzitás", ":", "") & vbCrLf
                         End If
 
                         ' Because CInt rounds, any value that rounds to 0 or below is rejected
                         ' here.
-                        If (ProjectManager.Project.GetProperty("RainWaterTemperature") Is Nothing) OrElse
-                            CInt(ProjectManager.Project.GetProperty("RainWaterTemperature")) < 0.1 Then
+                        If (ProjectManager.Instance.Project.GetProperty("RainWaterTemperature") Is Nothing) OrElse
+                            CInt(ProjectManager.Instance.Project.GetProperty("RainWaterTemperature")) < 0.1 Then
 
                             s = s & Replace("Esővíz hőmérséklet", ":", "") & vbCrLf
                         End If
@@ -279,10 +279,10 @@ Namespace WaterCalculation
 
                 ' First pass: pipes are joined on every sheet, and the sheets are saved and ended
                 ' before sizing starts.
-                ProjectManager.Project.Lock()
+                ProjectManager.Instance.Project.Lock()
 
                 Try
-                    Dim levelSheet As New ProjectManager.LevelSheets(ProjectManager.Project)
+                    Dim levelSheet As New ProjectManager.LevelSheets(ProjectManager.Instance.Project)
                     levelSheet.Start()
 
                     ' On failure the sheets are cancelled and the exception is rethrown. The
@@ -299,28 +299,28 @@ Namespace WaterCalculation
                         Throw
                     End Try
                 Finally
-                    ProjectManager.Project.Unlock()
+                    ProjectManager.Instance.Project.Unlock()
                 End Try
 
                 ' Second pass: a new LevelSheets is opened, so sizing works on the joined and
                 ' saved sheets.
-                ProjectManager.Project.Lock()
+                ProjectManager.Instance.Project.Lock()
                 Try
-                    Dim levelSheet As New ProjectManager.LevelSheets(ProjectManager.Project)
+                    Dim levelSheet As New ProjectManager.LevelSheets(ProjectManager.Instance.Project)
                     levelSheet.Start()
                     Try
 
                         ' Error markers from any earlier run are removed on every sheet of every
                         ' floor before checking, so only new errors stay marked.
-                        For Each floor As Project.Floor In ProjectManager.Project.Floors
-                            For Each sh As Project.Sheet In ProjectManager.Project.Sheets(floor.Handle)
+                        For Each floor As Project.Floor In ProjectManager.Instance.Project.Floors
+                            For Each sh As Project.Sheet In ProjectManager.Instance.Project.Sheets(floor.Handle)
                                 AcadHelper.RemoveEntities(levelSheet(sh.Handle), "_HCAD_ERROR")
                             Next
                         Next
 
                         ' The replacer is disposed at the end of this block, before SaveDocuments
                         ' runs.
-                        Using replacer As New DocumentReplacer(ProjectManager.Project, levelSheet, True)
+                        Using replacer As New DocumentReplacer(ProjectManager.Instance.Project, levelSheet, True)
                             Cursor.Current = Cursors.WaitCursor
                             Dim objectCount As Integer = 0
                             Dim sheetcount As Integer = 0
@@ -343,7 +343,7 @@ Namespace WaterCalculation
 
                             Else
 
-                                checker.checkObjects(ProjectManager.Project, system__1, replacer, objectCount, ObjectsToviewCount,
+                                checker.checkObjects(ProjectManager.Instance.Project, system__1, replacer, objectCount, ObjectsToviewCount,
                                                     sheetcount, noConnect, CheckBefore, nosize, errorSheetList, mode)
                             End If
 
@@ -408,13 +408,13 @@ Namespace WaterCalculation
                         Throw
                     End Try
                 Finally
-                    ProjectManager.Project.Unlock()
+                    ProjectManager.Instance.Project.Unlock()
                     ' The cursor is reset even when sizing throws.
                     Cursor.Current = Cursors.Default
                 End Try
 
             Catch et As System.Exception
-                ErrorHandler.ErrorMessage(et)
+                ErrorHandler.Instance.ErrorMessage(et)
             End Try
         End Sub
 
@@ -425,19 +425,19 @@ Namespace WaterCalculation
         Private Sub collectmaterial(ByVal system__1 As PipeSys)
             Cursor.Current = Cursors.WaitCursor
             Try
-                If Not ProjectManager.CheckProject Then Return
+                If Not ProjectManager.Instance.CheckProject Then Return
 
-                ProjectManager.Project.Lock()
+                ProjectManager.Instance.Project.Lock()
 
                 Try
-                    Dim levelSheet As New WeltaVex.ProjectMan.ProjectManager.LevelSheets(WeltaVex.ProjectMan.ProjectManager.Project)
+                    Dim levelSheet As New WeltaVex.ProjectMan.ProjectManager.LevelSheets(WeltaVex.ProjectMan.ProjectManager.Instance.Project)
                     levelSheet.Start()
 
 
                     Try
 
                         ' The replacer is disposed before the sheets are ended.
-                        Using replacer As New DocumentReplacer(WeltaVex.ProjectMan.ProjectManager.Project, levelSheet, True)
+                        Using replacer As New DocumentReplacer(WeltaVex.ProjectMan.ProjectManager.Instance.Project, levelSheet, True)
 
                             Dim ls As New ListOfResources
                             ls.execute(system__1, replacer)
@@ -449,12 +449,12 @@ Namespace WaterCalculation
                         Throw
                     End Try
                 Finally
-                    WeltaVex.ProjectMan.ProjectManager.Project.Unlock()
+                    WeltaVex.ProjectMan.ProjectManager.Instance.Project.Unlock()
                     Cursor.Current = Cursors.Default
                 End Try
             Catch e As System.Exception
                 ' Failures here are reported with the Critical style, unlike the calc path.
-                ErrorHandler.ErrorMessage(e, MsgBoxStyle.Critical)
+                ErrorHandler.Instance.ErrorMessage(e, MsgBoxStyle.Critical)
             End Try
             Cursor.Current = Cursors.Default
         End Sub

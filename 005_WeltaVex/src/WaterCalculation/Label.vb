@@ -25,7 +25,7 @@ Friend Class Label
 
     Public Sub createLabel(ByVal system__1 As PipeSys, ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document)
 
-        WrapperCache.StartCache(doc)
+        WrapperCache.Instance.StartCache(doc)
 
         Try
             labelSettings = New LabelDialogResult()
@@ -40,19 +40,19 @@ Friend Class Label
             Select Case system__1
                 Case PipeSys.Cold
                     layer = "_PL_LABEL_CW"
-                    WrapperCache.CreateLayer(doc, layer, System.Drawing.Color.Blue)
+                    WrapperCache.Instance.CreateLayer(doc, layer, System.Drawing.Color.Blue)
                 Case PipeSys.Hot
                     layer = "_PL_LABEL_HW"
-                    WrapperCache.CreateLayer(doc, layer, System.Drawing.Color.Red)
+                    WrapperCache.Instance.CreateLayer(doc, layer, System.Drawing.Color.Red)
                 Case PipeSys.Soil
                     layer = "_PL_LABEL_SO"
-                    WrapperCache.CreateLayer(doc, layer, System.Drawing.Color.Green)
+                    WrapperCache.Instance.CreateLayer(doc, layer, System.Drawing.Color.Green)
                 Case PipeSys.HS
                     layer = "_PL_LABEL_HE"
-                    WrapperCache.CreateLayer(doc, layer, System.Drawing.Color.Red)
+                    WrapperCache.Instance.CreateLayer(doc, layer, System.Drawing.Color.Red)
                 Case PipeSys.RainDrain
                     layer = "_PL_LABEL_RD"
-                    WrapperCache.CreateLayer(doc, layer, System.Drawing.Color.Red)
+                    WrapperCache.Instance.CreateLayer(doc, layer, System.Drawing.Color.Red)
             End Select
 
             If layer <> "" Then
@@ -70,7 +70,7 @@ Friend Class Label
                 Dim dict As New Dictionary(Of Wrapper, ObjectId)
 
                 For Each objID As ObjectId In ids
-                    Dim iban1 As Wrapper = WrapperCache.Retrieve(doc, objID, False)
+                    Dim iban1 As Wrapper = WrapperCache.Instance.Retrieve(doc, objID, False)
 
                     ' Ha RoofDrain, előkészítés SDR_célvonalhoz (csak RoofDrainnél ==> TASK_00161_High)
                     If system__1 = PipeSys.RainDrain AndAlso TypeOf iban1 Is RoofDrain Then
@@ -106,7 +106,7 @@ Friend Class Label
                                         Continue For
                                     End If
 
-                                    Using dbo As DBObject = WrapperCache.GetDBObject(doc, longpipe.Get_Handle_I)
+                                    Using dbo As DBObject = WrapperCache.Instance.GetDBObject(doc, longpipe.Get_Handle_I)
                                         ' Only Line entities get a label.
                                         If Not dbo Is Nothing AndAlso TypeOf dbo Is Line Then
                                             Dim datastr As String = String.Empty
@@ -170,11 +170,11 @@ Friend Class Label
                 meter.Stop()
 
             End If
-            WrapperCache.EndCache(doc)
+            WrapperCache.Instance.EndCache(doc)
 
         Catch
             ' Errors abort the cache and are not shown to the user.
-            WrapperCache.AbortCache(doc)
+            WrapperCache.Instance.AbortCache(doc)
 
         End Try
     End Sub
@@ -193,7 +193,7 @@ Friend Class Label
 
         While pending.Count > 0
             currentHandle = pending.Pop()
-            currentIW = DirectCast(WrapperCache.Retrieve(doc, currentHandle, False), ILabelable)
+            currentIW = DirectCast(WrapperCache.Instance.Retrieve(doc, currentHandle, False), ILabelable)
 
             getPipeFullLength += currentIW.Length
             examinedPipes.Add(currentIW.Get_Handle_I)
@@ -205,7 +205,7 @@ Friend Class Label
             Dim currentList As List(Of PipeSystemConnection) = currentIW.Get_Conns_I
             For ix As Integer = 0 To Iwrapper.ConnectionCount_I - 1
                 If examinedPipes.IndexOf(currentList(ix).Connected) = -1 Then
-                    Dim targetIW As Wrapper = WrapperCache.Retrieve(doc, currentList(ix).Connected, False)
+                    Dim targetIW As Wrapper = WrapperCache.Instance.Retrieve(doc, currentList(ix).Connected, False)
 
                     If TypeOf targetIW Is ILabelable Then
                         Dim ilabeleable As ILabelable = TryCast(targetIW, ILabelable)
