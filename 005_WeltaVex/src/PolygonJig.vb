@@ -141,21 +141,21 @@ Public Class PolygonJig
     ''' be included.
     ''' </summary>
     Public Function CreateBlockTableRecord(name As String) As Autodesk.AutoCAD.DatabaseServices.BlockReference
-        Dim blkTblRec As BlockTableRecord = WrapperCache.CreateBlockTableRecord(DrawingManager.Instance.Document, name)
+        Dim blkTblRec As BlockTableRecord = WrapperCache.Instance.CreateBlockTableRecord(DrawingManager.Instance.Document, name)
 
         ' ByBlock color lets the block reference's color control the label and the outline.
         m_Text.Color = Color.FromColorIndex(ColorMethod.ByBlock, 0)
-        WrapperCache.AddToBlockTableRecord(DrawingManager.Instance.Document, blkTblRec, m_Text)
+        WrapperCache.Instance.AddToBlockTableRecord(DrawingManager.Instance.Document, blkTblRec, m_Text)
         If m_poly IsNot Nothing Then
             m_poly.Color = Color.FromColorIndex(ColorMethod.ByBlock, 0)
-            WrapperCache.AddToBlockTableRecord(DrawingManager.Instance.Document, blkTblRec, m_poly)
+            WrapperCache.Instance.AddToBlockTableRecord(DrawingManager.Instance.Document, blkTblRec, m_poly)
         End If
 
         ' The block's base point is the first picked vertex, and the reference is inserted at
         ' that same point.
         blkTblRec.Origin = startPoint
 
-        Return WrapperCache.CreateBlock(DrawingManager.Instance.Document, blkTblRec.ObjectId, startPoint)
+        Return WrapperCache.Instance.CreateBlock(DrawingManager.Instance.Document, blkTblRec.ObjectId, startPoint)
     End Function
 
     Public Sub CreatePoly()

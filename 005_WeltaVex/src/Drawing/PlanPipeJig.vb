@@ -59,11 +59,11 @@ Namespace Drawing
         ''' </summary>
         Public Function CheckStart() As Boolean
 
-            Dim res = Drawing.DrawingManager.GetSelection(DrawingManager.Instance.Document.Editor, m_Start, New TypedValue() {New TypedValue(DxfCode.Start, "LINE")})
+            Dim res = Drawing.DrawingManager.Instance.GetSelection(DrawingManager.Instance.Document.Editor, m_Start, New TypedValue() {New TypedValue(DxfCode.Start, "LINE")})
             If res.Status = PromptStatus.OK Then
                 Dim selection = res.Value
                 For Each selObj As SelectedObject In selection
-                    Dim pipe As PlanPipe = TryCast(WrapperCache.Retrieve(DrawingManager.Instance.Document, selObj.ObjectId, False), PlanPipe)
+                    Dim pipe As PlanPipe = TryCast(WrapperCache.Instance.Retrieve(DrawingManager.Instance.Document, selObj.ObjectId, False), PlanPipe)
                     If pipe IsNot Nothing Then
                         ' Under Option Compare Text the Diameter strings are compared
                         ' case-insensitively. If the type is the same, no question is asked.
@@ -97,11 +97,11 @@ Namespace Drawing
             ' The next segment starts where this one ended, so repeated calls chain segments.
             m_Start = m_End
             Dim result As Boolean = False
-            Dim res = Drawing.DrawingManager.GetSelection(DrawingManager.Instance.Document.Editor, m_End, New TypedValue() {New TypedValue(DxfCode.Start, "LINE")})
+            Dim res = Drawing.DrawingManager.Instance.GetSelection(DrawingManager.Instance.Document.Editor, m_End, New TypedValue() {New TypedValue(DxfCode.Start, "LINE")})
             If res.Status = PromptStatus.OK Then
                 Dim selection = res.Value
                 For Each selObj As SelectedObject In selection
-                    Dim pipe As PlanPipe = TryCast(WrapperCache.Retrieve(DrawingManager.Instance.Document, selObj.ObjectId, False), PlanPipe)
+                    Dim pipe As PlanPipe = TryCast(WrapperCache.Instance.Retrieve(DrawingManager.Instance.Document, selObj.ObjectId, False), PlanPipe)
 
                     If pipe IsNot Nothing Then
                         ' True means the end point touches an existing pipe.
@@ -154,7 +154,7 @@ Namespace Drawing
         Protected Overrides Function WorldDraw(draw As WorldDraw) As Boolean
             ' m_Pipe is Nothing during the start stage, so nothing is drawn until SetEnd.
             If (m_Pipe IsNot Nothing) Then
-                Using Draggable As DBObject = WrapperCache.GetDBObject(DrawingManager.Instance.Document, m_Pipe.Handle)
+                Using Draggable As DBObject = WrapperCache.Instance.GetDBObject(DrawingManager.Instance.Document, m_Pipe.Handle)
                     draw.Geometry.Draw(Draggable)
                 End Using
             End If
