@@ -18,10 +18,23 @@ Public Class FittingUserControl
         End Get
     End Property
 
-    Public Overrides Sub Initialize(ByVal form As EQFittingBaseForm, ByVal t As Type)
-        MyBase.Initialize(form, t)
-        FormSupport.FillComboBox(SystemComboBox, Database.DatabaseManager.Instance("system"), "id", Nothing, "name")
+    ''' <summary>
+    ''' The systems offered are those the type's row lists in its "&lt;type&gt;.system" table, as in
+    ''' StrangValveControl; the saved system is selected when listed, otherwise the first.
+    ''' </summary>
+    Protected Overrides Sub TypeIdChanged()
+        SystemComboBox.Items.Clear()
+        If TypeIdComboBox.SelectedItem IsNot Nothing Then
+            Dim t As FormSupport.TagStruct = DirectCast(DirectCast(TypeIdComboBox.SelectedItem, ComboItem).Tag, FormSupport.TagStruct)
+            Dim tb As Database.Table = Database.DatabaseManager.Instance(t.Type.Name.ToLower & ".system")
+            If tb IsNot Nothing Then
+                Dim idx As Database.Table.Index = tb.GetIndex("rec_no", "rec_no")
+                idx.SetFilter(t.RecID)
+                FormSupport.FillComboBox(SystemComboBox, idx.FilterDataSet, "id", "system")
+            End If
+        End If
         FormSupport.SetComboValue(SystemComboBox, SaveSystem)
+        MyBase.TypeIdChanged()
     End Sub
 
     Public Overrides Sub InitializeControls()
