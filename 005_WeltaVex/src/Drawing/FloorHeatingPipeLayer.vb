@@ -14,9 +14,9 @@ Namespace Drawing
     ''' pairs as a two-lane band that snakes across the field (at each turn the lower lane goes
     ''' round the upper one), supply out on one lane and back on the other, joined at the far end.
     ''' Spiral: rings offset inward from the polygon, d apart, the supply spiralling in on every
-    ''' second ring and the return out on the rings between, joined in the middle. Both lines are
-    ''' joined straight to the connector ends, d/2 either side of the connection point along the
-    ''' edge. The polygon is taken by its vertices (arc edges as chords); the runs cross the field
+    ''' second ring and the return out on the rings between, joined in the middle. The lines start
+    ''' and end at the connector ends, d/2 either side of the connection point along the edge, and
+    ''' do not cross each other. The polygon is taken by its vertices (arc edges as chords); the runs cross the field
     ''' from its first to its last edge, so a field that is not convex is covered as its outline
     ''' allows.
     ''' </summary>
@@ -47,7 +47,7 @@ Namespace Drawing
                 Dim nearest As Integer = Enumerable.Range(0, n).OrderBy(Function(i) New Line(pts(i), pts((i + 1) Mod n)).GetClosestPointTo(c, False).DistanceTo(c)).First()
                 pts = pts.Skip(nearest + 1).Concat(pts.Take(nearest + 1)).ToList()
                 Dim t As Vector3d = pts(n - 1).GetVectorTo(pts(0)).GetNormal()
-                Dim lanes As List(Of Point3d)() = If(CStr(a(5).Value) = "Spiral", Spiral(pts, d, w), Serpentine(pts, c, t, d, w))
+                Dim lanes As List(Of Point3d)() = If(CStr(a(5).Value) = "Spiral", Spiral(pts, c, t, d, w), Serpentine(pts, c, t, d, w))
                 If lanes Is Nothing Then
                     tr.Abort()
                     Return New ResultBuffer(New TypedValue(5014, Nothing))
@@ -76,14 +76,14 @@ Namespace Drawing
         End Function
 
         ''' <summary>
-        ''' The two lanes of the band, each from its start at the first end of the first runs to
-        ''' the far end; Nothing when fewer than two runs fit.
+        ''' The two lanes of the band, each from the connection to the far end; Nothing when
+        ''' fewer than two runs fit. The band starts at the end on the return's side of the
+        ''' connection: the supply reaches its first run 3w/4 from the wall, the return leaves its
+        ''' run round the end of the supply's and runs w/4 from the wall, so the two never cross.
         ''' </summary>
         Private Shared Function Serpentine(ByVal pts As List(Of Point3d), ByVal c As Point3d, ByVal t As Vector3d, ByVal d As Double, ByVal w As Double) As List(Of Point3d)()
             ' Local frame: u along the connection edge, v into the field.
-            Dim v As Vector3d = Vector3d.ZAxis.CrossProduct(t)
-            Dim centre As Point3d = New Point3d(pts.Average(Function(p) p.X), pts.Average(Function(p) p.Y), 0)
-            If c.GetVectorTo(centre).DotProduct(v) < 0 Then v = -v
+            Dim v As Vector3d = Inwards(pts, c, t)
             Dim uv As List(Of Point2d) = pts.Select(Function(p) New Point2d(c.GetVectorTo(p).DotProduct(t), c.GetVectorTo(p).DotProduct(v))).ToList()
             Dim vMin As Double = uv.Min(Function(p) p.Y), vMax As Double = uv.Max(Function(p) p.Y)
             Dim runs As New List(Of Double)
@@ -102,14 +102,20 @@ Namespace Drawing
                 Next
                 ends.Add(New Double() {xs.Min() + w, xs.Max() - w})
             Next
+            Dim x0 As Double = Math.Min(ends(0)(1), ends(1)(1))
             Dim lanes(1) As List(Of Point3d)
             For lane As Integer = 0 To 1
                 Dim path As New List(Of Point2d)
+                If lane = 0 Then
+                    path.AddRange({New Point2d(-d / 2, 3 * w / 4), New Point2d(x0, 3 * w / 4)})
+                Else
+                    path.AddRange({New Point2d(d / 2, w / 4), New Point2d(x0 + w / 2, w / 4), New Point2d(x0 + w / 2, runs(1))})
+                End If
                 Dim run As Integer = lane
-                path.Add(New Point2d(Math.Max(ends(0)(0), ends(1)(0)), runs(run)))
+                path.Add(New Point2d(x0, runs(run)))
                 For band As Integer = 0 To bands - 1
                     Dim lower As Boolean = run = 2 * band
-                    Dim right As Boolean = band Mod 2 = 0
+                    Dim right As Boolean = band Mod 2 = 1
                     Dim side As IEnumerable(Of Double()) = ends.Skip(2 * band).Take(If(band = bands - 1, 2, 4))
                     Dim x As Double = If(right, side.Min(Function(e) e(1)), side.Max(Function(e) e(0)))
                     ' At a turn the lower lane goes round: it turns d further out than the upper one.
@@ -125,28 +131,49 @@ Namespace Drawing
         End Function
 
         ''' <summary>
-        ''' The rings w, w+d, w+2d... inside the polygon, each opened at the connection edge: the
-        ''' supply lane through the even rings inwards, the return lane through the odd ones;
-        ''' Nothing when fewer than two rings fit.
+        ''' The rings w, w+d, w+2d... inside the polygon: the supply lane through the even rings
+        ''' inwards, the return lane through the odd ones; Nothing when fewer than two rings fit.
+        ''' Each ring is walked from the corner at the start of the connection edge round to that
+        ''' edge again, along it to where the lane's next ring starts and on into that ring, so a
+        ''' lane passes the other lane's ring through its opening. From the connection both lanes
+        ''' run along the wall (the supply w/4, the return 3w/4 from it) to their first ring.
         ''' </summary>
-        Private Shared Function Spiral(ByVal pts As List(Of Point3d), ByVal d As Double, ByVal w As Double) As List(Of Point3d)()
+        Private Shared Function Spiral(ByVal pts As List(Of Point3d), ByVal c As Point3d, ByVal t As Vector3d, ByVal d As Double, ByVal w As Double) As List(Of Point3d)()
             Dim rings As New List(Of List(Of Point3d))
             Do
                 Dim ring As List(Of Point3d) = Offset(pts, w + rings.Count * d)
                 If ring Is Nothing Then Exit Do
+                ' From the corner at the start of the connection edge (the last vertex) backwards.
+                ring.Reverse()
                 rings.Add(ring)
             Loop
             If rings.Count < 2 Then Return Nothing
             ' An odd ring left over in the middle has no partner to join, so it is left out.
             Dim count As Integer = rings.Count - rings.Count Mod 2
+            Dim v As Vector3d = Inwards(pts, c, t)
             Dim lanes(1) As List(Of Point3d)
             For lane As Integer = 0 To 1
-                lanes(lane) = New List(Of Point3d)
+                Dim along As Double = w / 4 + lane * w / 2
+                lanes(lane) = New List(Of Point3d) From {c + t * ((lane - 0.5) * d) + v * along, c + t * c.GetVectorTo(rings(lane)(0)).DotProduct(t) + v * along}
                 For r As Integer = lane To count - 1 Step 2
                     lanes(lane).AddRange(rings(r))
+                    If r + 2 < count Then
+                        ' Along the ring's last edge to where the next ring starts.
+                        Dim e As Vector3d = rings(r).Last().GetVectorTo(rings(r)(0)).GetNormal()
+                        lanes(lane).Add(rings(r).Last() + e * rings(r).Last().GetVectorTo(rings(r + 2)(0)).DotProduct(e))
+                    End If
                 Next
             Next
             Return lanes
+        End Function
+
+        ''' <summary>
+        ''' The normal of the connection edge t that points into the polygon (towards its centre).
+        ''' </summary>
+        Private Shared Function Inwards(ByVal pts As List(Of Point3d), ByVal c As Point3d, ByVal t As Vector3d) As Vector3d
+            Dim v As Vector3d = Vector3d.ZAxis.CrossProduct(t)
+            Dim centre As New Point3d(pts.Average(Function(p) p.X), pts.Average(Function(p) p.Y), 0)
+            Return If(c.GetVectorTo(centre).DotProduct(v) < 0, -v, v)
         End Function
 
         ''' <summary>
@@ -173,7 +200,7 @@ Namespace Drawing
             Next
             For i As Integer = 0 To n - 1
                 Dim before As Vector3d = pts(i).GetVectorTo(pts((i + 1) Mod n))
-                If result(i).GetVectorTo(result((i + 1) Mod n)).DotProduct(before) <= 0 Then Return Nothing
+                If result(i).GetVectorTo(result((i + 1) Mod n)).DotProduct(before) <= 0.001 * before.Length Then Return Nothing
             Next
             Return result
         End Function
