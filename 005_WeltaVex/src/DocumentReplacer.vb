@@ -46,7 +46,7 @@ Public Class DocumentReplacer
     ''' handle is a sheet handle. LevelSheets is set only by the project constructor.
     ''' </summary>
     Public Function getDocument(ByVal handle As String) As Autodesk.AutoCAD.ApplicationServices.Document
-        Return LevelSheets.Item(handle)
+        Return LevelSheets.Doc(handle)
     End Function
 
     Public Sub New(ByVal pr As ProjectMan.Project, ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document, ByVal p As Objects.Pipe)
@@ -81,9 +81,9 @@ Public Class DocumentReplacer
             PipeSystems.Item(sheethandle).Add(p.Handle, strater)
 
             Dim weight As Integer = 0
-            inserted = Me.insertPipeSystemWithConnection(floorhandle, sheethandle, p.Item(i).Connected, p.Item(i).ConnectedIndex, doc, p.System, pc, weight)
+            inserted = Me.insertPipeSystemWithConnection(floorhandle, sheethandle, p.Connection(i).Connected, p.Connection(i).ConnectedIndex, doc, p.System, pc, weight)
 
-            Dim IsConnected As New ConnectionReplacer(p.Item(i), pc)
+            Dim IsConnected As New ConnectionReplacer(p.Connection(i), pc)
             IsConnected.Weight = weight
             strater.Connections.Add(IsConnected)
 
@@ -102,7 +102,7 @@ Public Class DocumentReplacer
         Me.LevelSheets = ls
         For Each floor As ProjectMan.Project.Floor In p.Floors
             For Each sheet As ProjectMan.Project.Sheet In p.Sheets(floor.Handle)
-                Dim doc As Autodesk.AutoCAD.ApplicationServices.Document = ls.Item(sheet.Handle)
+                Dim doc As Autodesk.AutoCAD.ApplicationServices.Document = ls.Doc(sheet.Handle)
                 ' Every model-space object goes through insert. Objects already reached
                 ' through a connection from an earlier one return their existing replacer.
                 Using bt As Autodesk.AutoCAD.DatabaseServices.BlockTable = TryCast(Objects.WrapperCache.Instance.GetDBObject(doc, doc.Database.BlockTableId), Autodesk.AutoCAD.DatabaseServices.BlockTable)
@@ -206,7 +206,7 @@ Public Class DocumentReplacer
         ' Each connection keeps its index and is rebound to the new wrapper's connection with
         ' the same index; the neighbour is reloaded afterwards.
         For Each conn As ConnectionReplacer In psr.Connections
-            conn.Connection = ps.Item(conn.Connection.Index)
+            conn.Connection = ps.Connection(conn.Connection.Index)
             If conn.Connected IsNot Nothing Then
                 conn.Connected.Reload()
             End If
@@ -231,7 +231,7 @@ Public Class DocumentReplacer
                 psr = PipeSystems.Item(tpsr.Handle).Item(cl.Connected)
             End If
             psr.Connections.Item(cl.ConnectedIndex).Connected = ipsr
-            psr.Connections.Item(cl.ConnectedIndex).Connection = psr.PipeSystem.Item(cl.ConnectedIndex)
+            psr.Connections.Item(cl.ConnectedIndex).Connection = psr.PipeSystem.Connection(cl.ConnectedIndex)
             Dim ic As New ConnectionReplacer(cl, psr)
             ' List.Insert throws when cl.Index exceeds the current count, so Get_Conns must
             ' yield indexes that fill the list from 0 upward.
@@ -260,7 +260,7 @@ Public Class DocumentReplacer
             ' Each new piece gets as many connections as psr has, so every piece must have at
             ' least that many.
             For i As Integer = 0 To psr.Connections.Count - 1
-                Dim conn As ConnectionReplacer = New ConnectionReplacer(ps.Item(i), Nothing)
+                Dim conn As ConnectionReplacer = New ConnectionReplacer(ps.Connection(i), Nothing)
                 nps.Connections.Insert(i, conn)
             Next
             nc.Add(ps.Handle, nps)
@@ -282,7 +282,7 @@ Public Class DocumentReplacer
         For Each ps As PipeSystemReplacer In nc.Values
             For i As Integer = 0 To ps.Connections.Count - 1
                 Dim conn As ConnectionReplacer = ps.Connections(i)
-                conn.Connection = ps.PipeSystem.Item(i)
+                conn.Connection = ps.PipeSystem.Connection(i)
                 conn.ConnectedIndex = conn.Connection.ConnectedIndex
                 If conn.Connection.isConnected Then
                     Dim h As Autodesk.AutoCAD.DatabaseServices.Handle = conn.Connection.Connected
@@ -339,7 +339,7 @@ Public Class DocumentReplacer
             Dim equi As Objects.Equipment = ps
             ' cIndex indexes this equipment's connections; arriving through a public
             ' connection ends the trace as True.
-            Dim ec As Objects.EquipmentConnection = equi.Item(cIndex)
+            Dim ec As Objects.EquipmentConnection = equi.Connection(cIndex)
 
             If ec.IsPublicConnection = True Then
                 Return True
@@ -374,7 +374,7 @@ Public Class DocumentReplacer
             ' cIndex is the connection we arrived through; skipping it keeps the walk from
             ' going straight back.
             If i <> cIndex Then
-                Dim c As Objects.PipeSystemConnection = ps.Item(i)
+                Dim c As Objects.PipeSystemConnection = ps.Connection(i)
                 ' Equipment connections of another system are skipped, so equipment serving
                 ' two systems is crossed only on the traced one.
                 If TypeOf c Is Objects.EquipmentConnection Then
@@ -644,7 +644,7 @@ Public Class DocumentReplacer
 
         If recurse Then
             For i As Integer = 0 To nps.PipeSystem.ConnectionCount - 1
-                Dim c As Objects.PipeSystemConnection = nps.PipeSystem.Item(i)
+                Dim c As Objects.PipeSystemConnection = nps.PipeSystem.Connection(i)
                 Dim wr As PipeSystemReplacer = Me.insert(floor_handle, handle, c.Connected, doc)
                 Dim IsConnected As New ConnectionReplacer(c, wr)
                 ' Inserting at i keeps Connections(i) aligned with PipeSystem.Item(i).

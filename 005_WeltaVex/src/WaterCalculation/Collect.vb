@@ -160,7 +160,7 @@ Friend Class Collect
 									' An ordinary equipment counts if any of its connections is on
 									' that system.
 									For i = 0 To CType(selectedraindrainitem, PipeSystem).ConnectionCount - 1
-										If CType(CType(selectedraindrainitem, PipeSystem).Item(i), EquipmentConnection).System = 8 Then
+										If CType(CType(selectedraindrainitem, PipeSystem).Connection(i), EquipmentConnection).System = 8 Then
 											is_raindrain_selected = True
 										End If
 									Next
