@@ -67,7 +67,7 @@ Public Class SectionPlanGenerator
             ' Must run after the starters are collected, since it walks only those.
             WalkPreOrderEqSequence()
             Dim layer As String = "fuggcsoterv"
-            WrapperCache.Instance.CreateLayer(doc, layer, Drawing.Color.White)
+            WrapperCache.Instance.CreateLayer(doc, layer, System.Drawing.Color.White)
             result = New List(Of ObjectId)
 
             InsertBlocks1(doc, layer, result, netsystem)
@@ -103,7 +103,7 @@ Public Class SectionPlanGenerator
                     WalkPreOrderStrang()
                     Cursor.Current = Cursors.WaitCursor
                     Dim layer As String = "fuggcsoterv"
-                    WrapperCache.Instance.CreateLayer(doc, layer, Drawing.Color.White)
+                    WrapperCache.Instance.CreateLayer(doc, layer, System.Drawing.Color.White)
                     result = New List(Of ObjectId)
                     ' Blocks come before the floor lines, which take their length from the
                     ' returned width.
@@ -1337,7 +1337,7 @@ Public Class SectionPlanGenerator
                 p2 = New Point3d(-2000, acutal_height + Convert.ToInt32(ProjectManager.Instance.Project.GetProperty("Ceiling_height")), 0)
                 p1 = New Point3d(p_drawing_width + 2000, acutal_height + Convert.ToInt32(ProjectManager.Instance.Project.GetProperty("Ceiling_height")), 0)
                 ln = New Line(p2, p1)
-                ln.Color = Autodesk.AutoCAD.Colors.Color.FromColor(Drawing.Color.Yellow)
+                ln.Color = Autodesk.AutoCAD.Colors.Color.FromColor(System.Drawing.Color.Yellow)
                 ln.LineWeight = LineWeight.LineWeight009
                 AcadHelper.AddNewEntityToDoc(doc, ln, p_layer)
                 AddHeightMarker_Ceiling(ln.StartPoint, doc, p_layer)

@@ -73,7 +73,7 @@ Namespace Drawing
                                     Dim dialog As New PlanPipeForm
                                     dialog.InitFamily(-1)
                                     dialog.Init(pipe.Family, pipe.Diameter, pipe.System)
-                                    If DialogResult.OK <> ShowModal(dialog, True) Then
+                                    If DialogResult.OK <> VersionShift.ShowModal(dialog, True) Then
                                         Return False
                                     End If
                                     m_Family = dialog.Family
