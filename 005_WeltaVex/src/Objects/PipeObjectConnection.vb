@@ -1,14 +1,14 @@
 Namespace Objects
 
     ''' <summary>
-    ''' How a fitting's end joins a pipe; the values are ids of the connectivity table, which
-    ''' Fitting.CreateBTRConnections draws as the male or female joint symbol.
+    ''' How a fitting's end joins a pipe; the values are ids of the connectivity table (male and
+    ''' female thread), which Fitting.CreateBTRConnections draws as the male or female joint symbol.
     ''' </summary>
     Public NotInheritable Class PipeObjectConnection
 
         Public Enum PipeObjectConnectionType
-            _male = 1
-            _female = 2
+            _female = 3
+            _male = 4
         End Enum
 
         Private Sub New()
