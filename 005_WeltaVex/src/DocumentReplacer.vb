@@ -563,7 +563,7 @@ Public Class DocumentReplacer
                 ' Any exception, including a part that is not a DryWetField, silently ends the
                 ' scan and keeps the pairs gathered so far, possibly none.
                 Try
-                    Using d As New Autodesk.AutoCAD.ApplicationServices.Document(doc)
+                    Using d As New Base.Document(doc)
                         Dim arr() As Objects.Wrapper = d.GetParts(nps.PipeSystem)
                         For Each wr As Objects.Wrapper In arr
 

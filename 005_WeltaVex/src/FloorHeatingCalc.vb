@@ -1038,7 +1038,7 @@ Public Class FloorHeatingCalc
     Private Function GetPipelength(ByVal dwg As Objects.DryWetGroup, ByVal i As Integer, ByVal tpsr As PipeSystemReplacer) As Double
         If TypeOf dwg Is Objects.DryGroup Then
             Dim dg As Objects.DryGroup = DirectCast(dwg, Objects.DryGroup)
-            Return dg.Length(tpsr.Doc) / 1000
+            Return dg.PipeLength(tpsr.Doc) / 1000
         Else
             Dim wg As Objects.WetGroup = DirectCast(dwg, Objects.WetGroup)
             If wg IsNot Nothing Then
@@ -1047,7 +1047,7 @@ Public Class FloorHeatingCalc
                     ' number.
                     Dim lengthresult As Integer = 0
                     For j = 0 To wg.Circuits(i).Register - 1
-                        lengthresult = lengthresult + wg.Circuits(i).Lengths(j)
+                        lengthresult = lengthresult + wg.Circuits(i).Length(j)
                     Next
                     Return lengthresult
                 Catch ex As Autodesk.AutoCAD.Runtime.Exception
@@ -1407,7 +1407,7 @@ Public Class FloorHeatingCalc
                     DirectCast(table_manifold_psr.PipeSystem, WeltaVex.Objects.FloorHeatingManifold)
 
                 For j = 0 To table_manifold.ValveCount - 1
-                    Dim valve As Objects.ValvePosition = table_manifold.Valve(j)
+                    Dim valve As Objects.ValvePosition = table_manifold.ValvePosition(j)
                     table_manifold.InitValve(valve.Index)
                 Next
 

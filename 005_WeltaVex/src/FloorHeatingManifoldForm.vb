@@ -42,14 +42,14 @@ Public Class FloorHeatingManifoldForm
         ' Only rows of the manifold's family are listed. The empty -1 entry is added after the
         ' fill and before Mixing is set.
         FormSupport.FillComboBox(Me.MixingComboBox, Database.DatabaseManager.FLOORHEATINGMIXING, _
-                                 "id", , "typeid", , , "family", New Object() {fhm.Family})
+                                 "id", Nothing, "typeid", False, "", "family", New Object() {fhm.Family})
         Dim newparam As New ComboItem(-1, "")
         MixingComboBox.Items.Add(newparam)
         Me.Mixing = fhm.FHMixing
 
         ' Same order as the mixing combo: fill, add the -1 entry, then set Box.
         FormSupport.FillComboBox(Me.BoxComboBox, Database.DatabaseManager.MANIFOLDBOX, _
-                                 "id", , "typeid", , , "family", New Object() {fhm.Family})
+                                 "id", Nothing, "typeid", False, "", "family", New Object() {fhm.Family})
         Dim newparam2 As New ComboItem(-1, "")
         BoxComboBox.Items.Add(newparam2)
         Me.Box = fhm.FHMBox

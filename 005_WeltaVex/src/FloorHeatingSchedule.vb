@@ -187,7 +187,7 @@ Public Class FloorHeatingSchedule
 									flowsum = 0
 									resistmax = 0
 									For k As Integer = 0 To fhmanifold.ValveCount - 1
-										Dim valve As ValvePosition = fhmanifold.Valve(k)
+										Dim valve As ValvePosition = fhmanifold.ValvePosition(k)
 										powersum += valve.CirclePower
 										flowsum += valve.Flow
 										If resistmax < valve.Resistance Then
@@ -215,7 +215,7 @@ Public Class FloorHeatingSchedule
 									
 									
 									For k As Integer = 0 To fhmanifold.ValveCount - 1
-										Dim valve As ValvePosition = fhmanifold.Valve(k)
+										Dim valve As ValvePosition = fhmanifold.ValvePosition(k)
 										If valve.Floor <> "0" AndAlso valve.Floor <> "" Then
 											
 											' Temperatures is read as "forward/return", e.g.

@@ -13,12 +13,12 @@ Public Class HCLabel
     Private Shared defaultFontSize As Integer = 100
     <CommandMethod("HCAD_HCROOMLABEL")> _
     Public Sub HCRoomLabel()
-        Using db As Autodesk.AutoCAD.ApplicationServices.Document = AcadExtension.GetCurrentDocument
+        Using db As Base.Document = AcadExtension.GetCurrentDocument
             Dim selectedRoom As Room = db.PromptUser(Of Room)("Válasszon egy helyiséget")
             If selectedRoom Is Nothing Then Exit Sub
             Dim fontSizeOptions As New PromptIntegerOptions("Betű mérete:")
             fontSizeOptions.DefaultValue = defaultFontSize
-            WrapperCache.CreateLayer(db.document, "_PL_LABEL_SURFACE", System.Drawing.Color.Magenta)
+            WrapperCache.Instance.CreateLayer(db.document, "_PL_LABEL_SURFACE", System.Drawing.Color.Magenta)
             Dim fontSizeResult As PromptIntegerResult = db.document.Editor.GetInteger(fontSizeOptions)
             If fontSizeResult.Status <> PromptStatus.OK Then Exit Sub
             defaultFontSize = fontSizeResult.Value
@@ -28,10 +28,10 @@ Public Class HCLabel
 
     <CommandMethod("HCAD_HCWETLABEL")> _
     Public Sub HCWetLabel()
-        Using db As Autodesk.AutoCAD.ApplicationServices.Document = AcadExtension.GetCurrentDocument
+        Using db As Base.Document = AcadExtension.GetCurrentDocument
             Dim dwgroup As DryWetGroup = db.PromptUser(Of DryWetGroup)("Válasszon egy hűtési/fűtési csoportot!")
             If dwgroup Is Nothing Then Exit Sub
-            WrapperCache.CreateLayer(db.document, "_PL_LABEL_SURFACE", System.Drawing.Color.Magenta)
+            WrapperCache.Instance.CreateLayer(db.document, "_PL_LABEL_SURFACE", System.Drawing.Color.Magenta)
             Dim fontSizeOptions As New PromptIntegerOptions("Betű mérete:")
             fontSizeOptions.DefaultValue = defaultFontSize
             Dim fontSizeResult As PromptIntegerResult = db.document.Editor.GetInteger(fontSizeOptions)
@@ -55,7 +55,7 @@ Public Class HCLabel
         t &= "Hűtési teljesítmény: " & group.CoolingPower.ToString("F2") & "W" & Environment.NewLine
         ' The indexer value is divided by 1000 for the metre label, so 12345 gives "12.35m". The
         ' decimal separator follows the current culture.
-        t &= "Cső hossz: " & (group(Nothing) / 1000.0).ToString("F2") & "m"
+        t &= "Cső hossz: " & (group.PipeLength(Nothing) / 1000.0).ToString("F2") & "m"
         Return t
     End Function
 

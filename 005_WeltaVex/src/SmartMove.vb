@@ -33,7 +33,7 @@ Public Class SmartMove
                 For i As Integer = 0 To r.RoofDrainCount - 1
                     Dim rdi As WeltaVex.Objects.RoofDrainItem = r.RoofDrains(i)
                     If rdi.Handle.Value <> 0 Then
-                        Dim ww As WeltaVex.Objects.Wrapper = WeltaVex.Objects.WrapperCache.m_Instance.Retrieve(doc, rdi.Handle, False)
+                        Dim ww As WeltaVex.Objects.Wrapper = WeltaVex.Objects.WrapperCache.Instance.Retrieve(doc, rdi.Handle, False)
                         If ww IsNot Nothing Then
                             If Not Me.m_Wrappers.Contains(ww) Then
                                 lights.Add(ww)
@@ -48,7 +48,7 @@ Public Class SmartMove
                 For i As Integer = 0 To room.HeaterCount - 1
                     Dim rh As WeltaVex.Objects.HeaterItem = room.Heaters(i)
                     If rh.Handle.Value <> 0 Then
-                        Dim ww As WeltaVex.Objects.Wrapper = WeltaVex.Objects.WrapperCache.m_Instance.Retrieve(doc, rh.Handle, False)
+                        Dim ww As WeltaVex.Objects.Wrapper = WeltaVex.Objects.WrapperCache.Instance.Retrieve(doc, rh.Handle, False)
                         If ww IsNot Nothing Then
                             If Not Me.m_Wrappers.Contains(ww) Then
                                 lights.Add(ww)
@@ -113,7 +113,7 @@ Public Class SmartMove
                 d.Add(pp)
                 For i As Integer = 0 To pp.ConnectionCount - 1
                     Dim cc As WeltaVex.Objects.PipeSystemConnection = pp(i)
-                    Dim ww As WeltaVex.Objects.Wrapper = WeltaVex.Objects.WrapperCache.m_Instance.Retrieve(Me.m_Document, cc.Connected, False)
+                    Dim ww As WeltaVex.Objects.Wrapper = WeltaVex.Objects.WrapperCache.Instance.Retrieve(Me.m_Document, cc.Connected, False)
                     If ww IsNot Nothing Then
                         Me.SetWiden(displaceBy, ww, d, p, neww, disp)
                         If Me.m_CurrentStep > Me.m_Steps Then
@@ -212,7 +212,7 @@ Public Class SmartMove
 
         Dim ps As WeltaVex.Objects.PipeSystem = TryCast(w, WeltaVex.Objects.PipeSystem)
         For c As Integer = 0 To ps.ConnectionCount - 1
-            Dim ww As WeltaVex.Objects.Wrapper = WeltaVex.Objects.WrapperCache.m_Instance.Retrieve(Me.m_Document, ps(c).Connected, False)
+            Dim ww As WeltaVex.Objects.Wrapper = WeltaVex.Objects.WrapperCache.Instance.Retrieve(Me.m_Document, ps(c).Connected, False)
             If ww IsNot Nothing Then
                 Me.SetWiden(v, ww, disp, pipes, neww, hs)
             End If

@@ -234,7 +234,7 @@ Public Class VacuumPage
             ' When no row matches, the risk factor is left unchanged.
             If idx.FilterDataSet.RecordCount > 0 Then
                 ' Any failure in this lookup is ignored and leaves the risk factor text as it was.
-                Me.VacuumRiskFactorTextBox.Text = idx.FilterDataSet("param").Value
+                Me.VacuumRiskFactorTextBox.Text = idx.FilterDataSet.Fields.FieldByName("param").Value
             End If
         Catch ex As Exception
 

@@ -105,7 +105,7 @@ Public Class WallHeatingFieldsDrawing
         ComboBox_Type.SelectedIndex = 0
         Label_Drawn.Enabled = False
 
-        FormSupport.FillComboBox(ComboBox_PanelType, DatabaseManager.Instance("drypanel"), "typeid", , "name", True, "DryPanel", , , , True)
+        FormSupport.FillComboBox(ComboBox_PanelType, DatabaseManager.Instance("drypanel"), "typeid", Nothing, "name", True, "DryPanel", , , , True)
         ComboBox_PanelType.SelectedIndex = 0
 
         Label_LastDrawn.Text = ""
@@ -169,9 +169,9 @@ Public Class WallHeatingFieldsDrawing
             If Type = 0 Then
                 ' The panel list is refilled with only the panels flagged for walls or for
                 ' ceilings.
-                FillComboBox(ComboBox_PanelType, DatabaseManager.Instance("drypanel"), "typeid", , "name", True, "DryPanel", "iswall", New Object() {True}, , True)
+                FillComboBox(ComboBox_PanelType, DatabaseManager.Instance("drypanel"), "typeid", Nothing, "name", True, "DryPanel", "iswall", New Object() {True}, , True)
             Else
-                FillComboBox(ComboBox_PanelType, DatabaseManager.Instance("drypanel"), "typeid", , "name", True, "DryPanel", "isceiling", New Object() {True}, , True)
+                FillComboBox(ComboBox_PanelType, DatabaseManager.Instance("drypanel"), "typeid", Nothing, "name", True, "DryPanel", "isceiling", New Object() {True}, , True)
             End If
             If ComboBox_PanelType.Items.Count > 0 Then
                 ComboBox_PanelType.SelectedIndex = 0

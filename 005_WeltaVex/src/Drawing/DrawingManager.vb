@@ -742,7 +742,7 @@ Namespace Drawing
                 ' only shifts it back by the elevation, so the user's previous UCS is not
                 ' restored.
                 ResetElevation()
-                Dim elev = Form.Elevation
+                Dim elev As Object = Form.Elevation
                 If Not elev Is Nothing AndAlso CDbl(elev) <> 0 Then
                     SetElevation(CDbl(elev))
                 End If

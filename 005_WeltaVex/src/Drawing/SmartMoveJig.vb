@@ -86,8 +86,8 @@ Public Class SmartMoveJig
 	Protected Overrides Function WorldDraw(ByVal draw As Autodesk.AutoCAD.GraphicsInterface.WorldDraw) As Boolean
 		For Each w As WeltaVex.Objects.Wrapper In Me.m_Wrappers
 
-			Dim id As ObjectId = DrawingManager.m_Instance.Document.Database.GetObjectId(False, w.Handle, 0)
-			Using obj As DBObject = DrawingManager.m_Instance.GetDBObject(id)
+			Dim id As ObjectId = DrawingManager.Instance.Document.Database.GetObjectId(False, w.Handle, 0)
+			Using obj As DBObject = DrawingManager.Instance.GetDBObject(id)
 				If Not obj.IsErased Then
 					draw.Geometry.Draw(obj)
 				End If
@@ -137,7 +137,7 @@ Public Class SmartMoveJig
                 For i As Integer = 0 To ps.ConnectionCount - 1
                     Dim cc As WeltaVex.Objects.PipeSystemConnection = ps(i)
                     If Not cc.isConnected Then
-                        Dim oths As List(Of WeltaVex.Objects.PipeSystemConnection) = DrawingManager.m_Instance.GetPipeSystemConnectionsAt(cc.Point)
+                        Dim oths As List(Of WeltaVex.Objects.PipeSystemConnection) = DrawingManager.Instance.GetPipeSystemConnectionsAt(cc.Point)
                         For Each o As WeltaVex.Objects.PipeSystemConnection In oths
                             If o.CanConnect(ps, cc, False, False) Then
                                 o.Connect(cc)

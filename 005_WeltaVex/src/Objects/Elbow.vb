@@ -82,11 +82,11 @@ Public Class Elbow
     ''' by an arc tangent to both at distance t from the origin.
     ''' </summary>
     Protected Overrides Sub CreateBTRInside(ByVal btr As Autodesk.AutoCAD.DatabaseServices.BlockTableRecord, ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document)
-        Dim t As Double = System.Math.Min(Length0, Length1)
+        Dim t As Double = Math.Min(Length0, Length1)
 
         ' This is the radius of an arc that touches both legs at t from the corner. For Angle 90,
         ' tan(45°) = 1, so r = t and the arc with centre (t, t) runs from (0, t) to (t, 0).
-        Dim r As Double = t * System.Math.Tan(Math.PI * (180 - Angle) / 360)
+        Dim r As Double = t * Math.Tan(Math.PI * (180 - Angle) / 360)
         Dim ab As New Arc(New Point3d(t, r, 0), r, ((Math.PI * (270 - Angle) / 180)), 3 * Math.PI / 2)
         ' Colour ByBlock, so the geometry takes the colour of the block reference.
         ab.Color = Color.FromColorIndex(ColorMethod.ByBlock, 0)
@@ -102,7 +102,7 @@ Public Class Elbow
             Dim fi As Double = (Math.PI * (180 - Angle) / 180)
             ' This branch runs only when Length1 > t, so t = Length0 and the line starts where the
             ' arc ends.
-            Dim b As New Line(New Point3d(Length0 * System.Math.Cos(fi), Length0 * System.Math.Sin(fi), 0), New Point3d(Length1 * System.Math.Cos(fi), Length1 * System.Math.Sin(fi), 0))
+            Dim b As New Line(New Point3d(Length0 * Math.Cos(fi), Length0 * Math.Sin(fi), 0), New Point3d(Length1 * Math.Cos(fi), Length1 * Math.Sin(fi), 0))
             b.Color = Color.FromColorIndex(ColorMethod.ByBlock, 0)
             WrapperCache.Instance.AddToBlockTableRecord(doc, btr, b)
         End If

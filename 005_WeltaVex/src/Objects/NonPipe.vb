@@ -341,7 +341,7 @@ Public MustInherit Class NonPipe
         End If
 
         btr = New BlockTableRecord()
-        btr.Name = ConvertToSystemString(tableName)
+        btr.Name = WrapperCache.ConvertToSystemString(tableName)
 
         ' The record is added to the block table before its content is drawn.
         WrapperCache.Instance.AddToBlockTable(doc, btr)

@@ -104,7 +104,7 @@ Public NotInheritable Class ProjectManager
         End Sub
         Public Sub Cancel()
 
-            For Each doc In m_Docs.Values
+            For Each doc As Autodesk.AutoCAD.ApplicationServices.Document In m_Docs.Values
                 WeltaVex.Objects.WrapperCache.Instance.AbortCache(doc)
             Next
             Free()
@@ -113,7 +113,7 @@ Public NotInheritable Class ProjectManager
         Public Sub [End]()
             ' Caches are ended while the locks are still held; only then are the locks released
             ' and the screen redrawn.
-            For Each doc In m_Docs.Values
+            For Each doc As Autodesk.AutoCAD.ApplicationServices.Document In m_Docs.Values
                 WeltaVex.Objects.WrapperCache.Instance.EndCache(doc)
             Next
             Free()
@@ -192,7 +192,7 @@ Public NotInheritable Class ProjectManager
             Project.Lock()
             Try
                 ' megnyitom a bizonylatokat
-                Dim LevelSheets As New LevelSheets(bp.Project, Levels)
+                Dim LevelSheets As New LevelSheets(Instance.Project, Levels)
                 ' dwg randomsheet
                 Dim doc As Autodesk.AutoCAD.ApplicationServices.Document = LevelSheets.Doc(Levels(0).dwghandle)
                 If doc Is Nothing Then Exit Sub
@@ -339,7 +339,7 @@ Public NotInheritable Class ProjectManager
     End Sub
 
     Public Function CheckProject() As Boolean
-        If bp.Project Is Nothing Then
+        If Instance.Project Is Nothing Then
             MsgBox("Kérem, hozzon létre vagy töltsön be egy projektet!")
             Return False
         Else

@@ -36,6 +36,14 @@ Friend Class Collect
 		End If
 	End Function
 
+	''' <summary>
+	''' What PipeIsHorizontal returns.
+	''' </summary>
+	Public Enum LineOrientation
+		Vertical = 0
+		Horizontal = 1
+	End Enum
+
 	Private radiatorlist As New List(Of PipeSystemReplacer)
 
 	Private _floor_handles As New Dictionary(Of String, Integer)
@@ -743,7 +751,7 @@ Friend Class Collect
 													' shared among the drains of that kind. For example,
 													' 12 l/s over 4 drains gives 3 l/s each. A drain
 													' outside any roof gets 0.
-													rdpc.RainFlow = rdpc.RoofObject(rdpc.EmergencyOverFlow) / rdpc.RoofObject.RoofDrainsRealCount(rdpc.EmergencyOverFlow)
+													rdpc.RainFlow = rdpc.RoofObject.VeloWithEmergency(rdpc.EmergencyOverFlow) / rdpc.RoofObject.RoofDrainsRealCount(rdpc.EmergencyOverFlow)
 												End If
 
 												' Anything above 17.4 stops the whole run.

@@ -1234,11 +1234,11 @@ Namespace WaterCalculation
                                 End If
                             End If
 
-                            pipelength_dictionary_init(wallelementpipes, wr.PipeSystem.Family, wr.PipeSystem.Diameter)
+                            pipelength_dictionary_init(wallelementpipes, wr.PipeSystem.Family, DirectCast(wr.PipeSystem, DryWetGroup).Diameter)
                             pipelengths = wallelementpipes(wr.PipeSystem.Family)
 
                             ' Az utolsó elem csak fele hosszúságban van számítva
-                            pipelengths(wr.PipeSystem.Diameter) += 3.6 * (DirectCast(wr.PipeSystem, DryGroup).RegisterCount)
+                            pipelengths(DirectCast(wr.PipeSystem, DryWetGroup).Diameter) += 3.6 * (DirectCast(wr.PipeSystem, DryGroup).RegisterCount)
 
                         Else
 
@@ -1276,9 +1276,9 @@ Namespace WaterCalculation
 
 
 
-                                pipelength_dictionary_init(wallelementpipes, wr.PipeSystem.Family, wr.PipeSystem.Diameter)
+                                pipelength_dictionary_init(wallelementpipes, wr.PipeSystem.Family, DirectCast(wr.PipeSystem, DryWetGroup).Diameter)
                                 pipelengths = wallelementpipes(wr.PipeSystem.Family)
-                                pipelengths(wr.PipeSystem.Diameter) += 3.6 * cr.Register
+                                pipelengths(DirectCast(wr.PipeSystem, DryWetGroup).Diameter) += 3.6 * cr.Register
 
                             Next
 
