@@ -440,6 +440,44 @@ Namespace Base
 			Return blockHandle
 		End Function
 
+		''' <summary>
+		''' Places a block at a given point and angle instead of asking for them: position and rotation
+		''' place the block about its base point, angle turns it about Z, and it lands on basePoint at
+		''' the given elevation. askPoint and askAngle let the user drag the point or the angle instead,
+		''' as in PlaceBlock. parameterSet and properties name the block's dynamic parameters, which the
+		''' host surface used here does not reach, so the reference keeps its definition's geometry.
+		''' </summary>
+		Public Function PlaceDynamicBlockByTypeAndParams(name As String, elevation As Double, position As Matrix3d, rotation As Matrix3d, parameterSet As String, properties As Dictionary(Of String, Double),
+														 askPoint As Boolean, basePoint As Point3d, askAngle As Boolean, angle As Double, Optional layer As String = "0") As Handle
+			Dim blockHandle As Handle = Me.CreateBlock(name, layer)
+			Transform(blockHandle, rotation * position)
+
+			Dim drag As New PlaceRotateJig(blockHandle, document)
+			If askAngle Then
+				drag.SetDrawAngle(elevation)
+				If document.Editor.Drag(drag).Status <> PromptStatus.OK Then
+					WrapperCache.Instance.AbortCache(document)
+					Return New Handle(0)
+				End If
+			Else
+				Transform(blockHandle, Matrix3d.Displacement(elevation * Vector3d.ZAxis) * Matrix3d.Rotation(angle, Vector3d.ZAxis, Point3d.Origin))
+			End If
+
+			If askPoint Then
+				drag.SetDrawPoint()
+				If document.Editor.Drag(drag).Status <> PromptStatus.OK Then
+					WrapperCache.Instance.AbortCache(document)
+					Return New Handle(0)
+				End If
+			Else
+				Transform(blockHandle, Matrix3d.Displacement(Point3d.Origin.GetVectorTo(basePoint)))
+			End If
+
+			WrapperCache.Instance.CommitCache(document)
+
+			Return blockHandle
+		End Function
+
 		Public Function PlaceText(text As String, textSize As Integer, layer As String) As Handle
 			Dim textHandle As Handle = Me.CreateLabel(text, textSize, layer)
 			Dim drag As New PlaceRotateJig(textHandle, document)

@@ -13,6 +13,8 @@ Namespace Objects
     Private _cflow As Double = 0.0
     Private _registerCount As Integer = 0
     Private _drynumber As String = ""
+    Private _slab16typeid As String = ""
+    Private _calcarea As Double = 0.0
 
     Public Sub New(ByVal h As Global.Autodesk.AutoCAD.DatabaseServices.Handle)
       MyBase.New(h)
@@ -108,6 +110,31 @@ Namespace Objects
     End Property
 
     ''' <summary>
+    ''' Type id under which a Slab16 group (PanelType 2) is counted once in the material list.
+    ''' </summary>
+    <WrapperProperty( _
+      Name:="Slab16 típuskód", _
+      Category:="Fizikai", _
+      Description:="Slab16 panel típuskódja", _
+      Store:=True)> _
+    Public ReadOnly Property Slab16TypeId() As String
+      Get
+        Return _slab16typeid
+      End Get
+    End Property
+
+    <WrapperProperty( _
+      Name:="Terület", _
+      Category:="Fizikai", _
+      Description:="Terület", _
+      Store:=True)> _
+    Public ReadOnly Property CalcArea() As Double
+      Get
+        Return _calcarea
+      End Get
+    End Property
+
+    ''' <summary>
     ''' The base class handles the value first. Names are matched exactly and case-sensitively with
     ''' String.Equals, and unknown names are ignored here. Values are converted implicitly, so a
     ''' value that cannot convert throws.
@@ -121,6 +148,8 @@ Namespace Objects
       If name.Equals("CPressureDrop") Then _cpressuredrop = value
       If name.Equals("RegisterCount") Then _registerCount = value
       If name.Equals("DryNumber") Then _drynumber = CType(value, String)
+      If name.Equals("Slab16TypeId") Then _slab16typeid = CType(value, String)
+      If name.Equals("CalcArea") Then _calcarea = value
     End Sub
   End Class
 End Namespace

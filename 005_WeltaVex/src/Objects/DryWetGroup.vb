@@ -40,6 +40,7 @@ Public Class DryWetGroup
     Private _coolingPowerPArea As Double
     Private _avTempHeating As Double
     Private _avTempCooling As Double
+    Private _panelType As Integer
 
 #End Region
 
@@ -261,6 +262,21 @@ Public Class DryWetGroup
             AvTempCooling = _avTempCooling
         End Get
     End Property
+
+    ''' <summary>
+    ''' 1 is a wall panel and 2 a Slab16 slab panel; the material list counts the pipes and
+    ''' registers of the group by it.
+    ''' </summary>
+    <WrapperProperty( _
+       Category:="Fizikai", _
+      Name:="Panel típusa", _
+      Description:="Panel típusa", _
+      Store:=True)> _
+    Public ReadOnly Property PanelType() As Integer
+        Get
+            PanelType = _panelType
+        End Get
+    End Property
 #End Region
 #End Region
 
@@ -358,6 +374,7 @@ Public Class DryWetGroup
         If name.Equals("CoolingPowerPArea") Then _coolingPowerPArea = value
         If name.Equals("AvTempHeating") Then _avTempHeating = value
         If name.Equals("AvTempCooling") Then _avTempCooling = value
+        If name.Equals("PanelType") Then _panelType = value
     End Sub
 
 End Class

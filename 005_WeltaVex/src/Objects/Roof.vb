@@ -98,6 +98,26 @@ Namespace Objects
         End Property
 
 
+        ''' <summary>
+        ''' Waterproofing of the roof as an m_eRoofIsolationType value.
+        ''' </summary>
+        <WrapperProperty(Category:="Fizikai", Name:="Szigetelés típusa", Description:="Szigetelés típusa")> _
+        Public ReadOnly Property IsolationType() As Integer
+            Get
+                Return m_IsolationType
+            End Get
+        End Property
+
+        ''' <summary>
+        ''' Non-zero when the roof has a vapour barrier membrane.
+        ''' </summary>
+        <WrapperProperty(Category:="Fizikai", Name:="Párazáró fólia", Description:="Párazáró fólia")> _
+        Public ReadOnly Property VaporBarrierMembrane() As Integer
+            Get
+                Return m_VaporBarrierMembrane
+            End Get
+        End Property
+
         <WrapperProperty(Category:="Geometria", Name:="Pozíció", Description:="Elem poziciója")> _
         Public ReadOnly Property Position() As Point3d
             Get
@@ -453,6 +473,8 @@ Namespace Objects
             If name.Equals("Rotation") Then m_Rotation = CDbl(value)
             If name.Equals("Normal") Then m_Normal = CType(value, Vector3d)
             If name.Equals("RoofWaterQty") Then m_RoofWaterQty = value
+            If name.Equals("IsolationType") Then m_IsolationType = value
+            If name.Equals("VaporBarrierMembrane") Then m_VaporBarrierMembrane = value
         End Sub
 
         ''' <summary>
@@ -503,6 +525,8 @@ Namespace Objects
         Private m_Rotation As Double
         Private m_Normal As Vector3d
         Private m_RoofWaterQty As Double = 0
+        Private m_IsolationType As Integer
+        Private m_VaporBarrierMembrane As Integer
 
         ' Roof "primitives"
         Private m_Area As Double

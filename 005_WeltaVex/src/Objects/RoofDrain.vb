@@ -24,6 +24,7 @@ Public Class RoofDrain
    Private m_RoofDrainName As String
    Private m_EmergencyOverFlow As Boolean = False
    Private m_KFactor As Double = 1
+   Private m_HeatingCable As Integer
 
    Private m_Owner As Wrapper
    Private m_Index As Integer
@@ -131,6 +132,23 @@ Public Class RoofDrain
          Return m_KFactor
       End Get
    End Property
+
+   ''' <summary>
+   ''' Non-zero when the drain has a heating cable.
+   ''' </summary>
+   <WrapperProperty(Category:="Fizikai",
+                 Name:="Fűtőkábel",
+                 Description:="Fűtőkábel")>
+   Public ReadOnly Property HeatingCable As Integer
+      Get
+         Return m_HeatingCable
+      End Get
+   End Property
+
+   Public Overrides Sub SetValue(ByVal name As String, ByVal value As Object)
+      MyBase.SetValue(name, value)
+      If name.Equals("HeatingCable") Then m_HeatingCable = value
+   End Sub
 
 
 #Region " Fitting visszaorlvasás"
