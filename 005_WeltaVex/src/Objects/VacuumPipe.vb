@@ -102,7 +102,7 @@ Namespace Objects
 
             ' Switching to RainDrain clears any gradient already set. Switching to another system later
             ' does not restore it.
-            If String.Equals(name, "system") Then
+            If String.Equals(name, "System") Then
                 If CInt(value) = PipeSys.RainDrain Then
                     ' Passes 0 on either path, so the gradient ends at 0 whichever branch this
                     ' call takes.
