@@ -263,7 +263,8 @@ Namespace Host
         Private Shared Sub CuiLoad()
             Dim file As String = CommandLine.ReadInput("Customization file: ")
             If String.IsNullOrWhiteSpace(file) OrElse file.Trim().Equals("*cancel*", StringComparison.OrdinalIgnoreCase) Then Return
-            Dim path As String = IO.Path.GetFullPath(file.Trim())
+            ' A full path is kept as written, so the plug-in finds it again in PartialCuiFiles.
+            Dim path As String = If(IO.Path.IsPathRooted(file.Trim()), file.Trim(), IO.Path.GetFullPath(file.Trim()))
             If Not IO.File.Exists(path) Then
                 Console.WriteLine("Customization file not found: " & path)
                 Return
