@@ -71,8 +71,6 @@ Partial Class EQConnFittingsForm
         '
         'EQConnFittingsForm
         '
-        Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
-        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.ClientSize = New System.Drawing.Size(454, 206)
         Me.Controls.Add(Me.TabControl)
         Me.Name = "EQConnFittingsForm"

@@ -60,8 +60,6 @@ Partial Class EQFittingBaseForm
         'EQFittingBaseForm
         '
         Me.AcceptButton = Me.OKBtn
-        Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
-        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.CancelButton = Me.CancelBtn
         Me.ClientSize = New System.Drawing.Size(408, 150)
         Me.Controls.Add(Me.ButtonPanel)
