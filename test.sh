@@ -14,7 +14,10 @@ status=0 passed=0 failed=0
 for dll in tests/*/bin/Release/net48/*.Tests.dll; do
   [ -e "$dll" ] || continue
   xml=$(mktemp)
-  xvfb-run -a mono "$runner" "$dll" -noshadow -xml "$xml" || status=1
+  # The runner runs from the tests' folder, as the host runs from the plug-in's: the plug-in finds
+  # its files (templates, menu, pictures) beside the program that loaded it.
+  cp -n "$(dirname "$runner")"/* "$(dirname "$dll")"/
+  xvfb-run -a mono "$(dirname "$dll")/xunit.console.exe" "$dll" -noshadow -xml "$xml" || status=1
   passed=$((passed + $(grep -o '<assembly [^>]*' "$xml" | grep -o ' passed="[0-9]*"' | grep -o '[0-9]*' || echo 0)))
   failed=$((failed + $(grep -o '<assembly [^>]*' "$xml" | grep -o ' failed="[0-9]*"' | grep -o '[0-9]*' || echo 0)))
 done

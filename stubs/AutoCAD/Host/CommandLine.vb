@@ -49,6 +49,21 @@ Namespace Host
             Posted.Enqueue(text)
         End Sub
 
+        ''' <summary>What the host's native acedPostCommand (Native/accore.c) hands on: queued like SendStringToExecute.</summary>
+        Friend Delegate Function PostHandler(<Global.System.Runtime.InteropServices.MarshalAs(Global.System.Runtime.InteropServices.UnmanagedType.LPWStr)> text As String) As Integer
+        Private Shared ReadOnly NativePost As PostHandler = Function(text As String)
+                                                                Post(text)
+                                                                Return 1
+                                                            End Function
+
+        <Global.System.Runtime.InteropServices.DllImport("libaccore.so")>
+        Private Shared Sub acad_set_post_command(handler As PostHandler)
+        End Sub
+
+        Friend Shared Sub ListenToNative()
+            acad_set_post_command(NativePost)
+        End Sub
+
         ''' <summary>
         ''' The answer to a prompt: the next word of the running queued text, else the next given
         ''' line, else the next line of standard input. Nothing at the end of input.

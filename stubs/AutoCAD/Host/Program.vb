@@ -1,6 +1,6 @@
 ' Stand-in for the host program itself (acad.exe): opens a new or the given drawing, loads the
 ' plug-in assembly named on its command line as the host does, then runs typed lines as the
-' command line. Host commands: LIST, SAVEAS, OPEN, QUIT; CUILOAD and system variables for the
+' command line. Host commands: LIST, SAVEAS, OPEN, QUIT; CUILOAD, CUIUNLOAD and system variables for the
 ' text the plug-in queues.
 '
 '   mono acad.exe <plugin.dll> [drawing]
@@ -46,6 +46,7 @@ Namespace Host
         ''' plug-in into the running session, as loading it by hand does.
         ''' </summary>
         Public Shared Sub Start(plugin As String, Optional drawing As String = Nothing)
+            CommandLine.ListenToNative()
             If drawing Is Nothing Then
                 ApplicationServices.Core.Application.DocumentManager.AddNew()
             Else
@@ -139,6 +140,7 @@ Namespace Host
                     Case "OPEN" : Open()
                     Case "QUIT" : Quit()
                     Case "CUILOAD" : CuiLoad()
+                    Case "CUIUNLOAD" : CuiUnload()
                     Case Else
                         If Commands.ContainsKey(name) Then
                             Execute(name, Commands(name))
@@ -273,6 +275,21 @@ Namespace Host
             If Not New Customization.CustomizationSection(main).PartialCuiFiles.Contains(path) Then IO.File.AppendAllLines(main, {path})
             Console.WriteLine("Customization file loaded: " & IO.Path.GetFileNameWithoutExtension(path))
         End Sub
+
+        ''' <summary>Unloads the partial menus of the given group from the main menu's list: a menu file's group is its first line, else its file name.</summary>
+        Private Shared Sub CuiUnload()
+            Dim name As String = CommandLine.ReadInput("Customization group name: ")
+            If String.IsNullOrWhiteSpace(name) Then Return
+            Dim main As String = ApplicationServices.Core.Application.GetSystemVariable("MENUNAME").ToString() & ".cuix"
+            If Not IO.File.Exists(main) Then Return
+            IO.File.WriteAllLines(main, IO.File.ReadAllLines(main).Where(Function(l) Not CuiGroup(l.Trim()).Equals(name.Trim(), StringComparison.OrdinalIgnoreCase)).ToArray())
+            Console.WriteLine("Customization group unloaded: " & name.Trim())
+        End Sub
+
+        Private Shared Function CuiGroup(file As String) As String
+            Dim first As String = If(IO.File.Exists(file), IO.File.ReadLines(file).FirstOrDefault(), Nothing)
+            Return If(String.IsNullOrWhiteSpace(first), IO.Path.GetFileNameWithoutExtension(file), first.Trim())
+        End Function
 
         ''' <summary>QuitWillStart, then the documents close, then each plug-in's Terminate.</summary>
         Private Shared Sub Quit()
