@@ -25,7 +25,10 @@ Public Module Host
                                              End If
                                          Next
                                      End Sub
-        If dialog IsNot Nothing Then AddHandler Application.Idle, answer
+        ' A timer, not Application.Idle: Mono raises no Idle in a dialog opened from a palette's event (inside DoEvents).
+        Dim timer As New Timer With {.Interval = 50}
+        AddHandler timer.Tick, answer
+        If dialog IsNot Nothing Then timer.Start()
         Try
             If Not m_Started Then
                 m_Started = True
@@ -33,7 +36,7 @@ Public Module Host
             End If
             Program.Run(lines)
         Finally
-            RemoveHandler Application.Idle, answer
+            timer.Dispose()
             System.Console.SetOut(console)
         End Try
         Return out.ToString()
