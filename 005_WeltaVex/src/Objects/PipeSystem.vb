@@ -485,6 +485,24 @@ Namespace Objects
             MyBase.New(aOwner, aIndex)
         End Sub
 
+        ''' <summary>
+        ''' The stored values read back (and the links set by callers): Connected comes as a Handle,
+        ''' its value, or the decimal text the cache stores it as.
+        ''' </summary>
+        Public Overrides Sub SetValue(ByVal name As String, ByVal value As Object)
+            MyBase.SetValue(name, value)
+            If String.Equals(name, "Connected") Then
+                m_Connected = If(TypeOf value Is Handle, CType(value, Handle), New Handle(If(value Is Nothing, 0L, CLng(value))))
+            End If
+            If String.Equals(name, "ConnectedIndex") Then m_ConnectedIndex = CInt(value)
+            If String.Equals(name, "AcceptedSystems") Then AcceptedSystems = CStr(value)
+            If String.Equals(name, "AcceptedSizes") Then AcceptedSizes = CStr(value)
+            If String.Equals(name, "ConnectionType") Then m_ConnectionType = CInt(value)
+            If String.Equals(name, "Diameter") Then m_Diameter = CStr(value)
+            If String.Equals(name, "Point") Then m_Point = CType(value, Point3d)
+            If String.Equals(name, "Vector") Then m_Vector = CType(value, Vector3d)
+        End Sub
+
         Private Shared Sub fillConnectionIds()
             ' If either table is missing, the map stays empty but is no longer Nothing, so every
             ' type check fails for the rest of the process.
