@@ -434,6 +434,13 @@ Namespace Objects
       m_Connections.Add(CType(TryCast(item, EquipmentConnection), PipeSystemConnection))
     End Sub
 
+    Public Overrides Sub SetValue(ByVal name As String, ByVal value As Object)
+      MyBase.SetValue(name, value)
+      If name.Equals("Room") Then
+        m_Room = New Handle(CLng(value))
+      End If
+    End Sub
+
     Public Overrides ReadOnly Property TableName() As String
       Get
         Return "Equipment"
