@@ -331,6 +331,10 @@ Namespace Objects
       If String.Equals(name, "Comment4") Then
         m_Comment4 = CStr(value)
       End If
+      ' A wrapper that follows its element into a block definition (Base.Document.CreateBlock).
+      If String.Equals(name, "Handle") Then
+        m_Handle = CType(value, Handle)
+      End If
     End Sub
 #End Region
 
