@@ -357,6 +357,7 @@ Public Class Pipe
 		End Get
 	End Property
 
+	<WrapperProperty(Category:="Kereskedelmi adatok", Name:="Típuscsalád", Description:="Elem Családja", Domain:="Family")> _
 	Public Shadows ReadOnly Property Family() As Integer Implements ILabelable.Family
 		Get
 			Return MyBase.Family

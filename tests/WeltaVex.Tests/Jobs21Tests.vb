@@ -1,0 +1,128 @@
+Imports System.Windows.Forms
+Imports WeltaVex
+
+' J23-J29 in a project "Jobs21" whose floor sheet holds a cold-water run: a 3 m DN25 pipe with a
+' public connection (4 bar) at one end and an end point at the other, placed after the pipe.
+Public Class Jobs21Tests
+
+    ''' <summary>The dialogs the commands opened: type, title, and the rows of a list window.</summary>
+    Private Shared ReadOnly Shown As New List(Of String)
+    Private Shared m_Ready As Boolean
+
+    Private Shared Sub Answer(f As Form)
+        Dim rows As IEnumerable(Of String) = f.Controls.Find("ListView", True).OfType(Of ListView)().SelectMany(Function(lv) lv.Items.Cast(Of ListViewItem)()).Select(Function(i) String.Join(";", i.SubItems.Cast(Of ListViewItem.ListViewSubItem)().Select(Function(s) s.Text)))
+        Shown.Add(f.GetType().Name & "|" & f.Text & "|" & String.Join(vbLf, rows))
+        Select Case f.GetType().Name
+            Case "EquipmentForm" : CType(f.Controls.Find("TypeIdComboBox", True)(0), ComboBox).SelectedIndex = 2 : f.Controls.Find("ElevationTextBox", True)(0).Text = "0"
+            Case "PipeForm" : CType(f.Controls.Find("DiameterComboBox", True)(0), ComboBox).SelectedIndex = 1
+            Case "PublicConnectionPDForm" : f.Controls.Find("PressureTextBox", True)(0).Text = "4" : CType(f.Controls.Find("DiameterComboBox", True)(0), ComboBox).SelectedIndex = 5
+            Case "EndPointPDForm" : f.Controls.Find("EquivalenceTextBox", True)(0).Text = "1" : f.Controls.Find("EquivalenceWTextbox", True)(0).Text = "1"
+            Case "WizardForm"
+                Dim wf As WizardForm = CType(f, WizardForm)
+                Dim cdp As ClientDataPage = CType(wf.Pages(0), ClientDataPage)
+                cdp.ProjectName = "Jobs21" : cdp.ProjectPath = IO.Path.Combine(IO.Path.GetTempPath(), "jobs21-" & Guid.NewGuid().ToString("N"))
+                cdp.ClientName = "K" : cdp.Country = 1 : cdp.City = "Budapest" : cdp.Zip = "1111" : cdp.Address = "Fő utca 1"
+                Dim sdp As SiteDataPage = CType(wf.Pages(1), SiteDataPage)
+                sdp.PropertyID = "1" : sdp.Country = 1 : sdp.City = "Budapest" : sdp.Zip = "1111" : sdp.Address = "Fő utca 1"
+                CType(wf.Pages(3), FloorsPage).AddFloor("Földszint", 0, Nothing)
+                For i As Integer = 1 To 5
+                    wf.NextButton.PerformClick()
+                Next
+                Return
+            Case "NewSheetForm" : CType(f, NewSheetForm).NameTextBox.Text = "FSZ" : CType(f, NewSheetForm).NumberTextBox.Text = "1"
+        End Select
+        Dim ok As Button = {"OKBtn", "OKButton", "btnOk"}.SelectMany(Function(n) f.Controls.Find(n, True)).OfType(Of Button)().FirstOrDefault()
+        If ok IsNot Nothing Then ok.PerformClick() Else f.AcceptButton?.PerformClick()
+        If f.Visible Then f.DialogResult = DialogResult.OK
+    End Sub
+
+    ''' <summary>A user's action in the project manager palette while the host waits at its command line.</summary>
+    Private Shared Sub Click(act As Action(Of ProjectManUserControl))
+        Run()
+        Dim all As Func(Of Control, IEnumerable(Of Control)) = Function(c) c.Controls.Cast(Of Control)().SelectMany(Function(x) all(x)).Concat({c})
+        Dim pm As ProjectManUserControl = Application.OpenForms.Cast(Of Form)().SelectMany(all).OfType(Of ProjectManUserControl)().First()
+        pm.BeginInvoke(Sub() act(pm))
+        Run(AddressOf Answer, "")
+    End Sub
+
+    ''' <summary>The project (Új... in the palette), a sheet on its floor (Új lap, then Megnyitás), then the run drawn on it.</summary>
+    Private Shared Sub Ready()
+        If m_Ready Then Return
+        m_Ready = True
+        Click(Sub(pm)
+                  pm.ComboBox.DroppedDown = True
+                  pm.ComboBox.DroppedDown = False
+                  pm.ComboBox.SelectedIndex = pm.ComboBox.Items.Cast(Of Object)().ToList().FindIndex(Function(i) i.ToString().Trim() = "Új...")
+              End Sub)
+        Click(Sub(pm)
+                  pm.ProjectElementsTreeView.SelectedNode = pm.ProjectElementsTreeView.Nodes(0).Nodes(0).Nodes(0)
+                  pm.NewSheetToolStripMenuItem2.PerformClick()
+              End Sub)
+        Click(Sub(pm)
+                  pm.ProjectElementsTreeView.SelectedNode = pm.ProjectElementsTreeView.Nodes(0).Nodes(0).Nodes(0).Nodes(0)
+                  pm.OpenToolStripMenuItem.PerformClick()
+              End Sub)
+        Run(AddressOf Answer, "HCAD_PIPE", "1", "0,0", "3000,0", "*cancel*", "HCAD_PUBLICCONNECTION", "16", "0,0", "180", "*cancel*", "HCAD_ENDPOINT", "16", "3000,0", "0", "*cancel*")
+    End Sub
+
+    ''' <summary>The entities LIST shows on a layer, each as its LIST text.</summary>
+    Private Shared Function OnLayer(layer As String) As List(Of String)
+        Dim blocks As New List(Of String)
+        For Each l As String In Run("LIST").Split(New Char() {ChrW(10)})
+            If l.Length > 0 AndAlso Not l.StartsWith(" ") Then blocks.Add("")
+            If blocks.Count > 0 Then blocks(blocks.Count - 1) &= l & vbLf
+        Next
+        Return blocks.Where(Function(b) b.Contains("layer " & layer & vbLf)).ToList()
+    End Function
+
+    Private Shared Function Dialogs(command As String) As List(Of String)
+        Ready()
+        Shown.Clear()
+        Run(AddressOf Answer, command)
+        Return Shown.ToList()
+    End Function
+
+    ' J23: the check before sizing marks both ends the run has open (the equipment is not joined to it) on _HCAD_ERROR.
+    <Fact>
+    Public Sub J23ColdWaterCalculationMarksTheOpenEndsOfTheRun()
+        Dim d As List(Of String) = Dialogs("HCAD_CALCCWATER")
+        Dim marks As List(Of String) = OnLayer("_HCAD_ERROR")
+        Assert.Contains(marks, Function(m) m.Contains("Center: (0,0,0)"))
+        Assert.Contains(marks, Function(m) m.Contains("Center: (3000,0,0)"))
+        Assert.Contains(marks, Function(m) m.Contains("Contents: Nincs csatlakoztatva egy objektum!"))
+        Assert.Single(d, Function(f) f.StartsWith("MessageBoxForm|Ellenőrzés hiba"))
+    End Sub
+
+    ' J24: LabelDialog, then one label of the 3 m run on _PL_LABEL_CW with its diameter.
+    <Fact>
+    Public Sub J24ColdWaterLabelsTheRunOnItsLabelLayer()
+        Dim d As List(Of String) = Dialogs("HCAD_LABELC")
+        Assert.StartsWith("LabelDialog|", d(0))
+        Assert.Single(OnLayer("_PL_LABEL_CW"), Function(m) m.Contains("Contents: %%C25mm"))
+    End Sub
+
+    ' J25: the pipe picked, LabelDialog, then the label where it is placed.
+    <Fact>
+    Public Sub J25QueryLabelsThePickedPipe()
+        Ready()
+        Dim pipe As String = OnLayer("_PL_COLD_WATER").First(Function(b) b.StartsWith("Line ")).Split(New String() {"handle "}, StringSplitOptions.None)(1).Split(" "c)(0)
+        Run(AddressOf Answer, "HCAD_QUERY", pipe, "1500,500")
+        Assert.Contains(OnLayer("_PL_ANNOTAT_CW"), Function(m) m.Contains("Contents: %%C25mm"))
+    End Sub
+
+    ' J27: ListOfResourcesDialog, then the list window "<project>_anyaglista_hideg" with the 3 m of DN25 pipe.
+    <Fact>
+    Public Sub J27ColdWaterMaterialListShowsThePipe()
+        Dim d As List(Of String) = Dialogs("HCAD_MATERIALC")
+        Assert.StartsWith("ListOfResourcesDialog|", d(0))
+        Dim list As String = d.Single(Function(f) f.StartsWith("QueryListForm|Jobs21_anyaglista_hideg|"))
+        Assert.True(list.Contains("PPR-25-4M"), list)
+    End Sub
+
+    ' J28 and J29: the room and radiator schedules open their list windows for the project.
+    <Fact>
+    Public Sub J28J29SchedulesOpenTheirListWindows()
+        Assert.StartsWith("QueryListForm|Jobs21 - Helyiségek|", Dialogs("HCAD_ROOMDATALIST").Single())
+        Assert.StartsWith("QueryListForm|Jobs21 - Radiátor|", Dialogs("HCAD_SCHEDULERADIATORPROP").Single())
+    End Sub
+End Class
