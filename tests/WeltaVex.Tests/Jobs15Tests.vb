@@ -1,4 +1,5 @@
 Imports System.Windows.Forms
+Imports System.Text.RegularExpressions
 Imports Licence.Licencing
 Imports Acad = Autodesk.AutoCAD.ApplicationServices.Core.Application
 
@@ -50,5 +51,44 @@ Public Class Jobs15Tests
         Run("HCAD_LOADDB")
         Assert.Equal(count, tables.Count)
         Assert.True(tables("pipefamily").RecordCount > 0)
+    End Sub
+
+    ' J22: right-clicking plug-in objects. A roof comes from the plug-in's own roof drawing (a fictive one, placed
+    ' by its stamp), which no command reaches; a plain line stands for an object that can't be edited.
+    <Fact>
+    Public Sub J22PropertiesPaletteWritesAChangeBackAndTheEditItemOpensTheRoofEditor()
+        Dim forms As New List(Of String)
+        Dim answer As Action(Of Form) = Sub(f)
+                                            Dim msg As Reflection.FieldInfo = f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+                                            forms.Add(If(msg Is Nothing, f.GetType().Name, CStr(msg.GetValue(f))))
+                                            If TypeOf f Is WeltaVex.RoofForm AndAlso CType(f, WeltaVex.RoofForm).FictiveCheckBox.Enabled Then
+                                                CType(f, WeltaVex.RoofForm).Fictive = True
+                                                CType(f, WeltaVex.RoofForm).AreaTextBox.Text = "120"
+                                            End If
+                                            f.DialogResult = DialogResult.OK
+                                        End Sub
+        Run()
+        Dim line, roof As String
+        Dim db As Autodesk.AutoCAD.DatabaseServices.Database = Acad.DocumentManager.MdiActiveDocument.Database
+        Using tr As Autodesk.AutoCAD.DatabaseServices.Transaction = db.TransactionManager.StartTransaction()
+            Dim l As New Autodesk.AutoCAD.DatabaseServices.Line(New Autodesk.AutoCAD.Geometry.Point3d(0, 0, 0), New Autodesk.AutoCAD.Geometry.Point3d(100, 0, 0))
+            CType(tr.GetObject(db.CurrentSpaceId, Autodesk.AutoCAD.DatabaseServices.OpenMode.ForWrite), Autodesk.AutoCAD.DatabaseServices.BlockTableRecord).AppendEntity(l)
+            tr.AddNewlyCreatedDBObject(l, True)
+            line = l.Handle.ToString()
+            tr.Commit()
+        End Using
+        Run(answer, "RIGHTCLICK", line, "PlanPipe tulajdonságok")
+        Dim palette As WeltaVex.WrapperUserControl = Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Visible).SelectMany(Function(f) f.Controls.OfType(Of WeltaVex.WrapperUserControl)()).Single()
+        palette.BeginInvoke(Sub() WeltaVex.Drawing.DrawingManager.Instance.DrawRoof())
+        roof = Regex.Match(Run(answer, "", "2000,2000", "LIST"), "BlockReference  handle (\w+)  layer _PL_ROOF(?![\s\S]*_PL_ROOF)").Groups(1).Value
+        Run(answer, "RIGHTCLICK", roof, "PlanPipe tulajdonságok")
+        Assert.Equal("1 objektum kiválasztva", palette.SelectedTextBox.Text)
+        Dim shown As Object = palette.PropertyGrid.SelectedObjects.Single()
+        Assert.Equal(120.0, System.ComponentModel.TypeDescriptor.GetProperties(shown)("Area").GetValue(shown))
+        System.ComponentModel.TypeDescriptor.GetProperties(shown)("Comment1").SetValue(shown, "Déli oldal")
+        Assert.Matches("handle " & roof & "  layer _PL_ROOF[^\n]*\n(    .*\n)*    Xrecord _PROP.Comment1: \(1 Déli oldal\)", Run("LIST"))
+        forms.Clear()
+        Run(answer, "RIGHTCLICK", roof, "PlanPipe szerkesztés", "RIGHTCLICK", line, "PlanPipe szerkesztés")
+        Assert.Equal({"RoofForm", "Exception: Az elem nem szerkeszthető!"}, forms.ToArray())
     End Sub
 End Class

@@ -6,7 +6,7 @@ Namespace ApplicationServices
     Public NotInheritable Class Application
         Inherits Core.Application
 
-        ''' <summary>Context menu extensions added for each class of object (nothing here right-clicks).</summary>
+        ''' <summary>Context menu extensions added for each class of object (the host's RIGHTCLICK shows them).</summary>
         Friend Shared ReadOnly ContextMenus As New List(Of KeyValuePair(Of Runtime.RXClass, Windows.ContextMenuExtension))
 
         Private Sub New()

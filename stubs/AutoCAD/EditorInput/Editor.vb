@@ -7,6 +7,8 @@ Namespace EditorInput
 
         Private ReadOnly m_Document As ApplicationServices.Document
         Private m_Implied As DatabaseServices.ObjectId() = New DatabaseServices.ObjectId() {}
+        ''' <summary>True while a context menu item is clicked: a selection asked then is the right-clicked objects.</summary>
+        Friend InContextMenu As Boolean
         ''' <summary>Where the "cursor" is: the last point and angle answered to a jig.</summary>
         Private m_LastPoint As Geometry.Point3d
         Private m_LastAngle As Double
@@ -186,6 +188,7 @@ Namespace EditorInput
 
         ''' <summary>A selection typed as hex handles separated by spaces; unknown handles are skipped.</summary>
         Public Function GetSelection(options As PromptSelectionOptions) As PromptSelectionResult
+            If InContextMenu AndAlso m_Implied.Length > 0 Then Return New PromptSelectionResult(PromptStatus.OK, New SelectionSet(m_Implied))
             Dim line As String = Ask("Select objects: ")
             If line Is Nothing Then Return New PromptSelectionResult(PromptStatus.Cancel, Nothing)
             Dim ids As New List(Of DatabaseServices.ObjectId)

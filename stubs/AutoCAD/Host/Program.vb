@@ -1,6 +1,6 @@
 ' Stand-in for the host program itself (acad.exe): opens a new or the given drawing, loads the
 ' plug-in assembly named on its command line as the host does, then runs typed lines as the
-' command line. Host commands: LIST, SAVEAS, OPEN, QUIT; CUILOAD, CUIUNLOAD and system variables for the
+' command line. Host commands: LIST, SAVEAS, OPEN, QUIT, RIGHTCLICK; CUILOAD, CUIUNLOAD and system variables for the
 ' text the plug-in queues.
 '
 '   mono acad.exe <plugin.dll> [drawing]
@@ -141,6 +141,7 @@ Namespace Host
                     Case "QUIT" : Quit()
                     Case "CUILOAD" : CuiLoad()
                     Case "CUIUNLOAD" : CuiUnload()
+                    Case "RIGHTCLICK" : RightClick()
                     Case Else
                         If Commands.ContainsKey(name) Then
                             Execute(name, Commands(name))
@@ -290,6 +291,36 @@ Namespace Host
             Dim first As String = If(IO.File.Exists(file), IO.File.ReadLines(file).FirstOrDefault(), Nothing)
             Return If(String.IsNullOrWhiteSpace(first), IO.Path.GetFileNameWithoutExtension(file), first.Trim())
         End Function
+
+        ''' <summary>
+        ''' A right-click on the selected objects: the items that context menu extensions add for the
+        ''' class of the first object are listed, and the one whose text is typed is clicked, with the
+        ''' objects as the pickfirst set.
+        ''' </summary>
+        Private Shared Sub RightClick()
+            Dim doc As ApplicationServices.Document = ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
+            If doc Is Nothing Then Return
+            Dim sel As EditorInput.PromptSelectionResult = doc.Editor.GetSelection()
+            If sel.Status <> EditorInput.PromptStatus.OK Then Return
+            Dim items As New List(Of Windows.MenuItem)
+            Using tr As DatabaseServices.Transaction = doc.Database.TransactionManager.StartTransaction()
+                Dim first As DatabaseServices.DBObject = tr.GetObject(sel.Value.GetObjectIds()(0), DatabaseServices.OpenMode.ForRead)
+                For Each m As KeyValuePair(Of Runtime.RXClass, Windows.ContextMenuExtension) In ApplicationServices.Application.ContextMenus
+                    If m.Key.IsInstance(first) Then items.AddRange(m.Value.MenuItems)
+                Next
+                tr.Commit()
+            End Using
+            Dim text As String = CommandLine.ReadInput("Menu item [" & String.Join("/", items.Select(Function(i) i.Text)) & "]: ")
+            Dim item As Windows.MenuItem = items.FirstOrDefault(Function(i) i.Text.Equals(If(text, "").Trim(), StringComparison.OrdinalIgnoreCase))
+            If item Is Nothing Then Return
+            doc.Editor.SetImpliedSelection(sel.Value.GetObjectIds())
+            doc.Editor.InContextMenu = True
+            Try
+                item.PerformClick()
+            Finally
+                doc.Editor.InContextMenu = False
+            End Try
+        End Sub
 
         ''' <summary>QuitWillStart, then the documents close, then each plug-in's Terminate.</summary>
         Private Shared Sub Quit()

@@ -10,6 +10,11 @@ Namespace Windows
         Public Sub New(value As String)
             Text = value
         End Sub
+
+        ''' <summary>The user's click on the item (see Host/Program.vb RIGHTCLICK).</summary>
+        Friend Sub PerformClick()
+            RaiseEvent Click(Me, EventArgs.Empty)
+        End Sub
     End Class
 
     Public Class MenuItemCollection
