@@ -90,5 +90,8 @@ Public Class Jobs15Tests
         forms.Clear()
         Run(answer, "RIGHTCLICK", roof, "PlanPipe szerkesztés", "RIGHTCLICK", line, "PlanPipe szerkesztés")
         Assert.Equal({"RoofForm", "Exception: Az elem nem szerkeszthető!"}, forms.ToArray())
+        ' The user closes the palette and leaves nothing selected (Esc) for the commands after.
+        palette.FindForm().Close()
+        Acad.DocumentManager.MdiActiveDocument.Editor.SetImpliedSelection(Nothing)
     End Sub
 End Class
