@@ -11,7 +11,7 @@ Public Class Jobs21Tests
 
     Private Shared Sub Answer(f As Form)
         Dim rows As IEnumerable(Of String) = f.Controls.Find("ListView", True).OfType(Of ListView)().SelectMany(Function(lv) lv.Items.Cast(Of ListViewItem)()).Select(Function(i) String.Join(";", i.SubItems.Cast(Of ListViewItem.ListViewSubItem)().Select(Function(s) s.Text)))
-        Shown.Add(f.GetType().Name & "|" & f.Text & "|" & String.Join(vbLf, rows))
+        Shown.Add(f.GetType().Name & "|" & f.Text & "|" & String.Join(vbLf, rows) & Convert.ToString(f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)?.GetValue(f)))
         Select Case f.GetType().Name
             Case "EquipmentForm" : CType(f.Controls.Find("TypeIdComboBox", True)(0), ComboBox).SelectedIndex = 2 : f.Controls.Find("ElevationTextBox", True)(0).Text = "0"
             Case "PipeForm" : CType(f.Controls.Find("DiameterComboBox", True)(0), ComboBox).SelectedIndex = 1
@@ -62,7 +62,7 @@ Public Class Jobs21Tests
                   pm.ProjectElementsTreeView.SelectedNode = pm.ProjectElementsTreeView.Nodes(0).Nodes(0).Nodes(0).Nodes(0)
                   pm.OpenToolStripMenuItem.PerformClick()
               End Sub)
-        Run(AddressOf Answer, "HCAD_PIPE", "1", "0,0", "3000,0", "*cancel*", "HCAD_PUBLICCONNECTION", "16", "0,0", "180", "*cancel*", "HCAD_ENDPOINT", "16", "3000,0", "0", "*cancel*")
+        Run(AddressOf Answer, "HCAD_PUBLICCONNECTION", "16", "0,0", "180", "*cancel*", "HCAD_ENDPOINT", "16", "3000,0", "0", "*cancel*", "HCAD_PIPE", "1", "0,0", "3000,0", "*cancel*")
     End Sub
 
     ''' <summary>The entities LIST shows on a layer, each as its LIST text.</summary>
@@ -82,15 +82,17 @@ Public Class Jobs21Tests
         Return Shown.ToList()
     End Function
 
-    ' J23: the check before sizing marks both ends the run has open (the equipment is not joined to it) on _HCAD_ERROR.
+    ' J23: the run sized from the end point's one fixture unit: flow 0.2*(1*1.002)^(1/2.15) = 0.2002 l/s
+    ' (stored as Velocity), 0.2002e-3/(pi/4*0.0166^2) = 0.925 m/s in DN25 (v_flow), below 1.0 m/s so DN25 stays.
     <Fact>
-    Public Sub J23ColdWaterCalculationMarksTheOpenEndsOfTheRun()
+    Public Sub J23ColdWaterCalculationSizesTheRun()
         Dim d As List(Of String) = Dialogs("HCAD_CALCCWATER")
-        Dim marks As List(Of String) = OnLayer("_HCAD_ERROR")
-        Assert.Contains(marks, Function(m) m.Contains("Center: (0,0,0)"))
-        Assert.Contains(marks, Function(m) m.Contains("Center: (3000,0,0)"))
-        Assert.Contains(marks, Function(m) m.Contains("Contents: Nincs csatlakoztatva egy objektum!"))
-        Assert.Single(d, Function(f) f.StartsWith("MessageBoxForm|Ellenőrzés hiba"))
+        Assert.Contains("MessageBoxForm|WeltaVex|Talált: 1 hálózat. Ellenőrizve: 1." & vbLf & " Nem találtam hibát.", d)
+        Dim pipe As String = OnLayer("_PL_COLD_WATER").Single(Function(b) b.StartsWith("Line "))
+        Assert.Contains("_PROP.Diameter: (1 25)", pipe)
+        Assert.Contains("_PROP.Velocity: (40 0.20018", pipe)
+        Assert.Contains("_PROP.v_flow: (40 0.92496", pipe)
+        Assert.Empty(OnLayer("_HCAD_ERROR"))
     End Sub
 
     ' J24: LabelDialog, then one label of the 3 m run on _PL_LABEL_CW with its diameter.

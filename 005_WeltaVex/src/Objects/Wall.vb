@@ -439,6 +439,12 @@ Namespace Objects
       If name.Equals("Room") Then
         m_Room = New Handle(CLng(value))
       End If
+      If name.Equals("NFactor") Then
+        m_NFactor = CType(value, Double)
+      End If
+      If name.Equals("NFactorW") Then
+        m_NFactorW = CType(value, Double)
+      End If
     End Sub
 
     Public Overrides ReadOnly Property TableName() As String
