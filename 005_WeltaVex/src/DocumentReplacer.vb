@@ -50,6 +50,8 @@ Public Class DocumentReplacer
     End Function
 
     Public Sub New(ByVal pr As ProjectMan.Project, ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document, ByVal p As Objects.Pipe)
+        ' The sheets' drawings, as getDocument reads them for every replacer.
+        Me.LevelSheets = New ProjectMan.ProjectManager.LevelSheets(pr)
 
         Dim floorhandle As String = ""
         Dim sheethandle As String = ""
