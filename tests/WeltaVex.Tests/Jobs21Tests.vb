@@ -112,6 +112,16 @@ Public Class Jobs21Tests
         Assert.Contains(OnLayer("_PL_ANNOTAT_CW"), Function(m) m.Contains("Contents: %%C25mm"))
     End Sub
 
+    ' J26: the public connection's annotation (table TypeIdAnnotation) at its insertion point on _PL_LABEL_EN.
+    <Fact>
+    Public Sub J26EquipmentLabelsAnnotateTheirTypes()
+        Ready()
+        Run("HCAD_LABELEQUIPMENT")
+        Dim label As String = OnLayer("_PL_LABEL_EN").Single()
+        Assert.Contains("Contents: Közműcsatlakozás 25", label)
+        Assert.Contains("Location: (0,0,0)", label)
+    End Sub
+
     ' J27: ListOfResourcesDialog, then the list window "<project>_anyaglista_hideg" with the 3 m of DN25 pipe.
     <Fact>
     Public Sub J27ColdWaterMaterialListShowsThePipe()
