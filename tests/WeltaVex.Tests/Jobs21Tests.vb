@@ -83,7 +83,8 @@ Public Class Jobs21Tests
     End Function
 
     ' J23: the run sized from the end point's one fixture unit: flow 0.2*(1*1.002)^(1/2.15) = 0.2002 l/s
-    ' (stored as Velocity), 0.2002e-3/(pi/4*0.0166^2) = 0.925 m/s in DN25 (v_flow), below 1.0 m/s so DN25 stays.
+    ' (stored as Velocity), 0.2002e-3/(pi/4*0.0166^2) = 0.925 m/s in DN25 (v_flow), below 1.0 m/s so DN25 stays;
+    ' loss over 3 m at 15 °C (rho 999.13, mu 0.00114, lambda 0.02971 after five Colebrook passes) 2295.09 Pa.
     <Fact>
     Public Sub J23ColdWaterCalculationSizesTheRun()
         Dim d As List(Of String) = Dialogs("HCAD_CALCCWATER")
@@ -92,6 +93,7 @@ Public Class Jobs21Tests
         Assert.Contains("_PROP.Diameter: (1 25)", pipe)
         Assert.Contains("_PROP.Velocity: (40 0.20018", pipe)
         Assert.Contains("_PROP.v_flow: (40 0.92496", pipe)
+        Assert.Contains("_PROP.p_s: (40 2295.09", pipe)
         Assert.Empty(OnLayer("_HCAD_ERROR"))
     End Sub
 
