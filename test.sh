@@ -2,6 +2,15 @@
 # Builds every part and runs the tests (Visual Basic xunit projects under tests/) under Mono and Xvfb.
 set -euo pipefail
 cd "$(dirname "$0")"
+# The tests run on a licence store of their own, as on a fresh machine: its folders (Mono's
+# registry key and the record files of 002_LicenceDB) are private to this run, so a run starts
+# the demo that a first run gets and leaves the machine's own store as it was.
+if [ -z "${WELTAVEX_TEST_STORE:-}" ]; then
+  WELTAVEX_TEST_STORE=1 exec unshare -m --propagation private bash "$0" "$@"
+fi
+for d in /usr/share/ObleRix /ldfs /etc/mono/registry/LocalMachine/software/oblerix; do
+  mkdir -p "$d" && mount -t tmpfs none "$d"
+done
 export MONO_IOMAP=all
 bash stubs/MachineIdentity/seed.sh
 dotnet build WeltaVex.slnx -c Release -nologo -clp:ErrorsOnly
