@@ -12,12 +12,14 @@ Public Class Jobs22Tests
     End Sub
 
     Private Shared Project As ProjectMan.Project
+    Private Shared Palette As ProjectManUserControl
 
     ''' <summary>"Új..." in the project manager palette, the wizard filled in: floors Földszint 0 and Emelet 3000.</summary>
     Private Shared Function NewProject() As ProjectMan.Project
         Run()
         Dim all As Func(Of Control, IEnumerable(Of Control)) = Function(c) c.Controls.Cast(Of Control)().SelectMany(Function(x) all(x)).Concat({c})
         Dim pm As ProjectManUserControl = Application.OpenForms.Cast(Of Form)().SelectMany(all).OfType(Of ProjectManUserControl)().First()
+        Palette = pm
         pm.BeginInvoke(Sub()
                            pm.ComboBox.DroppedDown = True
                            pm.ComboBox.DroppedDown = False
@@ -88,5 +90,87 @@ Public Class Jobs22Tests
         Dim holders As List(Of BlockReference) = Entities().Where(Function(e) Not before.Any(Function(b) b.Handle = e.Handle)).Cast(Of BlockReference)().ToList()
         Assert.Equal({"iso_fixhold", "iso_fixhold", "iso_fixhold"}, holders.Select(Function(h) h.Name).ToArray())
         Assert.Equal({New Point3d(200000, 0, -100), New Point3d(200000, 0, -2940), New Point3d(212000, 0, 0)}, holders.Select(Function(h) h.Position).ToArray())
+    End Sub
+
+    ''' <summary>A click on the palette's tree menu item while the host waits at its command line.</summary>
+    Private Shared Sub Click(node As TreeNode, item As ToolStripMenuItem, Optional dialog As Action(Of Form) = Nothing)
+        Palette.BeginInvoke(Sub()
+                                Palette.ProjectElementsTreeView.SelectedNode = node
+                                item.PerformClick()
+                            End Sub)
+        Run(dialog, "")
+    End Sub
+
+    Private Shared Sheet As Autodesk.AutoCAD.ApplicationServices.Document
+
+    ''' <summary>
+    ''' The project's floor Földszint with a new sheet FSZ (the tree's "Új lap", then "Megnyitás"), holding two
+    ''' crossing cold-water pipes, the upper at 500. Returns to the drawing the session was in.
+    ''' </summary>
+    Private Shared Function FloorSheet() As Autodesk.AutoCAD.ApplicationServices.Document
+        If Sheet IsNot Nothing Then Return Sheet
+        If Project Is Nothing Then Project = NewProject()
+        Dim start As Autodesk.AutoCAD.ApplicationServices.Document = Acad.DocumentManager.MdiActiveDocument
+        Dim floor As TreeNode = Palette.ProjectElementsTreeView.Nodes(0).Nodes(0).Nodes(0)
+        Click(floor, Palette.NewSheetToolStripMenuItem2, Sub(f)
+                                                             CType(f, NewSheetForm).NameTextBox.Text = "FSZ"
+                                                             CType(f, NewSheetForm).NumberTextBox.Text = "1"
+                                                             CType(f, NewSheetForm).OKButton.PerformClick()
+                                                         End Sub)
+        Click(floor.Nodes(0), Palette.OpenToolStripMenuItem)
+        Sheet = Acad.DocumentManager.MdiActiveDocument
+        Dim elevation As String = "0"
+        Dim pipe As Action(Of Form) = Sub(f)
+                                          CType(f, PipeForm).ElevationTextBox.Text = elevation
+                                          FormSupport.SetComboValue(CType(f, PipeForm).SystemComboBox, 0)
+                                          Ok(f)
+                                      End Sub
+        Run(pipe, "HCAD_PIPE", "1", "0,0", "4000,0", "")
+        elevation = "500"
+        Run(pipe, "HCAD_PIPE", "1", "2000,-2000", "2000,2000", "")
+        Acad.DocumentManager.MdiActiveDocument = start
+        Return Sheet
+    End Function
+
+    ' J31: the ground plan sheets of the floor sheet, for water and for heating: the lower pipe broken 150 wide
+    ' at the crossing; no heating pipes.
+    <Fact>
+    Public Sub J31GroundPlanBreaksTheLowerPipeAtACrossing()
+        FloorSheet()
+        Dim start As Autodesk.AutoCAD.ApplicationServices.Document = Acad.DocumentManager.MdiActiveDocument
+        Dim plan As Action(Of Form) = Sub(f)
+                                          CType(f, GroundPlan).NumericUpDown1.Value = 150
+                                          CType(f, GroundPlan).OkButton.PerformClick()
+                                      End Sub
+        Run(plan, "HCAD_GROUNDPLAN")
+        Assert.EndsWith("Alaprajz - FSZ.dwg", Acad.DocumentManager.MdiActiveDocument.Name)
+        Assert.Equal({"(0,0,0)-(1925,0,0)", "(2075,0,0)-(4000,0,0)", "(2000,-2000,0)-(2000,2000,0)"}, Entities().OfType(Of Line)().Where(Function(l) l.Layer = "_PL_COLD_WATER").Select(Function(l) l.StartPoint.ToString() & "-" & l.EndPoint.ToString()).ToArray())
+        Run(plan, "HCAD_GROUNDPLAN_HEATING")
+        Assert.EndsWith("Fűtési alaprajz - FSZ.dwg", Acad.DocumentManager.MdiActiveDocument.Name)
+        Assert.Empty(Entities())
+        Acad.DocumentManager.MdiActiveDocument = start
+    End Sub
+
+    ' J32: the vertical pipe plan with the floor lines at the levels 0 and 3000; a pipe's diagram runs from a
+    ' picked pipe of the floor sheet (without equipment on it, nothing to place).
+    <Fact>
+    Public Sub J32SectionPlanDrawsTheFloorLinesAndAPipesDiagramRuns()
+        Dim start As Autodesk.AutoCAD.ApplicationServices.Document = Acad.DocumentManager.MdiActiveDocument
+        Acad.DocumentManager.MdiActiveDocument = FloorSheet()
+        Dim dialogs As New List(Of String)
+        Dim answer As Action(Of Form) = Sub(f)
+                                            dialogs.Add(f.GetType().Name)
+                                            Ok(f)
+                                        End Sub
+        Run(answer, "HCAD_SECTIONPLAN")
+        Assert.EndsWith("Függőleges csőterv.dwg", Acad.DocumentManager.MdiActiveDocument.Name)
+        Dim floors As Double() = Entities().OfType(Of Line)().Where(Function(l) l.Layer = "fuggcsoterv" AndAlso l.StartPoint.X = -2000 AndAlso l.Length >= 4000).Select(Function(l) l.StartPoint.Y).Distinct().ToArray()
+        Assert.Contains(0.0, floors)
+        Assert.Contains(3000.0, floors)
+        Acad.DocumentManager.MdiActiveDocument = Sheet
+        Run(answer, "HCAD_SECTIONPLANPIPE", Entities().OfType(Of Line)().First().Handle.ToString())
+        Assert.Equal({"Heights_Input"}, dialogs.ToArray())
+        Assert.EndsWith("Függőleges csőterv.dwg", Acad.DocumentManager.MdiActiveDocument.Name)
+        Acad.DocumentManager.MdiActiveDocument = start
     End Sub
 End Class
