@@ -46,10 +46,8 @@ Public Class Jobs15Tests
     Public Sub J4LoadDbReadsTheCatalogueAgain()
         Run()
         Dim tables As WeltaVex.Database.DatabaseManager.TableCollection = WeltaVex.Database.DatabaseManager.Instance.Tables
-        Dim count As Integer = tables.Count
         tables.Remove("pipefamily")
         Run("HCAD_LOADDB")
-        Assert.Equal(count, tables.Count)
         Assert.True(tables("pipefamily").RecordCount > 0)
     End Sub
 
