@@ -42,9 +42,9 @@ Public Class Jobs22Tests
     End Function
 
     ''' <summary>The model space's entities of the active drawing, read through the host API.</summary>
-    Private Shared Function Entities() As List(Of Entity)
+    Private Shared Function Entities(Optional name As String = Nothing) As List(Of Entity)
         Run()
-        Dim db As Autodesk.AutoCAD.DatabaseServices.Database = Acad.DocumentManager.MdiActiveDocument.Database
+        Dim db As Autodesk.AutoCAD.DatabaseServices.Database = If(name Is Nothing, Acad.DocumentManager.MdiActiveDocument, Acad.DocumentManager.Cast(Of Autodesk.AutoCAD.ApplicationServices.Document)().Single(Function(d) d.Name.EndsWith(name))).Database
         Using tr As Transaction = db.TransactionManager.StartTransaction()
             Dim space As BlockTableRecord = tr.GetObject(db.CurrentSpaceId, OpenMode.ForRead)
             Return space.Cast(Of ObjectId)().Where(Function(id) Not id.IsErased).Select(Function(id) CType(tr.GetObject(id, OpenMode.ForRead), Entity)).ToList()
@@ -155,6 +155,7 @@ Public Class Jobs22Tests
     ' picked pipe of the floor sheet (without equipment on it, nothing to place).
     <Fact>
     Public Sub J32SectionPlanDrawsTheFloorLinesAndAPipesDiagramRuns()
+        Run()
         Dim start As Autodesk.AutoCAD.ApplicationServices.Document = Acad.DocumentManager.MdiActiveDocument
         Acad.DocumentManager.MdiActiveDocument = FloorSheet()
         Dim dialogs As New List(Of String)
@@ -171,6 +172,28 @@ Public Class Jobs22Tests
         Run(answer, "HCAD_SECTIONPLANPIPE", Entities().OfType(Of Line)().First().Handle.ToString())
         Assert.Equal({"Heights_Input"}, dialogs.ToArray())
         Assert.EndsWith("Függőleges csőterv.dwg", Acad.DocumentManager.MdiActiveDocument.Name)
+        Acad.DocumentManager.MdiActiveDocument = start
+    End Sub
+
+    ' J33: a roof drain R1 on the floor sheet with its rain-drainage run: the isometric sheet "Izometria - FSZ - R1"
+    ' holds its network; the ground variant a sheet of its own.
+    <Fact>
+    Public Sub J33IsometricSheetOfARoofDrainsNetwork()
+        Run()
+        Dim start As Autodesk.AutoCAD.ApplicationServices.Document = Acad.DocumentManager.MdiActiveDocument
+        Acad.DocumentManager.MdiActiveDocument = FloorSheet()
+        Run(Sub(f)
+                CType(f, RoofDrainPCForm).UC.NameTextBox.Text = "R1"
+                Ok(f)
+            End Sub, "HCAD_ROOFDRAINPC", "15", "50000,0", "0", "*cancel*")
+        Run(AddressOf Ok, "HCAD_PIPE", "6", "50000,0,-100", "50000,0,-3000", "60000,0,-3000", "")
+        Run(AddressOf Ok, "HCAD_ISOMETRIC")
+        Dim iso As List(Of Entity) = Entities("Izometria - FSZ - R1.dwg")
+        Assert.Equal({"BlockReference", "Line", "Line"}, iso.Select(Function(e) e.GetType().Name).ToArray())
+        Assert.NotEqual(0.0, CType(iso(1), Line).StartPoint.Z)
+        Acad.DocumentManager.MdiActiveDocument = Sheet
+        Run(AddressOf Ok, "HCAD_ISOMETRICGROUND")
+        Assert.Equal({"(49940,0,-3000)-(60000,0,-3000)", "(50000,0,-100)-(50000,0,-2940)"}, Entities("Izometria - FSZ - R1 - vetített alaprajz.dwg").OfType(Of Line)().Select(Function(l) l.StartPoint.ToString() & "-" & l.EndPoint.ToString()).ToArray())
         Acad.DocumentManager.MdiActiveDocument = start
     End Sub
 End Class
