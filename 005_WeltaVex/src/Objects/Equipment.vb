@@ -247,6 +247,12 @@ Namespace Objects
             End Get
         End Property
 
+        Public Overrides Sub SetValue(name As String, value As Object)
+            MyBase.SetValue(name, value)
+            If name.Equals("OuterHandle") Then m_OuterHandle = CStr(value)
+            If name.Equals("ObjectHandle") Then m_ObjectHandle = New Handle(CLng(value))
+        End Sub
+
         ''' <summary>
         ''' An outer connection may be moved and rotated but never mirrored.
         ''' </summary>
