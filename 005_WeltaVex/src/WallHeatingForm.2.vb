@@ -352,7 +352,7 @@ Partial Public Class WallHeatingForm
                 ' Any exception here, including an unset m_wallheatingfields, is swallowed and
                 ' leaves the previous label text.
                 Me.Label_SelectedItem.Text = m_wallheatingfields.Count.ToString & " " & value
-            Catch ex As Exception
+            Catch ex As System.Exception
             End Try
         End Set
     End Property

@@ -6,9 +6,12 @@ Public Class Jobs18Tests
 
     Private Shared walls As Integer
     Private Shared spacing As Integer
+    Private Shared fields As Integer
 
-    ' The dialogs as a user fills them: room 101 with one wall type drawn four times, floor
-    ' heating laid by the metre (serpentine pipes) at the spacing asked for, 45/35 °C.
+    ' The dialogs as a user fills them: room 101 with one wall type drawn four times; floor
+    ' heating laid by the metre (serpentine pipes) at the spacing asked for, 45/35 °C; a wet wall
+    ' field from 300 to 2000 mm, then a dry ceiling panel, then Befejez; wall heating 40/35 °C in
+    ' 2 circuits.
     Private Shared Sub Answer(f As Form)
         If TypeOf f Is WeltaVex.RoomForm Then
             Dim r As WeltaVex.RoomForm = f
@@ -36,18 +39,35 @@ Public Class Jobs18Tests
             h.PlacingMode = 1
             h.UseWhole = True
             h.DisableHatchCheckBox.Checked = True
+        ElseIf TypeOf f Is WeltaVex.WallHeatingFieldsDrawing Then
+            Dim d As WeltaVex.WallHeatingFieldsDrawing = f
+            AddHandler d.VisibleChanged, Sub() If Not d.Visible Then d.Tag = Nothing
+            fields += 1
+            If fields = 1 Then
+                d.WetDry = 0 : d.Type = 0 : d.Pos_Bottom = 300 : d.Pos_Top = 2000
+                d.DialogResult = DialogResult.Yes : Return
+            ElseIf fields = 2 Then
+                d.WetDry = 1 : d.Type = 1
+                d.DialogResult = DialogResult.Yes : Return
+            End If
+        ElseIf TypeOf f Is WeltaVex.WallHeatingForm Then
+            Dim w As WeltaVex.WallHeatingForm = f
+            w.CheckBox_Heating.Checked = True
+            w.TextBox_Heating_Supply.Text = "40"
+            w.TextBox_Heating_Return.Text = "35"
+            w.TextBox_Circ.Text = "2"
         End If
         f.DialogResult = DialogResult.OK
     End Sub
 
     ''' <summary>The handle of the last block reference on the layer in the active drawing.</summary>
-    Private Shared Function Last(layer As String) As String
+    Private Shared Function Last(layer As String, Optional kind As String = "BlockReference") As String
         Dim db = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Database
         Dim h As String = Nothing
         Using tr = db.TransactionManager.StartTransaction()
             For Each id As ObjectId In CType(tr.GetObject(db.CurrentSpaceId, OpenMode.ForRead), BlockTableRecord)
-                Dim e = TryCast(tr.GetObject(id, OpenMode.ForRead), BlockReference)
-                If e IsNot Nothing AndAlso Not id.IsErased AndAlso e.Layer = layer Then h = e.Handle.ToString()
+                Dim e = TryCast(tr.GetObject(id, OpenMode.ForRead), Entity)
+                If e IsNot Nothing AndAlso Not id.IsErased AndAlso e.Layer = layer AndAlso e.GetType().Name = kind Then h = e.Handle.ToString()
             Next
         End Using
         Return h
@@ -87,12 +107,33 @@ Public Class Jobs18Tests
         Assert.Equal(3, parts.Where(Function(p) p = "Polyline").Count())
         Assert.Equal(20.0, Prop(fh, "Area"))
         Assert.Equal(133.0, Prop(fh, "PipeLength"))
-        Dim power As Double = Prop(fh, "HeatingPower")
-        Assert.InRange(power, 1000.0, 3000.0)
+        ' The heat output rule worked by hand: 20 m², 150 mm, 16 mm, 45/35 °C in a 20 °C room.
+        Assert.Equal(1639.0, Prop(fh, "HeatingPower"))
         Assert.True(Prop(fh, "PressureDrop") > 0)
         spacing = 2
         Run(AddressOf Answer, "HCAD_EDITFLOORHEATING", fh)
         Assert.Equal(200.0, Prop(fh, "PipeLength"))
-        Assert.True(Prop(fh, "HeatingPower") > power)
+        Assert.Equal(1849.0, Prop(fh, "HeatingPower"))
+    End Sub
+
+    ' J13: a wet wall field and a dry ceiling panel in the room; wall heating on the wet field in
+    ' 2 circuits: one group block on _PL_SURFACEHC holding the field, with a supply and a return
+    ' connection (systems 6, 7) per circuit.
+    <Fact>
+    Public Sub WallAndCeilingFieldsThenWallHeatingInTwoCircuits()
+        Dim room As String = DrawRoom()
+        fields = 0
+        Run(AddressOf Answer, "HCAD_DRAWFIELD", room, "0,1000", "0,3000", "2500,2000", "0")
+        Dim wet As String = Last("_PL_SURFACEHC", "Line")
+        Dim dry As String = Last("_PL_SURFACEHC")
+        Assert.Equal(Convert.ToInt64(room, 16).ToString(), Prop(dry, "Room"))
+        Assert.Equal("DP-CEIL-1200", Prop(dry, "TypeId"))
+        Run(AddressOf Answer, "HCAD_WALLHEATING", wet, "300", "0,1500", "0", "300", "0,2500", "0")
+        Dim grp As String = Last("_PL_SURFACEHC")
+        Dim parts As List(Of String) = Nothing
+        Assert.Equal(2, Prop(grp, "Circuits._CNT", parts))
+        Assert.Equal(4, Prop(grp, "Connection._CNT"))
+        Assert.Equal({6, 7, 6, 7}, Enumerable.Range(0, 4).Select(Function(i) CInt(Prop(grp, "Connection_" & i & "_PROP.System"))))
+        Assert.Contains("Line", parts)
     End Sub
 End Class
