@@ -7,6 +7,7 @@ Public Class Jobs18Tests
     Private Shared walls As Integer
     Private Shared spacing As Integer
     Private Shared fields As Integer
+    Private Shared chosen As Integer()
 
     ' The dialogs as a user fills them: room 101 with one wall type drawn four times; floor
     ' heating laid by the metre (serpentine pipes) at the spacing asked for, 45/35 °C; a wet wall
@@ -56,6 +57,11 @@ Public Class Jobs18Tests
             w.TextBox_Heating_Supply.Text = "40"
             w.TextBox_Heating_Return.Text = "35"
             w.TextBox_Circ.Text = "2"
+        ElseIf TypeOf f Is WeltaVex.FloorHeatingManifoldForm Then
+            Dim m As WeltaVex.FloorHeatingManifoldForm = f
+            m.MixingComboBox.SelectedIndex = 1
+            m.BoxComboBox.SelectedIndex = 1
+            chosen = {m.Mixing, m.Box}
         End If
         f.DialogResult = DialogResult.OK
     End Sub
@@ -114,6 +120,19 @@ Public Class Jobs18Tests
         Run(AddressOf Answer, "HCAD_EDITFLOORHEATING", fh)
         Assert.Equal(200.0, Prop(fh, "PipeLength"))
         Assert.Equal(1849.0, Prop(fh, "HeatingPower"))
+    End Sub
+
+    ' J12 (the manifold's own part): the floor-heating manifold of family 13 placed, then its mixing
+    ' unit and box chosen in the collector dialog and stored.
+    <Fact>
+    Public Sub FloorHeatingManifoldPlacedAndItsMixingAndBoxSet()
+        Run(AddressOf Answer, "HCAD_FLOORHEATINGMANIFOLD", "13", "6000,2000", "0", "*cancel*")
+        Dim m As String = Last("0")
+        Assert.Equal("PFO-2", Prop(m, "TypeId"))
+        Assert.Equal(6, Prop(m, "Connection._CNT"))
+        Run(AddressOf Answer, "HCAD_SHOWFLOORHEATINGMANIFOLDCOLLECTOR", m)
+        Assert.Equal(chosen, {CInt(Prop(m, "FHMixing")), CInt(Prop(m, "FHMBox"))})
+        Assert.DoesNotContain(-1, chosen)
     End Sub
 
     ' J13: a wet wall field and a dry ceiling panel in the room; wall heating on the wet field in
