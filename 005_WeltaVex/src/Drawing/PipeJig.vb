@@ -461,14 +461,14 @@ Namespace Drawing
                 m_StartPoint = p
                 m_BaseNormal = Vector3d.ZAxis
                 m_BaseAngle = 0
-                m_ConnNormal = -Vector3d.YAxis
+                m_ConnNormal = Vector3d.YAxis
                 m_ConnAngle = 0
                 If c Is Nothing Then Return
                 m_StartPoint = c.Point
                 Dim flat As New Vector3d(c.Vector.X, c.Vector.Y, 0)
                 If flat.IsZeroLength() Then flat = Vector3d.XAxis
                 m_BaseAngle = Vector3d.XAxis.GetAngleTo(flat, Vector3d.ZAxis)
-                m_ConnNormal = flat.CrossProduct(Vector3d.ZAxis).GetNormal()
+                m_ConnNormal = Vector3d.ZAxis.CrossProduct(flat).GetNormal()
                 m_ConnAngle = c.Vector.GetAngleTo(flat, m_ConnNormal)
                 If m_DualDrawing Then
                     Dim l As List(Of PipeSystemConnection) = DrawingManager.Instance.GetPipeSystemConnectionsAt(m_StartPoint + m_DualOffset)
