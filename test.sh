@@ -22,13 +22,18 @@ runner=~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.ex
 status=0 passed=0 failed=0
 for dll in tests/*/bin/Release/net48/*.Tests.dll; do
   [ -e "$dll" ] || continue
-  xml=$(mktemp)
+  dir=$(dirname "$dll") proj=${dll%%/bin/*}
+  ns=$(sed -n 's:.*<RootNamespace>\(.*\)</RootNamespace>.*:\1:p' "$proj"/*.vbproj)
   # The runner runs from the tests' folder, as the host runs from the plug-in's: the plug-in finds
   # its files (templates, menu, pictures) beside the program that loaded it.
-  cp -n "$(dirname "$runner")"/* "$(dirname "$dll")"/
-  xvfb-run -a mono "$(dirname "$dll")/xunit.console.exe" "$dll" -noshadow -xml "$xml" || status=1
-  passed=$((passed + $(grep -o '<assembly [^>]*' "$xml" | grep -o ' passed="[0-9]*"' | grep -o '[0-9]*' || echo 0)))
-  failed=$((failed + $(grep -o '<assembly [^>]*' "$xml" | grep -o ' failed="[0-9]*"' | grep -o '[0-9]*' || echo 0)))
+  cp -n "$(dirname "$runner")"/* "$dir"/
+  # Each test class runs in a process of its own: one user's session with the host.
+  for cls in $(grep -l '<Fact>' "$proj"/*.vb | xargs sed -n 's/^Public Class \([A-Za-z0-9_]*\).*/\1/p'); do
+    xml=$(mktemp)
+    timeout 900 xvfb-run -a mono "$dir/xunit.console.exe" "$dll" -noshadow -class "$ns.$cls" -xml "$xml" || status=1
+    passed=$((passed + $(grep -o '<assembly [^>]*' "$xml" | grep -o ' passed="[0-9]*"' | grep -o '[0-9]*' || echo 0)))
+    failed=$((failed + $(grep -o '<assembly [^>]*' "$xml" | grep -o ' failed="[0-9]*"' | grep -o '[0-9]*' || echo 0)))
+  done
 done
 echo "$passed passed, $failed failed"
 exit $status
