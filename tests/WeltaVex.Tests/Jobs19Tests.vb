@@ -27,6 +27,40 @@ Public Class Jobs19Tests
         Assert.Contains(mine, Function(e) e.Contains("StartPoint: (71015,-69000,") AndAlso e.Contains("EndPoint: (72000,-69000,"))
     End Sub
 
+    ' J16: a plan pipe of two points; a second one started on it with another diameter asks
+    ' "Csövet találtam!", and Yes takes the found pipe's type.
+    <Fact>
+    Public Sub J16PlanPipeStartedOnAnotherTakesItsTypeOnYes()
+        Dim asked As Boolean = False, forms As Integer = 0
+        Run(AddressOf Ok, "HCAD_PLANPIPE", "1", "100000,-100000", "101000,-100000", "*cancel*")
+        Run(Sub(f)
+                Dim yes As Button = f.Controls.OfType(Of Button)().FirstOrDefault(Function(b) b.Text = "Yes")
+                If yes IsNot Nothing Then
+                    asked = True
+                    yes.PerformClick()
+                    Return
+                End If
+                forms += 1
+                If forms = 1 Then CType(f, WeltaVex.PlanPipeForm).DiameterComboBox.SelectedIndex = 1
+                Ok(f)
+            End Sub, "HCAD_PLANPIPE", "1", "100500,-100000", "100500,-99000", "*cancel*")
+        Dim all As List(Of String) = Entities()
+        Assert.True(asked)
+        Assert.Contains(all, Function(e) e.Contains("StartPoint: (100000,-100000,") AndAlso e.Contains("Objects.PlanPipe") AndAlso e.Contains("_PROP.Diameter: (1 20)"))
+        Assert.Contains(all, Function(e) e.Contains("StartPoint: (100500,-100000,") AndAlso e.Contains("Objects.PlanPipe") AndAlso e.Contains("_PROP.Diameter: (1 20)"))
+    End Sub
+
+    ' J17: two collinear runs joined into one pipe.
+    <Fact>
+    Public Sub J17JoinPipesMergesCollinearRuns()
+        Run(AddressOf Ok, "HCAD_PIPE", "1", "110000,-110000", "111000,-110000", "*cancel*")
+        Run(AddressOf Ok, "HCAD_PIPE", "1", "111000,-110000", "112000,-110000", "*cancel*")
+        Run("HCAD_JOINPIPES", "HCAD_CORRECT")
+        Dim mine As List(Of String) = Entities().Where(Function(e) e.Contains(",-110000,") AndAlso e.Contains("Objects.WaterPipe")).ToList()
+        Assert.Single(mine, Function(e) e.Contains("StartPoint: (110000,-110000,") AndAlso e.Contains("EndPoint: (112000,-110000,"))
+        Assert.Single(mine)
+    End Sub
+
     ' J18: a coupling placed on a pipe cuts it and joins both halves; a valve placed free.
     <Fact>
     Public Sub J18CouplingCutsThePipeAndValveStandsFree()
