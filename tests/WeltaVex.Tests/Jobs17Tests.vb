@@ -1,0 +1,185 @@
+Imports System.Windows.Forms
+Imports Autodesk.AutoCAD.DatabaseServices
+Imports Acad = Autodesk.AutoCAD.ApplicationServices.Core.Application
+
+' J7-J10 and J14: user structures and openings, rooms and their heat demand, room import, surface labels.
+Public Class Jobs17Tests
+
+    Private Shared Sub DoubleClick(c As Control)
+        GetType(Control).GetMethod("OnMouseDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(c, {New MouseEventArgs(MouseButtons.Left, 2, 0, 0, 0)})
+    End Sub
+
+    Private Shared Sub Pick(c As ComboBox, text As String)
+        c.SelectedIndex = c.FindStringExact(text)
+    End Sub
+
+    Private Shared Sub AddPart(s As StructureUserControl, main As String, group As String, part As String)
+        Pick(s.LaminatedMainGroupComboBox, main)
+        Pick(s.LaminatedGroupComboBox, group)
+        s.PartListView.SelectedItems.Clear()
+        s.PartListView.FindItemWithText(part).Selected = True
+        DoubleClick(s.PartListView)
+    End Sub
+
+    ''' <summary>Host.Run, also answering a dialog that a dialog opens (the host's timer does not tick inside its own tick).</summary>
+    Private Shared Function Run(dialog As Action(Of Form), ParamArray lines As String()) As String
+        ' A dialog closed and not yet shown again (the wall dialog comes back for every wall) waits.
+        Dim answer As Action(Of Form) = Sub(f)
+                                            If Not f.Visible Then f.Tag = Nothing : Return
+                                            AddHandler f.FormClosed, Sub() f.Tag = Nothing
+                                            dialog(f)
+                                        End Sub
+        Dim idle As EventHandler = Sub()
+                                       For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
+                                           If f.Modal AndAlso f.Tag IsNot "answered" Then f.Tag = "answered" : answer(f)
+                                       Next
+                                   End Sub
+        AddHandler Application.Idle, idle
+        Try
+            Return Host.Run(answer, lines)
+        Finally
+            RemoveHandler Application.Idle, idle
+        End Try
+    End Function
+
+    Private Shared Function Run(ParamArray lines As String()) As String
+        Return Host.Run(lines)
+    End Function
+
+    ''' <summary>A value of the newest room's Xrecords, or its stamp's text and layer.</summary>
+    Private Shared Function Room(name As String) As String
+        Dim db As Autodesk.AutoCAD.DatabaseServices.Database = Acad.DocumentManager.MdiActiveDocument.Database
+        Using tr As Transaction = db.TransactionManager.StartTransaction()
+            Dim br As BlockReference = Nothing
+            For Each id As ObjectId In CType(tr.GetObject(db.CurrentSpaceId, OpenMode.ForRead), BlockTableRecord)
+                Dim e = TryCast(tr.GetObject(id, OpenMode.ForRead), BlockReference)
+                If e IsNot Nothing AndAlso Not id.IsErased AndAlso e.Layer = "_PL_ROOM" Then br = e
+            Next
+            If name = "Stamp" Then
+                For Each id As ObjectId In CType(tr.GetObject(br.BlockTableRecord, OpenMode.ForRead), BlockTableRecord)
+                    Dim m = TryCast(tr.GetObject(id, OpenMode.ForRead), MText)
+                    If m IsNot Nothing Then Return m.Layer & ": " & m.Contents
+                Next
+            End If
+            If name = "Handle" Then Return br.Handle.ToString()
+            Dim dict As DBDictionary = tr.GetObject(br.ExtensionDictionary, OpenMode.ForRead)
+            Return Convert.ToString(CType(tr.GetObject(dict.GetAt("_PROP." & name), OpenMode.ForRead), Xrecord).Data.Cast(Of TypedValue)().First().Value, Globalization.CultureInfo.InvariantCulture)
+        End Using
+    End Function
+
+    ''' <summary>
+    ''' HCAD_ROOM: room 101 with four outer walls of the stored wall structure, a window on the
+    ''' first, facing south-west; the outline 5000 x 4000 drawn wall by wall.
+    ''' </summary>
+    Private Shared Function DrawRoom(Optional room As Action(Of RoomForm) = Nothing) As String
+        Dim walls As New Queue(Of Integer)({0, 1, 2, 3})
+        Return Run(Sub(f)
+                       If TypeOf f Is RoomForm Then
+                           Dim r As RoomForm = CType(f, RoomForm)
+                           r.NameTextBox.Text = "Nappali" : r.NumberTextBox.Text = "101" : r.OuterTemperatureTextBox.Text = "-15"
+                           Pick(r.TypeComboBox, "Nappali")
+                           Pick(r.FloorComboBox, "Talajon fekvő padló 12 cm EPS")
+                           Pick(r.RoofComboBox, "Padlásfödém 25 cm kőzetgyapot")
+                           r.TabControl.SelectedTab = r.WallsTabPage
+                           r.WallAddButton.PerformClick()
+                           Pick(r.LaminatedComboBox, "Külső fal 38 N+F + 10 cm EPS")
+                           Pick(r.SitingComboBox, "DNy")
+                           r.OpeningAddButton.PerformClick()
+                           Pick(r.OpeningComboBox, "Ablak 120x150")
+                           For i As Integer = 1 To 3 : r.WallAddButton.PerformClick() : Next
+                           If room IsNot Nothing Then room(r)
+                           r.OkButton.PerformClick()
+                           If r.DialogResult <> DialogResult.OK Then r.CancelBtn.PerformClick()
+                       ElseIf TypeOf f Is DrawWallForm Then
+                           Dim d As DrawWallForm = CType(f, DrawWallForm)
+                           Dim w As Integer = If(walls.Count > 0, walls.Dequeue(), -2)
+                           If w >= 0 Then d.WallListView.Items(w).Selected = True : d.DrawButton.PerformClick()
+                           If w = -2 Then d.CancelBtn.PerformClick()
+                       Else
+                           f.DialogResult = DialogResult.Cancel
+                       End If
+                   End Sub, "HCAD_ROOM", "0,0", "5000,0", "5000,0", "5000,4000", "5000,4000", "0,4000", "0,4000", "0,0", "2500,2000")
+    End Function
+
+    ' J7: a wall structure of three layers (one by its thickness, one with a λ typed in) and a
+    ' window, kept in the user tables that QUIT writes and the next start reads.
+    <Fact>
+    Public Sub J7StructureAndOpeningAreKeptForTheNextStart()
+        Dim u As String = Nothing
+        Run(Sub(f)
+                If TypeOf f Is LaminatedForm Then
+                    Dim s As StructureUserControl = CType(f, LaminatedForm).StructureUserControl
+                    s.NameComboBox.Text = "Teszt fal"
+                    Pick(s.TypeComboBox, "Külső fal")
+                    AddPart(s, "Vakolatok és lapok", "Vakolatok", "Mészcement vakolat")
+                    AddPart(s, "Falazóelemek", "Kerámia falazóblokkok", "Üreges kerámia falazóblokk (vastagság szerint)")
+                    AddPart(s, "Vakolatok és lapok", "Vakolatok", "Egyéb réteg")
+                    u = s.UTextBox.Text
+                    s.StoreButton.PerformClick()
+                    CType(f, LaminatedForm).CloseButton.PerformClick()
+                ElseIf TypeOf f Is NewThickness Then
+                    CType(f, NewThickness).TextBox1.Text = "300"
+                    CType(f, NewThickness).OKButton.PerformClick()
+                ElseIf TypeOf f Is ThermalFactInput Then
+                    CType(f, ThermalFactInput).TextBox1.Text = "0.5"
+                    CType(f, ThermalFactInput).OKButton.PerformClick()
+                ElseIf TypeOf f Is OpeningForm Then
+                    Dim o As OpeningForm = CType(f, OpeningForm)
+                    o.AddButton.PerformClick()
+                    o.NameTextBox.Text = "Teszt ablak" : o.WidthTextBox.Text = "1200" : o.HeightTextBox.Text = "1500" : o.UTextBox.Text = "1.1"
+                    Pick(o.OpeningTypeComboBox, "Ablak")
+                    o.OKButton.PerformClick()
+                Else
+                    f.DialogResult = DialogResult.Cancel
+                End If
+            End Sub, "HCAD_LAMINATED", "HCAD_OPENING")
+        ' 1 / (1/24 + 1/8 + 0.015/0.87 + 0.3/(0.540541 * 0.3) + 0.3/0.5)
+        Assert.Equal("0.3797", u)
+        ' What QUIT writes (FinalizeDocumentManager), then a new start's catalogue load.
+        Database.DatabaseManager.Instance.SerializeUserTables()
+        Database.DatabaseManager.Close()
+        Run("HCAD_LOADDB")
+        Dim rows = Function(t As String, f As String) As List(Of String)
+                       Dim tb As Database.Table = Database.DatabaseManager.Instance.UserTable(t)
+                       Dim l As New List(Of String)
+                       tb.First()
+                       Do Until tb.Eof
+                           l.Add(Convert.ToString(tb.Fields.FieldByName(f).Value, Globalization.CultureInfo.InvariantCulture))
+                           tb.Next()
+                       Loop
+                       Return l
+                   End Function
+        Assert.Contains("Teszt fal", rows("laminatedstructures", "name"))
+        Assert.Contains("0.3797", rows("laminatedstructures", "u"))
+        Assert.Contains("0.5", rows("laminatedstructuresdetails", "thermalfact"))
+        Assert.Contains("Teszt ablak", rows("openings", "name"))
+    End Sub
+
+    ' J8: the room block and its stamp on _PL_ROOM, 20 m², and its heat demand: floor 0.2964 and
+    ' ceiling 0.1373 W/m²K x 20 m² x 35 K; walls 0.25 x (48.6 - 1.8) m² x 35 K; the window
+    ' 1.1 x 1.8 x 35 plus its edge 5.4 m x 0.15 x 35, less the south-west sun 25 x 1.8; air change
+    ' 0.5/h x 54 m³ x 1.2 x 35 / 3.6.
+    <Fact>
+    Public Sub J8RoomIsDrawnWithItsStampAreaAndHeatDemand()
+        Dim text As String = DrawRoom()
+        Assert.Equal("20", Room("Area"))
+        Assert.Equal("1081", Room("HeatingPower"))
+        Assert.Equal("4", Room("Walls._CNT"))
+        Assert.StartsWith("_PL_ROOM: 101 Nappali" & vbCrLf & "Hőszükséglet: 1081W", Room("Stamp"))
+    End Sub
+
+    ' J9: 22 °C instead of 20: every loss grows by 37/35, the sun gain stays.
+    <Fact>
+    Public Sub J9EditedTemperatureChangesHeatDemandAndStamp()
+        DrawRoom()
+        Run(Sub(f)
+                Dim r As RoomForm = CType(f, RoomForm)
+                r.TemperatureTextBox.Text = "22"
+                r.OkButton.PerformClick()
+                If r.DialogResult <> DialogResult.OK Then r.CancelBtn.PerformClick()
+            End Sub, "HCAD_EDITROOM", Room("Handle"))
+        Assert.Equal("1145", Room("HeatingPower"))
+        Assert.Contains("Hőszükséglet: 1145W", Room("Stamp"))
+        Assert.Contains("Hőmérséklet: 22°C", Room("Stamp"))
+    End Sub
+End Class
