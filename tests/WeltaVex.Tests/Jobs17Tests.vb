@@ -78,6 +78,9 @@ Public Class Jobs17Tests
                            Dim r As RoomForm = CType(f, RoomForm)
                            r.NameTextBox.Text = "Nappali" : r.NumberTextBox.Text = "101" : r.OuterTemperatureTextBox.Text = "-15"
                            Pick(r.TypeComboBox, "Nappali")
+                           ' The form starts from the last room's values: these are set as this room needs them.
+                           r.TemperatureTextBox.Text = "20" : r.FloorTemperatureCheckBox.Checked = True : r.RoofTemperatureCheckBox.Checked = True
+                           Pick(r.FiltrationComboBox, "Légcsere óránként") : r.FiltrationValueTextBox.Text = "0.5"
                            Pick(r.FloorComboBox, "Talajon fekvő padló 12 cm EPS")
                            Pick(r.RoofComboBox, "Padlásfödém 25 cm kőzetgyapot")
                            r.TabControl.SelectedTab = r.WallsTabPage
@@ -105,11 +108,13 @@ Public Class Jobs17Tests
     ' window, kept in the user tables that QUIT writes and the next start reads.
     <Fact>
     Public Sub J7StructureAndOpeningAreKeptForTheNextStart()
+        ' The user tables outlive the session: a name of its own.
+        Dim name As String = "Teszt fal " & Guid.NewGuid().ToString("N")
         Dim u As String = Nothing
         Run(Sub(f)
                 If TypeOf f Is LaminatedForm Then
                     Dim s As StructureUserControl = CType(f, LaminatedForm).StructureUserControl
-                    s.NameComboBox.Text = "Teszt fal"
+                    s.NameComboBox.Text = name
                     Pick(s.TypeComboBox, "Külső fal")
                     AddPart(s, "Vakolatok és lapok", "Vakolatok", "Mészcement vakolat")
                     AddPart(s, "Falazóelemek", "Kerámia falazóblokkok", "Üreges kerámia falazóblokk (vastagság szerint)")
@@ -149,7 +154,7 @@ Public Class Jobs17Tests
                        Loop
                        Return l
                    End Function
-        Assert.Contains("Teszt fal", rows("laminatedstructures", "name"))
+        Assert.Contains(name, rows("laminatedstructures", "name"))
         Assert.Contains("0.3797", rows("laminatedstructures", "u"))
         Assert.Contains("0.5", rows("laminatedstructuresdetails", "thermalfact"))
         Assert.Contains("Teszt ablak", rows("openings", "name"))
@@ -181,5 +186,29 @@ Public Class Jobs17Tests
         Assert.Equal("1145", Room("HeatingPower"))
         Assert.Contains("Hőszükséglet: 1145W", Room("Stamp"))
         Assert.Contains("Hőmérséklet: 22°C", Room("Stamp"))
+    End Sub
+    ' The heat-demand rules a room rests on, in a second room: an inner wall (2.2 W/m²K, 10.8 m²)
+    ' to an unheated neighbour at 16 °C, a floor over a space at 16 °C, fresh air of 30 m³/h for
+    ' each of 2 persons: 23.71 + 96.11 + 315 + 69.3 + 28.35 - 45 + 95.04 + 700.
+    <Fact>
+    Public Sub HeatDemandCountsInnerWallsFloorTemperatureAndFreshAirPerPerson()
+        DrawRoom(Sub(r)
+                     Pick(r.LaminatedComboBox, "Belső válaszfal 10 cm")
+                     r.FloorTemperatureCheckBox.Checked = False
+                     Pick(r.FiltrationComboBox, "Friss levegő személyenként")
+                     r.FiltrationPersonTextBox.Text = "2"
+                 End Sub)
+        Assert.Equal("1283", Room("HeatingPower"))
+    End Sub
+
+    ' J14: the room's surface label at the typed text height on _PL_LABEL_SURFACE.
+    <Fact>
+    Public Sub J14RoomLabelAtTheGivenHeight()
+        DrawRoom()
+        Dim text As String = Run("HCAD_HCROOMLABEL", Room("Handle"), "150", "6000,2000", "LIST")
+        Dim label As String = text.Substring(text.LastIndexOf("MText"))
+        Assert.Contains("layer _PL_LABEL_SURFACE", label)
+        Assert.Contains("TextHeight: 150", label)
+        Assert.Contains("Terület: 20.00m²", label)
     End Sub
 End Class
