@@ -71,8 +71,8 @@ Public Class Jobs17Tests
     ''' HCAD_ROOM: room 101 with four outer walls of the stored wall structure, a window on the
     ''' first, facing south-west; the outline 5000 x 4000 drawn wall by wall.
     ''' </summary>
-    Private Shared Function DrawRoom(Optional room As Action(Of RoomForm) = Nothing) As String
-        Dim walls As New Queue(Of Integer)({0, 1, 2, 3})
+    Private Shared Function DrawRoom(Optional room As Action(Of RoomForm) = Nothing, Optional order As Integer() = Nothing, Optional points As String() = Nothing) As String
+        Dim walls As New Queue(Of Integer)(If(order, {0, 1, 2, 3}))
         Return Run(Sub(f)
                        If TypeOf f Is RoomForm Then
                            Dim r As RoomForm = CType(f, RoomForm)
@@ -101,7 +101,7 @@ Public Class Jobs17Tests
                        Else
                            f.DialogResult = DialogResult.Cancel
                        End If
-                   End Sub, "HCAD_ROOM", "0,0", "5000,0", "5000,0", "5000,4000", "5000,4000", "0,4000", "0,4000", "0,0", "2500,2000")
+                   End Sub, {"HCAD_ROOM"}.Concat(If(points, {"0,0", "5000,0", "5000,0", "5000,4000", "5000,4000", "0,4000", "0,4000", "0,0", "2500,2000"})).ToArray())
     End Function
 
     ' J7: a wall structure of three layers (one by its thickness, one with a λ typed in) and a
@@ -199,6 +199,13 @@ Public Class Jobs17Tests
                      r.FiltrationPersonTextBox.Text = "2"
                  End Sub)
         Assert.Equal("1283", Room("HeatingPower"))
+    End Sub
+
+    ' A wall that meets the outline without closing it is reported; the wall dialog comes back.
+    <Fact>
+    Public Sub AnOutlineThatDoesNotCloseIsReported()
+        Dim text As String = DrawRoom(Nothing, {0, 1}, {"0,0", "5000,0", "0,4000", "5000,0"})
+        Assert.Contains("** A szerkesztett vonallánc (fal) nem záródik! **", text)
     End Sub
 
     ' J14: the room's surface label at the typed text height on _PL_LABEL_SURFACE.
