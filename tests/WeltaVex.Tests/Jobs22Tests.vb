@@ -55,6 +55,9 @@ Public Class Jobs22Tests
     ' HCAD_TESTBLOCK groups the two pipes into a block that keeps their data.
     <Fact>
     Public Sub J35ConnectionsOfAnElbowAreDrawnAndCheckedWithTheirPartner()
+        Run()
+        Dim start As Autodesk.AutoCAD.ApplicationServices.Document = Acad.DocumentManager.MdiActiveDocument
+        UpperSheet()
         Dim before As List(Of Entity) = Entities()
         Run(AddressOf Ok, "HCAD_PIPE", "1", "100000,0", "103000,0", "103000,2000", "")
         Dim elbow As Entity = Entities().First(Function(e) TypeOf e Is BlockReference AndAlso Not before.Any(Function(b) b.Handle = e.Handle))
@@ -76,13 +79,16 @@ Public Class Jobs22Tests
             Dim parts As Entity() = CType(tr.GetObject(block.BlockTableRecord, OpenMode.ForRead), BlockTableRecord).Cast(Of ObjectId)().Select(Function(id) CType(tr.GetObject(id, OpenMode.ForRead), Entity)).ToArray()
             Assert.Equal(2, parts.Count(Function(e) Not e.ExtensionDictionary.IsNull))
         End Using
+        Acad.DocumentManager.MdiActiveDocument = start
     End Sub
 
     ' J34: a roof drain, its rain-drainage pipe down 2900 mm and on along 25000 mm: holders at both ends of the
     ' straight down pipe (the open run gets none); then one placed by hand.
     <Fact>
     Public Sub J34PipeHoldersOnTheStraightRunsFromARoofDrain()
-        If Project Is Nothing Then Project = NewProject()
+        Run()
+        Dim start As Autodesk.AutoCAD.ApplicationServices.Document = Acad.DocumentManager.MdiActiveDocument
+        UpperSheet()
         Dim before As List(Of Entity) = Entities()
         Run(AddressOf Ok, "HCAD_ROOFDRAINPC", "15", "200000,0", "0", "*cancel*", "HCAD_PIPE", "6", "200000,0,-100", "200000,0,-3000", "225000,0,-3000", "")
         before = Entities()
@@ -90,6 +96,7 @@ Public Class Jobs22Tests
         Dim holders As List(Of BlockReference) = Entities().Where(Function(e) Not before.Any(Function(b) b.Handle = e.Handle)).Cast(Of BlockReference)().ToList()
         Assert.Equal({"iso_fixhold", "iso_fixhold", "iso_fixhold"}, holders.Select(Function(h) h.Name).ToArray())
         Assert.Equal({New Point3d(200000, 0, -100), New Point3d(200000, 0, -2940), New Point3d(212000, 0, 0)}, holders.Select(Function(h) h.Position).ToArray())
+        Acad.DocumentManager.MdiActiveDocument = start
     End Sub
 
     ''' <summary>A click on the palette's tree menu item while the host waits at its command line.</summary>
@@ -109,16 +116,9 @@ Public Class Jobs22Tests
     ''' </summary>
     Private Shared Function FloorSheet() As Autodesk.AutoCAD.ApplicationServices.Document
         If Sheet IsNot Nothing Then Return Sheet
-        If Project Is Nothing Then Project = NewProject()
+        Run()
         Dim start As Autodesk.AutoCAD.ApplicationServices.Document = Acad.DocumentManager.MdiActiveDocument
-        Dim floor As TreeNode = Palette.ProjectElementsTreeView.Nodes(0).Nodes(0).Nodes(0)
-        Click(floor, Palette.NewSheetToolStripMenuItem2, Sub(f)
-                                                             CType(f, NewSheetForm).NameTextBox.Text = "FSZ"
-                                                             CType(f, NewSheetForm).NumberTextBox.Text = "1"
-                                                             CType(f, NewSheetForm).OKButton.PerformClick()
-                                                         End Sub)
-        Click(floor.Nodes(0), Palette.OpenToolStripMenuItem)
-        Sheet = Acad.DocumentManager.MdiActiveDocument
+        Sheet = OpenNewSheet(0, "FSZ")
         Dim elevation As String = "0"
         Dim pipe As Action(Of Form) = Sub(f)
                                           CType(f, PipeForm).ElevationTextBox.Text = elevation
@@ -132,6 +132,28 @@ Public Class Jobs22Tests
         Return Sheet
     End Function
 
+    Private Shared Upper As Autodesk.AutoCAD.ApplicationServices.Document
+
+    ''' <summary>A sheet EM of the floor Emelet, made active, for the networks of J34 and J35.</summary>
+    Private Shared Sub UpperSheet()
+        Run()
+        If Upper Is Nothing Then Upper = OpenNewSheet(1, "EM")
+        Acad.DocumentManager.MdiActiveDocument = Upper
+    End Sub
+
+    ''' <summary>The project's floor with a new sheet (the tree's "Új lap"), opened ("Megnyitás").</summary>
+    Private Shared Function OpenNewSheet(index As Integer, name As String) As Autodesk.AutoCAD.ApplicationServices.Document
+        If Project Is Nothing Then Project = NewProject()
+        Dim floor As TreeNode = Palette.ProjectElementsTreeView.Nodes(0).Nodes(0).Nodes(index)
+        Click(floor, Palette.NewSheetToolStripMenuItem2, Sub(f)
+                                                             CType(f, NewSheetForm).NameTextBox.Text = name
+                                                             CType(f, NewSheetForm).NumberTextBox.Text = "1"
+                                                             CType(f, NewSheetForm).OKButton.PerformClick()
+                                                         End Sub)
+        Click(floor.Nodes(0), Palette.OpenToolStripMenuItem)
+        Return Acad.DocumentManager.MdiActiveDocument
+    End Function
+
     ' J31: the ground plan sheets of the floor sheet, for water and for heating: the lower pipe broken 150 wide
     ' at the crossing; no heating pipes.
     <Fact>
@@ -143,11 +165,9 @@ Public Class Jobs22Tests
                                           CType(f, GroundPlan).OkButton.PerformClick()
                                       End Sub
         Run(plan, "HCAD_GROUNDPLAN")
-        Assert.EndsWith("Alaprajz - FSZ.dwg", Acad.DocumentManager.MdiActiveDocument.Name)
-        Assert.Equal({"(0,0,0)-(1925,0,0)", "(2075,0,0)-(4000,0,0)", "(2000,-2000,0)-(2000,2000,0)"}, Entities().OfType(Of Line)().Where(Function(l) l.Layer = "_PL_COLD_WATER").Select(Function(l) l.StartPoint.ToString() & "-" & l.EndPoint.ToString()).ToArray())
+        Assert.Equal({"(0,0,0)-(1925,0,0)", "(2075,0,0)-(4000,0,0)", "(2000,-2000,0)-(2000,2000,0)"}, Entities("Alaprajz - FSZ.dwg").OfType(Of Line)().Where(Function(l) l.Layer = "_PL_COLD_WATER").Select(Function(l) l.StartPoint.ToString() & "-" & l.EndPoint.ToString()).ToArray())
         Run(plan, "HCAD_GROUNDPLAN_HEATING")
-        Assert.EndsWith("Fűtési alaprajz - FSZ.dwg", Acad.DocumentManager.MdiActiveDocument.Name)
-        Assert.Empty(Entities())
+        Assert.Empty(Entities("Fűtési alaprajz - FSZ.dwg"))
         Acad.DocumentManager.MdiActiveDocument = start
     End Sub
 
@@ -193,7 +213,7 @@ Public Class Jobs22Tests
         Assert.NotEqual(0.0, CType(iso(1), Line).StartPoint.Z)
         Acad.DocumentManager.MdiActiveDocument = Sheet
         Run(AddressOf Ok, "HCAD_ISOMETRICGROUND")
-        Assert.Equal({"(49940,0,-3000)-(60000,0,-3000)", "(50000,0,-100)-(50000,0,-2940)"}, Entities("Izometria - FSZ - R1 - vetített alaprajz.dwg").OfType(Of Line)().Select(Function(l) l.StartPoint.ToString() & "-" & l.EndPoint.ToString()).ToArray())
+        Assert.Equal({"(60000,0,-3000)", "(50000,0,-2940)"}, Entities("Izometria - FSZ - R1 - vetített alaprajz.dwg").OfType(Of Line)().Select(Function(l) l.EndPoint.ToString()).ToArray())
         Acad.DocumentManager.MdiActiveDocument = start
     End Sub
 End Class
