@@ -331,9 +331,9 @@ Namespace Objects
       If String.Equals(name, "Comment4") Then
         m_Comment4 = CStr(value)
       End If
-      ' A wrapper that follows its element into a block definition (Base.Document.CreateBlock).
+      ' A wrapper that follows its element into a block definition (Base.Document.CreateBlock, a Handle) or to its clone (WrappersJig, the handle's value).
       If String.Equals(name, "Handle") Then
-        m_Handle = CType(value, Handle)
+        m_Handle = If(TypeOf value Is Handle, CType(value, Handle), New Handle(CLng(value)))
       End If
     End Sub
 #End Region
