@@ -1,4 +1,4 @@
-Imports System.Windows.Forms
+﻿Imports System.Windows.Forms
 Imports WeltaVex
 
 ' J23-J29 in a project "Jobs21" whose floor sheet holds a cold-water run: a 3 m DN25 pipe with a
@@ -8,13 +8,20 @@ Public Class Jobs21Tests
     ''' <summary>The dialogs the commands opened: type, title, and the rows of a list window.</summary>
     Private Shared ReadOnly Shown As New List(Of String)
     Private Shared m_Ready As Boolean
+    ''' <summary>What the next equipment and pipe dialogs are given: the type, elevation and system.</summary>
+    Private Shared TypeId As String, Elevation As String = "0", Sys As Integer
 
     Private Shared Sub Answer(f As Form)
         Dim rows As IEnumerable(Of String) = f.Controls.Find("ListView", True).OfType(Of ListView)().SelectMany(Function(lv) lv.Items.Cast(Of ListViewItem)()).Select(Function(i) String.Join(";", i.SubItems.Cast(Of ListViewItem.ListViewSubItem)().Select(Function(s) s.Text)))
         Shown.Add(f.GetType().Name & "|" & f.Text & "|" & String.Join(vbLf, rows) & Convert.ToString(f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)?.GetValue(f)))
         Select Case f.GetType().Name
-            Case "EquipmentForm" : CType(f.Controls.Find("TypeIdComboBox", True)(0), ComboBox).SelectedIndex = 2 : f.Controls.Find("ElevationTextBox", True)(0).Text = "0"
-            Case "PipeForm" : CType(f.Controls.Find("DiameterComboBox", True)(0), ComboBox).SelectedIndex = 1
+            Case "EquipmentForm"
+                Dim ids As ComboBox = CType(f.Controls.Find("TypeIdComboBox", True)(0), ComboBox)
+                If TypeId Is Nothing Then ids.SelectedIndex = 2 Else FormSupport.SetComboValue(ids, TypeId)
+                f.Controls.Find("ElevationTextBox", True)(0).Text = Elevation
+            Case "PipeForm", "SoilPipeForm"
+                CType(f.Controls.Find("DiameterComboBox", True)(0), ComboBox).SelectedIndex = 1
+                FormSupport.SetComboValue(CType(f, PipeForm).SystemComboBox, Sys)
             Case "PublicConnectionPDForm" : f.Controls.Find("PressureTextBox", True)(0).Text = "4" : CType(f.Controls.Find("DiameterComboBox", True)(0), ComboBox).SelectedIndex = 5
             Case "EndPointPDForm" : f.Controls.Find("EquivalenceTextBox", True)(0).Text = "1" : f.Controls.Find("EquivalenceWTextbox", True)(0).Text = "1"
             Case "WizardForm"
@@ -81,6 +88,61 @@ Public Class Jobs21Tests
         Run(AddressOf Answer, command)
         Return Shown.ToList()
     End Function
+
+    ''' <summary>The entities of the active drawing, read through the host API.</summary>
+    Private Shared Function Entities() As List(Of Autodesk.AutoCAD.DatabaseServices.Entity)
+        Dim db As Autodesk.AutoCAD.DatabaseServices.Database = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Database
+        Using tr As Autodesk.AutoCAD.DatabaseServices.Transaction = db.TransactionManager.StartTransaction()
+            Dim space As Autodesk.AutoCAD.DatabaseServices.BlockTableRecord = tr.GetObject(db.CurrentSpaceId, Autodesk.AutoCAD.DatabaseServices.OpenMode.ForRead)
+            Return space.Cast(Of Autodesk.AutoCAD.DatabaseServices.ObjectId)().Where(Function(id) Not id.IsErased).Select(Function(id) CType(tr.GetObject(id, Autodesk.AutoCAD.DatabaseServices.OpenMode.ForRead), Autodesk.AutoCAD.DatabaseServices.Entity)).ToList()
+        End Using
+    End Function
+
+    ''' <summary>Runs a test's steps on the network they draw, then erases all they added (through the host API), so the others see the first run alone.</summary>
+    Private Shared Sub WithNetwork(steps As Action)
+        Ready()
+        Dim before As List(Of Autodesk.AutoCAD.DatabaseServices.ObjectId) = Entities().Select(Function(e) e.ObjectId).ToList()
+        Try
+            steps()
+        Finally
+            TypeId = Nothing : Elevation = "0" : Sys = 0
+            Dim db As Autodesk.AutoCAD.DatabaseServices.Database = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Database
+            Using tr As Autodesk.AutoCAD.DatabaseServices.Transaction = db.TransactionManager.StartTransaction()
+                For Each e As Autodesk.AutoCAD.DatabaseServices.Entity In Entities().Where(Function(x) Not before.Contains(x.ObjectId))
+                    tr.GetObject(e.ObjectId, Autodesk.AutoCAD.DatabaseServices.OpenMode.ForWrite).Erase()
+                Next
+                tr.Commit()
+            End Using
+        End Try
+    End Sub
+
+    ''' <summary>The typed lines with the given type id, elevation and system for the dialogs they open.</summary>
+    Private Shared Sub Draw(id As String, z As String, system As Integer, ParamArray lines As String())
+        TypeId = id : Elevation = z : Sys = system
+        Run(AddressOf Answer, lines)
+    End Sub
+
+    ' J23 hot water: a public connection feeds a water heater's cold inlet (WH-200 at z 200), whose hot outlet
+    ' (z 1200, its start: 10000 Pa below the inlet) feeds an end point at z 1500. The cold run first: 3018 mm of
+    ' DN25 at 15 °C lose 2308.86 Pa (2295.09 per 3 m), so the inlet keeps 400000 - 2308.86 Pa; the hot run at
+    ' 60 °C (rho 983.24, mu 0.000469, lambda 0.01987 after five Colebrook passes) loses 1426.89 Pa over 2834 mm.
+    <Fact>
+    Public Sub J23HotWaterCalculationStartsAtTheWaterHeater()
+        WithNetwork(Sub()
+                        Draw("KC-25", "0", 0, "HCAD_PUBLICCONNECTION", "16", "20000,-10000", "180", "*cancel*")
+                        Draw("WH-200", "0", 0, "HCAD_WATERHEATER", "17", "23000,-10000", "0", "*cancel*")
+                        Draw("VP-25", "1500", 0, "HCAD_ENDPOINT", "16", "26000,-10000", "0", "*cancel*")
+                        Draw(Nothing, "0", 0, "HCAD_PIPE", "1", "20000,-10000", "22850,-10000", "22850,-10000,200", "*cancel*")
+                        Draw(Nothing, "0", 1, "HCAD_PIPE", "1", "23150,-10000,1200", "23150,-10000,1500", "26000,-10000,1500")
+                        Run(AddressOf Answer, "HCAD_CALCCWATER")
+                        Assert.Contains("MessageBoxForm|WeltaVex|Talált: 1 hálózat. Ellenőrizve: 1." & vbLf & " Nem találtam hibát.", Dialogs("HCAD_CALCHWATER"))
+                        Dim heater As String = OnLayer("0").Single(Function(b) b.Contains("WH_LI_200"))
+                        Assert.Contains("Connection_0_PROP.Pressure: (40 397691.13", heater)
+                        Dim pipe As String = OnLayer("_PL_HOT_WATER").Single(Function(b) b.Contains("_PROP.Length: (40 2834)"))
+                        Assert.Contains("_PROP.p_s: (40 1426.88", pipe)
+                        Assert.Contains("_PROP.v_flow: (40 0.92496", pipe)
+                    End Sub)
+    End Sub
 
     ' J23: the run sized from the end point's one fixture unit: flow 0.2*(1*1.002)^(1/2.15) = 0.2002 l/s
     ' (stored as Velocity), 0.2002e-3/(pi/4*0.0166^2) = 0.925 m/s in DN25 (v_flow), below 1.0 m/s so DN25 stays;
