@@ -218,4 +218,87 @@ Public Class Jobs17Tests
         Assert.Contains("TextHeight: 150", label)
         Assert.Contains("Terület: 20.00m²", label)
     End Sub
+
+    ''' <summary>A project made in the palette ("Új..." and the wizard), as HCAD_ROOMREAD needs one.</summary>
+    Private Shared Sub NewProject()
+        If ProjectMan.ProjectManager.Instance.Project IsNot Nothing Then Return
+        Run()
+        Dim all As Func(Of Control, IEnumerable(Of Control)) = Function(c) c.Controls.Cast(Of Control)().SelectMany(Function(x) all(x)).Concat({c})
+        Dim pm As ProjectManUserControl = Application.OpenForms.Cast(Of Form)().SelectMany(all).OfType(Of ProjectManUserControl)().First()
+        pm.BeginInvoke(Sub()
+                           pm.ComboBox.DroppedDown = True
+                           pm.ComboBox.DroppedDown = False
+                           pm.ComboBox.SelectedIndex = pm.ComboBox.Items.Cast(Of Object)().ToList().FindIndex(Function(i) i.ToString().Trim() = "Új...")
+                       End Sub)
+        Run(Sub(f)
+                Dim wf As WizardForm = CType(f, WizardForm)
+                Dim cdp As ClientDataPage = CType(wf.Pages(0), ClientDataPage)
+                cdp.ProjectName = "Jobs17" : cdp.ProjectPath = IO.Path.Combine(IO.Path.GetTempPath(), "jobs17-" & Guid.NewGuid().ToString("N"))
+                cdp.ClientName = "K" : cdp.Country = 1 : cdp.City = "Budapest" : cdp.Zip = "1111" : cdp.Address = "Fő utca 1"
+                Dim sdp As SiteDataPage = CType(wf.Pages(1), SiteDataPage)
+                sdp.PropertyID = "1" : sdp.Country = 1 : sdp.City = "Budapest" : sdp.Zip = "1111" : sdp.Address = "Fő utca 1"
+                CType(wf.Pages(3), FloorsPage).AddFloor("Földszint", 0, Nothing)
+                For i As Integer = 1 To 5
+                    wf.NextButton.PerformClick()
+                Next
+            End Sub, "")
+    End Sub
+
+    ''' <summary>
+    ''' HCAD_ROOMREAD: the file opened through the form's file dialog, then the row's button clicked
+    ''' (contour: the answer to "Kívánja megadni a helyiség kontúrját?"); the lines answer the drawing.
+    ''' </summary>
+    Private Shared Sub ReadRooms(file As String, row As Integer, contour As Boolean, shown As List(Of String), ParamArray lines As String())
+        Run(Sub(f)
+                If TypeOf f Is ReadRoom Then
+                    Dim rr As ReadRoom = CType(f, ReadRoom)
+                    rr.BeginInvoke(Sub()
+                                       rr.Button1.PerformClick()
+                                       For Each r As DataGridViewRow In rr.DataGridView1.Rows
+                                           shown.Add(String.Join(";", r.Cells.Cast(Of DataGridViewCell)().Select(Function(c) Convert.ToString(c.Value))))
+                                       Next
+                                       GetType(DataGridView).GetMethod("OnCellContentClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(rr.DataGridView1, {New DataGridViewCellEventArgs(10, row)})
+                                       rr.DialogResult = DialogResult.Cancel
+                                   End Sub)
+                ElseIf TypeOf f Is RoomDataCorrect Then
+                    Dim c As RoomDataCorrect = CType(f, RoomDataCorrect)
+                    shown.Add(c.NumberTextBox.Text & "|" & c.NameTextBox.Text & "|" & c.TypeComboBox.Text & "|" & c.WWTypeLabel.Text)
+                    c.FloorTemperatureTextBox.Text = "16"
+                    c.OKButton.PerformClick()
+                ElseIf f.GetType().Name = "MessageBoxForm" Then
+                    shown.Add(Convert.ToString(f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f)))
+                    f.DialogResult = If(contour, DialogResult.Yes, DialogResult.No)
+                Else
+                    Dim field As Func(Of String, Object) = Function(n) GetType(FileDialog).GetField(n, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(Application.OpenForms.OfType(Of ReadRoom)().First().OpenFileDialog1)
+                    CType(field("fileNameComboBox"), ComboBox).Text = file
+                    CType(field("openSaveButton"), Button).PerformClick()
+                    f.Tag = Nothing
+                End If
+            End Sub, {"HCAD_ROOMREAD"}.Concat(lines).ToArray())
+    End Sub
+
+    ' J10: two rooms of a WinWatt32 file in the grid; one placed with its outline, one with the
+    ' file's area (RoomDataCorrect filled from the row); "Frissít" takes the file's new values.
+    <Fact>
+    Public Sub J10RoomsReadFromAWinWatt32FileArePlacedAndUpdated()
+        NewProject()
+        Dim file As String = IO.Path.Combine(IO.Path.GetTempPath(), "jobs17-" & Guid.NewGuid().ToString("N") & ".xml")
+        Dim ww As Func(Of String, String, String, String, String) = Function(name, id, area, power) "<WinWatt32Room><ItemHeader><ItemName>" & name & "</ItemName><ItemPath>Földszint</ItemPath><ID>" & id & "</ID></ItemHeader><Area>" & area & "</Area><Height>2.75</Height><Function>Nappali</Function>" &
+            "<Heating calc=""yes""><Temp>21</Temp><OutsideTemp>-13</OutsideTemp><Filtration><AirChangeFact>0.6</AirChangeFact></Filtration><Power>" & power & "</Power></Heating><Cooling calc=""yes""><Temp>25</Temp><Loads><Value>800</Value><Value>1200</Value></Loads></Cooling></WinWatt32Room>"
+        IO.File.WriteAllText(file, "<?xml version=""1.0"" encoding=""utf-8""?>" & vbCrLf & "<Rooms>" & ww("101 Nappali", "R1", "19.5", "1500") & ww("102.Háló", "R2", "12.5", "900") & "</Rooms>")
+        Dim shown As New List(Of String)
+        ReadRooms(file, 2, False, shown, "8000,2000")
+        Assert.Contains("101 Nappali;19.5;2.75;Nappali;1500;21;1200;25;0.6;-13;Lehelyez", shown)
+        Assert.Contains("102|Háló|Nappali|WinWatt típus: Nappali", shown)
+        Assert.Equal({"12.5", "102", "Háló", "1", "16", "900"}, {"Area", "RoomNumber", "RoomName", "RoomType", "FloorTemperature", "HeatingPower"}.Select(AddressOf Room))
+        ReadRooms(file, 1, True, shown, "0,0", "5000,0", "5000,4000", "0,4000", "0,0", "2500,2000")
+        Assert.Equal({"20", "19.5", "101", "4"}, {"Area", "WWArea", "RoomNumber", "WEdges._CNT"}.Select(AddressOf Room))
+        IO.File.WriteAllText(file, IO.File.ReadAllText(file).Replace("1500", "1800"))
+        shown.Clear()
+        ReadRooms(file, 1, True, shown)
+        Assert.Contains("101 Nappali;19.5;2.75;Nappali;1800;21;1200;25;0.6;-13;Frissít", shown)
+        Assert.Contains("A módosítás megtörtént", shown)
+        Assert.Equal("1800", Room("HeatingPower"))
+        Assert.Contains("Hőszükséglet: 1800W", Room("Stamp"))
+    End Sub
 End Class

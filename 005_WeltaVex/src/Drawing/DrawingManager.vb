@@ -1792,6 +1792,7 @@ connectjump:
                             If Not r Is Nothing Then
                                 If r.WWSourceItemID = id Then
                                     succ = 1
+                                    Objects.WrapperCache.Instance.EndCache(Document)
                                     Exit For
                                 End If
                             End If

@@ -850,6 +850,7 @@ Namespace Objects
             End Get
         End Property
 
+        <WeltaVex.Objects.WrapperObjectList("WEdgesCount")> _
         Public ReadOnly Property WEdges(ByVal idx As Integer) As WEdge
             Get
                 Return m_WEdges(idx)
