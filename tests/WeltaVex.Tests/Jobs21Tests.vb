@@ -9,21 +9,28 @@ Public Class Jobs21Tests
     Private Shared ReadOnly Shown As New List(Of String)
     Private Shared m_Ready As Boolean
     ''' <summary>What the next equipment and pipe dialogs are given: the type, elevation and system.</summary>
-    Private Shared TypeId As String, Elevation As String = "0", Sys As Integer
+    Private Shared TypeId As String, Elevation As String = "0", Sys As Integer, Dn As String
 
     Private Shared Sub Answer(f As Form)
         Dim rows As IEnumerable(Of String) = f.Controls.Find("ListView", True).OfType(Of ListView)().SelectMany(Function(lv) lv.Items.Cast(Of ListViewItem)()).Select(Function(i) String.Join(";", i.SubItems.Cast(Of ListViewItem.ListViewSubItem)().Select(Function(s) s.Text)))
         Shown.Add(f.GetType().Name & "|" & f.Text & "|" & String.Join(vbLf, rows) & Convert.ToString(f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)?.GetValue(f)))
         Select Case f.GetType().Name
-            Case "EquipmentForm"
+            Case "EquipmentForm", "FittingForm"
                 Dim ids As ComboBox = CType(f.Controls.Find("TypeIdComboBox", True)(0), ComboBox)
                 If TypeId Is Nothing Then ids.SelectedIndex = 2 Else FormSupport.SetComboValue(ids, TypeId)
                 f.Controls.Find("ElevationTextBox", True)(0).Text = Elevation
+                For Each c As ComboBox In f.Controls.Find("SystemComboBox", True)
+                    FormSupport.SetComboValue(c, Sys)
+                Next
             Case "PipeForm", "SoilPipeForm"
-                CType(f.Controls.Find("DiameterComboBox", True)(0), ComboBox).SelectedIndex = 1
+                Dim dns As ComboBox = CType(f.Controls.Find("DiameterComboBox", True)(0), ComboBox)
+                dns.SelectedIndex = If(Dn Is Nothing, 1, dns.Items.Cast(Of ComboItem)().ToList().FindIndex(Function(i) CStr(i.Id) = Dn))
                 FormSupport.SetComboValue(CType(f, PipeForm).SystemComboBox, Sys)
             Case "PublicConnectionPDForm" : f.Controls.Find("PressureTextBox", True)(0).Text = "4" : CType(f.Controls.Find("DiameterComboBox", True)(0), ComboBox).SelectedIndex = 5
-            Case "EndPointPDForm" : f.Controls.Find("EquivalenceTextBox", True)(0).Text = "1" : f.Controls.Find("EquivalenceWTextbox", True)(0).Text = "1"
+            Case "EndPointPDForm"
+                f.Controls.Find("EquivalenceTextBox", True)(0).Text = "1" : f.Controls.Find("EquivalenceWTextbox", True)(0).Text = "1"
+                Dim dns As ComboBox = CType(f.Controls.Find("DiameterComboBox", True)(0), ComboBox)
+                If Dn IsNot Nothing Then dns.SelectedIndex = dns.Items.Cast(Of ComboItem)().ToList().FindIndex(Function(i) CStr(i.Id) = Dn)
             Case "WizardForm"
                 Dim wf As WizardForm = CType(f, WizardForm)
                 Dim cdp As ClientDataPage = CType(wf.Pages(0), ClientDataPage)
@@ -105,7 +112,7 @@ Public Class Jobs21Tests
         Try
             steps()
         Finally
-            TypeId = Nothing : Elevation = "0" : Sys = 0
+            TypeId = Nothing : Elevation = "0" : Sys = 0 : Dn = Nothing
             Dim db As Autodesk.AutoCAD.DatabaseServices.Database = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Database
             Using tr As Autodesk.AutoCAD.DatabaseServices.Transaction = db.TransactionManager.StartTransaction()
                 For Each e As Autodesk.AutoCAD.DatabaseServices.Entity In Entities().Where(Function(x) Not before.Contains(x.ObjectId))
@@ -141,6 +148,27 @@ Public Class Jobs21Tests
                         Dim pipe As String = OnLayer("_PL_HOT_WATER").Single(Function(b) b.Contains("_PROP.Length: (40 2834)"))
                         Assert.Contains("_PROP.p_s: (40 1426.88", pipe)
                         Assert.Contains("_PROP.v_flow: (40 0.92496", pipe)
+                    End Sub)
+    End Sub
+
+    ' J23 circulation: a water heater's hot outlet feeds an end point through a DN20 tee, whose branch returns to the
+    ' heater's circulation inlet (5215 mm of pipe in five runs). The flow is the heat lost over that length,
+    ' 5215*11/(4184.4*2*1000) kg/s at 60 °C, as *1000/972 = 0.0070521 l/s; the 1970 mm run of DN20 (13.2 mm, lambda
+    ' 0.04342 after five Colebrook passes) loses 8.46 Pa, 11.84 with 40 % for its fittings.
+    <Fact>
+    Public Sub J23CirculationCalculationSizesTheReturnToTheWaterHeater()
+        WithNetwork(Sub()
+                        Dn = "20"
+                        Draw("WH-200", "0", 0, "HCAD_WATERHEATER", "17", "23000,-20000", "0", "*cancel*")
+                        Draw("VP-20", "1500", 0, "HCAD_ENDPOINT", "16", "26000,-20000", "0", "*cancel*")
+                        Draw(Nothing, "0", 1, "HCAD_PIPE", "1", "23150,-20000,1200", "23150,-20000,1500", "26000,-20000,1500")
+                        Draw("PPR-T90-20", "1500", 1, "HCAD_TEE", "1", "25000,-20000,1500", "90", "*cancel*")
+                        Draw(Nothing, "0", 4, "HCAD_PIPE", "1", "23000,-19750,900", "23000,-19000,900", "23000,-19000,2000", "25000,-19000,2000", "25000,-20000,2000", "25000,-20000,1515")
+                        Assert.Contains("MessageBoxForm|WeltaVex|Talált: 1 hálózat. Ellenőrizve: 1." & vbLf & " Nem találtam hibát.", Dialogs("HCAD_CALCCIRC"))
+                        Dim pipe As String = OnLayer("_PL_CIRCULATION").Single(Function(b) b.Contains("_PROP.Length: (40 1970)"))
+                        Assert.Contains("_PROP.Velocity: (40 0.0070520", pipe)
+                        Assert.Contains("_PROP.p_s: (40 8.4600", pipe)
+                        Assert.Contains("_PROP.p_sum: (40 11.844", pipe)
                     End Sub)
     End Sub
 
