@@ -14,7 +14,7 @@ Public Class Jobs22Tests
     Private Shared Project As ProjectMan.Project
     Private Shared Palette As ProjectManUserControl
 
-    ''' <summary>"Új..." in the project manager palette, the wizard filled in: floors Földszint 0 and Emelet 3000.</summary>
+    ''' <summary>"Új..." in the project manager palette, the wizard filled in: floors Földszint and Emelet, each 3000 high.</summary>
     Private Shared Function NewProject() As ProjectMan.Project
         Run()
         Dim all As Func(Of Control, IEnumerable(Of Control)) = Function(c) c.Controls.Cast(Of Control)().SelectMany(Function(x) all(x)).Concat({c})
@@ -32,7 +32,7 @@ Public Class Jobs22Tests
                 cdp.ClientName = "Kiss Béla" : cdp.Country = 1 : cdp.City = "Budapest" : cdp.Zip = "1111" : cdp.Address = "Fő utca 1"
                 Dim sdp As SiteDataPage = CType(wf.Pages(1), SiteDataPage)
                 sdp.PropertyID = "123/4" : sdp.Country = 1 : sdp.City = "Budapest" : sdp.Zip = "1111" : sdp.Address = "Fő utca 1"
-                CType(wf.Pages(3), FloorsPage).AddFloor("Földszint", 0, Nothing)
+                CType(wf.Pages(3), FloorsPage).AddFloor("Földszint", 3000, Nothing)
                 CType(wf.Pages(3), FloorsPage).AddFloor("Emelet", 3000, Nothing)
                 For i As Integer = 1 To 5
                     wf.NextButton.PerformClick()
@@ -171,27 +171,60 @@ Public Class Jobs22Tests
         Acad.DocumentManager.MdiActiveDocument = start
     End Sub
 
-    ' J32: the vertical pipe plan with the floor lines at the levels 0 and 3000; a pipe's diagram runs from a
-    ' picked pipe of the floor sheet (without equipment on it, nothing to place).
+    ''' <summary>OK on a placing job's dialogs: a public connection, an end point and pipes at elevation 0, cold water.</summary>
+    Private Shared Sub Place(f As Form)
+        Select Case f.GetType().Name
+            Case "EquipmentForm" : CType(f.Controls.Find("TypeIdComboBox", True)(0), ComboBox).SelectedIndex = 2 : f.Controls.Find("ElevationTextBox", True)(0).Text = "0"
+            Case "PipeForm" : CType(f, PipeForm).ElevationTextBox.Text = "0" : FormSupport.SetComboValue(CType(f, PipeForm).SystemComboBox, 0)
+            Case "PublicConnectionPDForm" : CType(f, PublicConnectionPDForm).PressureTextBox.Text = "4"
+            Case "EndPointPDForm" : CType(f, EndPointPDForm).EquivalenceTextBox.Text = "1" : CType(f, EndPointPDForm).EquivalenceWTextbox.Text = "1"
+        End Select
+        For Each d As ComboBox In f.Controls.Find("DiameterComboBox", True)
+            d.SelectedIndex = d.Items.Cast(Of Object)().ToList().FindIndex(Function(i) i.ToString() = "25")
+        Next
+        Dim b As Button = {"OKBtn", "OKButton", "btnOk"}.SelectMany(Function(n) f.Controls.Find(n, True)).OfType(Of Button)().FirstOrDefault()
+        If b IsNot Nothing Then b.PerformClick() Else Ok(f)
+        If f.Visible Then f.DialogResult = DialogResult.OK
+    End Sub
+
+    ' J32: a riser between the floors (HCAD_CONNECTFLOORS, 0-3000 on each floor's sheet) fed from a public connection on
+    ' the ground floor: the vertical pipe plan draws it numbered H1 from below the ground floor to 700 above it,
+    ' with the floor lines; a pipe from a public connection to an end point: its diagram (the end point's block,
+    ' its drop and the collector) placed at a picked point, in the sheet's drawing opened anew.
     <Fact>
-    Public Sub J32SectionPlanDrawsTheFloorLinesAndAPipesDiagramRuns()
+    Public Sub J32SectionPlanDrawsTheRiserAndFloorLinesAndAPipesDiagram()
         Run()
         Dim start As Autodesk.AutoCAD.ApplicationServices.Document = Acad.DocumentManager.MdiActiveDocument
-        Acad.DocumentManager.MdiActiveDocument = FloorSheet()
-        Dim dialogs As New List(Of String)
-        Dim answer As Action(Of Form) = Sub(f)
-                                            dialogs.Add(f.GetType().Name)
-                                            Ok(f)
-                                        End Sub
-        Run(answer, "HCAD_SECTIONPLAN")
-        Assert.EndsWith("Függőleges csőterv.dwg", Acad.DocumentManager.MdiActiveDocument.Name)
-        Dim floors As Double() = Entities().OfType(Of Line)().Where(Function(l) l.Layer = "fuggcsoterv" AndAlso l.StartPoint.X = -2000 AndAlso l.Length >= 4000).Select(Function(l) l.StartPoint.Y).Distinct().ToArray()
-        Assert.Contains(0.0, floors)
-        Assert.Contains(3000.0, floors)
+        FloorSheet()
+        UpperSheet()
         Acad.DocumentManager.MdiActiveDocument = Sheet
-        Run(answer, "HCAD_SECTIONPLANPIPE", Entities().OfType(Of Line)().First().Handle.ToString())
-        Assert.Equal({"Heights_Input"}, dialogs.ToArray())
+        Run(Sub(f)
+                Dim lh As LevelHeights = CType(f, LevelHeights)
+                lh.FamilyComboBox.SelectedIndex = lh.FamilyComboBox.Items.Cast(Of ComboItem)().ToList().FindIndex(Function(i) CInt(i.Id) = 1)
+                lh.DiameterComboBox.SelectedIndex = lh.DiameterComboBox.Items.Cast(Of Object)().ToList().FindIndex(Function(i) i.ToString() = "25")
+                FormSupport.SetComboValue(lh.SystemComboBox, 0)
+                lh.DataGridView1.Rows(1).Cells(1).Value = "0" : lh.DataGridView1.Rows(1).Cells(2).Value = "3000"
+                lh.DataGridView1.Rows(3).Cells(1).Value = "0" : lh.DataGridView1.Rows(3).Cells(2).Value = "3000"
+                lh.OKBtn.PerformClick()
+            End Sub, "HCAD_CONNECTFLOORS", "8000,3000")
+        Acad.DocumentManager.MdiActiveDocument = Sheet
+        Run(AddressOf Place, "HCAD_PUBLICCONNECTION", "16", "12000,3000", "0", "*cancel*", "HCAD_PIPE", "1", "8000,3000", "12000,3000")
+        Run(AddressOf Place, "HCAD_PUBLICCONNECTION", "16", "20000,0", "180", "*cancel*", "HCAD_ENDPOINT", "16", "23000,0", "0", "*cancel*", "HCAD_PIPE", "1", "20000,0", "23000,0")
+        Run(AddressOf Place, "HCAD_SECTIONPLAN")
         Assert.EndsWith("Függőleges csőterv.dwg", Acad.DocumentManager.MdiActiveDocument.Name)
+        Dim plan As List(Of Entity) = Entities()
+        Dim floors As Double() = plan.OfType(Of Line)().Where(Function(l) l.Layer = "fuggcsoterv" AndAlso l.StartPoint.X = -2000 AndAlso l.EndPoint.Y = l.StartPoint.Y).Select(Function(l) l.StartPoint.Y).Distinct().ToArray()
+        Assert.Equal({0.0, 3000.0, 6000.0}, floors)
+        Dim riser As Circle = plan.OfType(Of Circle)().Single(Function(c) c.Radius = 100)
+        Assert.Equal("(150,4000,0)", riser.Center.ToString())
+        Assert.Contains("(150,-300,0)-(150,3700,0)", plan.OfType(Of Line)().Select(Function(l) l.StartPoint.ToString() & "-" & l.EndPoint.ToString()))
+        Assert.Equal({"1", "H"}, plan.OfType(Of DBText)().Where(Function(t) t.Position.DistanceTo(riser.Center) < 150).Select(Function(t) t.TextString).ToArray())
+        Acad.DocumentManager.MdiActiveDocument = Sheet
+        Dim pipe As Line = Entities().OfType(Of Line)().Single(Function(l) l.StartPoint.X = 20000)
+        Run(AddressOf Place, "HCAD_SECTIONPLANPIPE", pipe.Handle.ToString(), "50000,0")
+        Dim diagram As List(Of Entity) = Entities("Függőleges csőterv.dwg")
+        Assert.Equal({"VP_LI_32 (50125,0,0)"}, diagram.OfType(Of BlockReference)().Select(Function(b) b.Name & " " & b.Position.ToString()).ToArray())
+        Assert.Equal({"(50125,-250,0)", "(50175,-300,0)", "(50575,-300,0)", "(50675,-400,0)"}, diagram.OfType(Of Line)().Select(Function(l) l.EndPoint.ToString()).ToArray())
         Acad.DocumentManager.MdiActiveDocument = start
     End Sub
 
