@@ -99,6 +99,60 @@ Public Class Jobs22Tests
         Acad.DocumentManager.MdiActiveDocument = start
     End Sub
 
+    ''' <summary>
+    ''' The dialogs of a room 101 with one wall type, a wet wall field from 300 to 2000 mm (then Befejez) and
+    ''' wall heating 40/35 °C in 2 circuits, as Jobs18Tests fills them.
+    ''' </summary>
+    Private Shared Sub Heating(f As Form)
+        If TypeOf f Is RoomForm Then
+            Dim r As RoomForm = f
+            r.NumberTextBox.Text = "101" : r.NameTextBox.Text = "Fürdő" : r.TemperatureTextBox.Text = "24" : r.OuterTemperatureTextBox.Text = "-15" : r.HeightTextBox.Text = "2700"
+            r.FloorComboBox.SelectedIndex = 0 : r.RoofComboBox.SelectedIndex = 0
+            r.TabControl.SelectedTab = r.WallsTabPage
+            r.WallAddButton.PerformClick()
+            r.LaminatedComboBox.SelectedIndex = 0 : r.SitingComboBox.SelectedIndex = 0
+        ElseIf TypeOf f Is DrawWallForm Then
+            AddHandler f.VisibleChanged, Sub() If Not f.Visible Then f.Tag = Nothing
+            CType(f, DrawWallForm).WallListView.Items(0).Selected = True
+        ElseIf TypeOf f Is WallHeatingFieldsDrawing Then
+            Dim d As WallHeatingFieldsDrawing = f
+            AddHandler d.VisibleChanged, Sub() If Not d.Visible Then d.Tag = Nothing
+            FieldDialogs += 1
+            If FieldDialogs = 1 Then
+                d.WetDry = 0 : d.Type = 0 : d.Pos_Bottom = 300 : d.Pos_Top = 2000
+                d.DialogResult = DialogResult.Yes : Return
+            End If
+        ElseIf TypeOf f Is WallHeatingForm Then
+            Dim w As WallHeatingForm = f
+            w.CheckBox_Heating.Checked = True : w.TextBox_Heating_Supply.Text = "40" : w.TextBox_Heating_Return.Text = "35" : w.TextBox_Circ.Text = "2"
+        End If
+        f.DialogResult = DialogResult.OK
+    End Sub
+
+    Private Shared FieldDialogs As Integer
+
+    ' J35 HCAD_TESTDIS: a room with wall heating on its wet wall field; the wet group picked, its part (the field)
+    ' is listed with its handle and comment.
+    <Fact>
+    Public Sub J35TestDisListsThePartsOfAWallHeatingGroup()
+        Run()
+        Dim start As Autodesk.AutoCAD.ApplicationServices.Document = Acad.DocumentManager.MdiActiveDocument
+        UpperSheet()
+        Run(AddressOf Heating, "HCAD_ROOM", "300000,0", "305000,0", "305000,0", "305000,4000", "305000,4000", "300000,4000", "300000,4000", "300000,0", "302500,2000")
+        Dim room As Entity = Entities().Last(Function(e) e.Layer = "_PL_ROOM" AndAlso TypeOf e Is BlockReference)
+        Run(AddressOf Heating, "HCAD_DRAWFIELD", room.Handle.ToString(), "300000,1000", "300000,3000")
+        Dim field As Entity = Entities().Last(Function(e) e.Layer = "_PL_SURFACEHC")
+        Run(AddressOf Heating, "HCAD_WALLHEATING", field.Handle.ToString(), "300", "300000,1500", "0", "300", "300000,2500", "0")
+        Dim group As BlockReference = Entities().OfType(Of BlockReference)().Last(Function(e) e.Layer = "_PL_SURFACEHC")
+        Dim out As String = Run("HCAD_TESTDIS", group.Handle.ToString())
+        Using tr As Transaction = group.Database.TransactionManager.StartTransaction()
+            Dim parts As Entity() = CType(tr.GetObject(group.BlockTableRecord, OpenMode.ForRead), BlockTableRecord).Cast(Of ObjectId)().Select(Function(id) CType(tr.GetObject(id, OpenMode.ForRead), Entity)).Where(Function(e) Not e.ExtensionDictionary.IsNull).ToArray()
+            Assert.Equal({"Line"}, parts.Select(Function(e) e.GetType().Name).ToArray())
+            Assert.Contains(parts(0).Handle.ToString() & " ;", out)
+        End Using
+        Acad.DocumentManager.MdiActiveDocument = start
+    End Sub
+
     ''' <summary>A click on the palette's tree menu item while the host waits at its command line.</summary>
     Private Shared Sub Click(node As TreeNode, item As ToolStripMenuItem, Optional dialog As Action(Of Form) = Nothing)
         Palette.BeginInvoke(Sub()
