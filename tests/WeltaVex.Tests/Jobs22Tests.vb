@@ -227,6 +227,7 @@ Public Class Jobs22Tests
 
     ''' <summary>OK on a placing job's dialogs: a public connection, an end point and pipes at elevation 0, cold water.</summary>
     Private Shared Sub Place(f As Form)
+        Messages.Add(Convert.ToString(f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)?.GetValue(f)))
         Select Case f.GetType().Name
             Case "EquipmentForm" : CType(f.Controls.Find("TypeIdComboBox", True)(0), ComboBox).SelectedIndex = 2 : f.Controls.Find("ElevationTextBox", True)(0).Text = "0"
             Case "PipeForm" : CType(f, PipeForm).ElevationTextBox.Text = "0" : FormSupport.SetComboValue(CType(f, PipeForm).SystemComboBox, 0)
@@ -241,10 +242,13 @@ Public Class Jobs22Tests
         If f.Visible Then f.DialogResult = DialogResult.OK
     End Sub
 
+    Private Shared ReadOnly Messages As New List(Of String)
+
     ' J32: a riser between the floors (HCAD_CONNECTFLOORS, 0-3000 on each floor's sheet) fed from a public connection on
     ' the ground floor: the vertical pipe plan draws it numbered H1 from below the ground floor to 700 above it,
     ' with the floor lines; a pipe from a public connection to an end point: its diagram (the end point's block,
-    ' its drop and the collector) placed at a picked point, in the sheet's drawing opened anew.
+    ' its drop and the collector) placed at a picked point, in the sheet's drawing opened anew; the riser's feed pipe
+    ' has no diagram (both its ends lead to a public or outer connection).
     <Fact>
     Public Sub J32SectionPlanDrawsTheRiserAndFloorLinesAndAPipesDiagram()
         Run()
@@ -274,6 +278,8 @@ Public Class Jobs22Tests
         Assert.Contains("(150,-300,0)-(150,3700,0)", plan.OfType(Of Line)().Select(Function(l) l.StartPoint.ToString() & "-" & l.EndPoint.ToString()))
         Assert.Equal({"1", "H"}, plan.OfType(Of DBText)().Where(Function(t) t.Position.DistanceTo(riser.Center) < 150).Select(Function(t) t.TextString).ToArray())
         Acad.DocumentManager.MdiActiveDocument = Sheet
+        Run(AddressOf Place, "HCAD_SECTIONPLANPIPE", Entities().OfType(Of Line)().Single(Function(l) l.EndPoint.X = 12000).Handle.ToString())
+        Assert.Equal("Exception: A kiválasztott cső strang része, így nem használható!", Messages.Last())
         Dim pipe As Line = Entities().OfType(Of Line)().Single(Function(l) l.StartPoint.X = 20000)
         Run(AddressOf Place, "HCAD_SECTIONPLANPIPE", pipe.Handle.ToString(), "50000,0")
         Dim diagram As List(Of Entity) = Entities("Függőleges csőterv.dwg")
