@@ -161,6 +161,16 @@ Partial Public MustInherit Class DryWetField
     Public Overridable Sub AddToRoom(ByVal r As Objects.Room)
         _room = r.Handle
     End Sub
+
+    ''' <summary>
+    ''' The room link and the powers as stored and as the wall-heating form sets them.
+    ''' </summary>
+    Public Overrides Sub SetValue(ByVal name As String, ByVal value As Object)
+        MyBase.SetValue(name, value)
+        If name.Equals("Room") Then _room = New Handle(CLng(value))
+        If name.Equals("HeatingPower") Then _heatingPower = CDbl(value)
+        If name.Equals("CoolingPower") Then _coolingPower = CDbl(value)
+    End Sub
 #End Region
 
 #Region "Correct"

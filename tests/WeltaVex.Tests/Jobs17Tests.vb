@@ -301,4 +301,35 @@ Public Class Jobs17Tests
         Assert.Equal("1800", Room("HeatingPower"))
         Assert.Contains("Hőszükséglet: 1800W", Room("Stamp"))
     End Sub
+    ' J14: the wet group's label at the typed text height on _PL_LABEL_SURFACE: wall heating of 2
+    ' circuits (22 m and 23 m at 75 mm) on a wet wall field of the 20 °C room, 40/35 °C: each
+    ' metre gives 0.075 m² x 4.2887 x 17.38^1.0805 (the log mean difference) = 7.035 W.
+    <Fact>
+    Public Sub J14WetGroupLabelAtTheGivenHeight()
+        DrawRoom()
+        Dim fields As Integer = 0
+        Dim answer As Action(Of Form) = Sub(f)
+                                            If TypeOf f Is WallHeatingFieldsDrawing Then
+                                                Dim d As WallHeatingFieldsDrawing = CType(f, WallHeatingFieldsDrawing)
+                                                fields += 1
+                                                If fields = 1 Then d.WetDry = 0 : d.Type = 0 : d.Pos_Bottom = 300 : d.Pos_Top = 2000
+                                                d.DialogResult = If(fields = 1, DialogResult.Yes, DialogResult.OK)
+                                            ElseIf TypeOf f Is WallHeatingForm Then
+                                                Dim w As WallHeatingForm = CType(f, WallHeatingForm)
+                                                w.CheckBox_Heating.Checked = True : w.TextBox_Heating_Supply.Text = "40" : w.TextBox_Heating_Return.Text = "35" : w.TextBox_Circ.Text = "2"
+                                                f.DialogResult = DialogResult.OK
+                                            End If
+                                        End Sub
+        Run(answer, "HCAD_DRAWFIELD", Room("Handle"), "0,1000", "0,3000")
+        Dim text As String = Run("LIST")
+        Run(answer, "HCAD_WALLHEATING", text.Substring(text.LastIndexOf("Line  handle ") + 13).Split(" "c)(0), "300", "0,1500", "0", "300", "0,2500", "0")
+        text = Run("LIST")
+        text = Run("HCAD_HCWETLABEL", text.Substring(text.LastIndexOf("BlockReference  handle ") + 23).Split(" "c)(0), "150", "6000,2000", "LIST")
+        Dim label As String = text.Substring(text.LastIndexOf("MText"))
+        Assert.Contains("layer _PL_LABEL_SURFACE", label)
+        Assert.Contains("TextHeight: 150", label)
+        Assert.Contains("Fűtési teljesítmény: 316.58W", label)
+        Assert.Contains("Csőosztás: 75/75mm", label)
+        Assert.Contains("Terület: 3.38m²", label)
+    End Sub
 End Class
