@@ -26,11 +26,15 @@ Public Class Jobs21Tests
                 Dim dns As ComboBox = CType(f.Controls.Find("DiameterComboBox", True)(0), ComboBox)
                 dns.SelectedIndex = If(Dn Is Nothing, 1, dns.Items.Cast(Of ComboItem)().ToList().FindIndex(Function(i) CStr(i.Id) = Dn))
                 FormSupport.SetComboValue(CType(f, PipeForm).SystemComboBox, Sys)
-            Case "PublicConnectionPDForm" : f.Controls.Find("PressureTextBox", True)(0).Text = "4" : CType(f.Controls.Find("DiameterComboBox", True)(0), ComboBox).SelectedIndex = 5
-            Case "EndPointPDForm"
-                f.Controls.Find("EquivalenceTextBox", True)(0).Text = "1" : f.Controls.Find("EquivalenceWTextbox", True)(0).Text = "1"
+                If TypeOf f Is SoilPipeForm Then
+                    CType(f, SoilPipeForm).GradientTextBox.Text = "2"
+                    CType(f, PipeForm).ElbowComboBox.SelectedIndex = CType(f, PipeForm).ElbowComboBox.Items.Cast(Of ComboItem)().ToList().FindIndex(Function(i) CStr(i.Id) = "HT-E45-" & Dn)
+                End If
+            Case "PublicConnectionPDForm", "EndPointPDForm"
+                If TypeOf f Is PublicConnectionPDForm Then f.Controls.Find("PressureTextBox", True)(0).Text = "4" Else f.Controls.Find("EquivalenceTextBox", True)(0).Text = "1" : f.Controls.Find("EquivalenceWTextbox", True)(0).Text = "1"
+                FormSupport.SetComboValue(CType(f.Controls.Find("SystemComboBox", True)(0), ComboBox), Sys)
                 Dim dns As ComboBox = CType(f.Controls.Find("DiameterComboBox", True)(0), ComboBox)
-                If Dn IsNot Nothing Then dns.SelectedIndex = dns.Items.Cast(Of ComboItem)().ToList().FindIndex(Function(i) CStr(i.Id) = Dn)
+                dns.SelectedIndex = If(Dn Is Nothing, If(TypeOf f Is PublicConnectionPDForm, 5, dns.SelectedIndex), dns.Items.Cast(Of ComboItem)().ToList().FindIndex(Function(i) CStr(i.Id) = Dn))
             Case "WizardForm"
                 Dim wf As WizardForm = CType(f, WizardForm)
                 Dim cdp As ClientDataPage = CType(wf.Pages(0), ClientDataPage)
@@ -138,7 +142,7 @@ Public Class Jobs21Tests
         WithNetwork(Sub()
                         Draw("KC-25", "0", 0, "HCAD_PUBLICCONNECTION", "16", "20000,-10000", "180", "*cancel*")
                         Draw("WH-200", "0", 0, "HCAD_WATERHEATER", "17", "23000,-10000", "0", "*cancel*")
-                        Draw("VP-25", "1500", 0, "HCAD_ENDPOINT", "16", "26000,-10000", "0", "*cancel*")
+                        Draw("VP-25", "1500", 1, "HCAD_ENDPOINT", "16", "26000,-10000", "0", "*cancel*")
                         Draw(Nothing, "0", 0, "HCAD_PIPE", "1", "20000,-10000", "22850,-10000", "22850,-10000,200", "*cancel*")
                         Draw(Nothing, "0", 1, "HCAD_PIPE", "1", "23150,-10000,1200", "23150,-10000,1500", "26000,-10000,1500")
                         Run(AddressOf Answer, "HCAD_CALCCWATER")
@@ -160,7 +164,7 @@ Public Class Jobs21Tests
         WithNetwork(Sub()
                         Dn = "20"
                         Draw("WH-200", "0", 0, "HCAD_WATERHEATER", "17", "23000,-20000", "0", "*cancel*")
-                        Draw("VP-20", "1500", 0, "HCAD_ENDPOINT", "16", "26000,-20000", "0", "*cancel*")
+                        Draw("VP-20", "1500", 1, "HCAD_ENDPOINT", "16", "26000,-20000", "0", "*cancel*")
                         Draw(Nothing, "0", 1, "HCAD_PIPE", "1", "23150,-20000,1200", "23150,-20000,1500", "26000,-20000,1500")
                         Draw("PPR-T90-20", "1500", 1, "HCAD_TEE", "1", "25000,-20000,1500", "90", "*cancel*")
                         Draw(Nothing, "0", 4, "HCAD_PIPE", "1", "23000,-19750,900", "23000,-19000,900", "23000,-19000,2000", "25000,-19000,2000", "25000,-20000,2000", "25000,-20000,1515")
@@ -169,6 +173,25 @@ Public Class Jobs21Tests
                         Assert.Contains("_PROP.Velocity: (40 0.0070520", pipe)
                         Assert.Contains("_PROP.p_s: (40 8.4600", pipe)
                         Assert.Contains("_PROP.p_sum: (40 11.844", pipe)
+                    End Sub)
+    End Sub
+
+    ' J23 soil: a WC's soil outlet falls through two 45° bends of HT-110 (104.6 mm, 2 %) to a sewer connection. The
+    ' flow is K * sqrt(sum of DU) = 0.5 (a dwelling) * sqrt(0.25) = 0.25 l/s; the pipe full carries 3.439 l/s at
+    ' 0.4005 m/s, so q/Q = 0.0727 reads the chart's row 0.07: fill h/d 0.175, velocity 0.525 * 0.4005 = 0.2103 m/s.
+    <Fact>
+    Public Sub J23SoilCalculationGivesTheFillOfTheRunToTheSewer()
+        WithNetwork(Sub()
+                        Dn = "110"
+                        Draw("KCS-110", "-700", 5, "HCAD_PUBLICCONNECTION", "16", "20000,-30000", "180", "*cancel*")
+                        Draw("WC-1", "0", 5, "HCAD_EQUIPMENT", "11", "23000,-30200", "0", "*cancel*")
+                        Draw(Nothing, "0", 5, "HCAD_PIPE", "5", "23000,-30000,0", "22700,-30000,-500", "20000,-30000,-700")
+                        Assert.Contains("MessageBoxForm|WeltaVex|Talált: 1 hálózat. Ellenőrizve: 1." & vbLf & " Nem találtam hibát.", Dialogs("HCAD_CALCSOWATER"))
+                        Dim pipe As String = OnLayer("_PL_SOIL").Single(Function(b) b.Contains("EndPoint: (20000,-30000,-700)"))
+                        Assert.Contains("_PROP.gradient: (40 2)", pipe)
+                        Assert.Contains("_PROP.Velocity: (40 0.25)", pipe)
+                        Assert.Contains("_PROP.hperd: (40 0.175)", pipe)
+                        Assert.Contains("_PROP.v_flow: (40 0.2102", pipe)
                     End Sub)
     End Sub
 

@@ -892,6 +892,12 @@ Namespace Database
                 Return (m_Fields.Item(i))
             End Get
         End Property
+        'név szerinti mezőhivatkozás alapértelmezett tulajdonságként: Fields("param")
+        Default Public ReadOnly Property Field(ByVal n As String) As Field
+            Get
+                Return (FieldByName(n))
+            End Get
+        End Property
         'név szerinti mezőhivatkozás
         Public ReadOnly Property FieldByName(ByVal n As String) As Field
             Get
