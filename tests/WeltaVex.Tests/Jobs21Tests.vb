@@ -195,6 +195,26 @@ Public Class Jobs21Tests
                     End Sub)
     End Sub
 
+    ' J23 checks: without a design velocity for heating the command stops, listing what is missing; an open end of a
+    ' cold-water pipe from a public connection is circled on _HCAD_ERROR and its drawing named.
+    <Fact>
+    Public Sub J23ChecksReportMissingParametersAndMarkOpenEnds()
+        WithNetwork(Sub()
+                        Dim prj As ProjectMan.Project = ProjectMan.ProjectManager.Instance.Project
+                        Dim v As Object = prj.GetProperty("HeatingCalcVelocity")
+                        prj.SetProperty("HeatingCalcVelocity", 0)
+                        Try
+                            Assert.Equal({"MessageBoxForm|WeltaVex|Hiányzó paraméterek. Kérem, adja meg a Projektmenedzserben:" & vbCrLf & "Méretezési sebesség " & vbCrLf}, Dialogs("HCAD_CALCHEATING"))
+                        Finally
+                            prj.SetProperty("HeatingCalcVelocity", v)
+                        End Try
+                        Draw("KC-25", "0", 0, "HCAD_PUBLICCONNECTION", "16", "20000,-40000", "180", "*cancel*")
+                        Draw(Nothing, "0", 0, "HCAD_PIPE", "1", "20000,-40000", "22000,-40000", "*cancel*")
+                        Assert.Contains(Dialogs("HCAD_CALCCWATER"), Function(d) d.StartsWith("MessageBoxForm|Ellenőrzés hiba|Objektumok csatlakozás nélkül. Kérem ellenőrizze:" & vbLf) AndAlso d.EndsWith("FSZ.dwg"))
+                        Assert.Contains("Center: (22000,-40000,0)", OnLayer("_HCAD_ERROR").First())
+                    End Sub)
+    End Sub
+
     ' J23: the run sized from the end point's one fixture unit: flow 0.2*(1*1.002)^(1/2.15) = 0.2002 l/s
     ' (stored as Velocity), 0.2002e-3/(pi/4*0.0166^2) = 0.925 m/s in DN25 (v_flow), below 1.0 m/s so DN25 stays;
     ' loss over 3 m at 15 °C (rho 999.13, mu 0.00114, lambda 0.02971 after five Colebrook passes) 2295.09 Pa.
