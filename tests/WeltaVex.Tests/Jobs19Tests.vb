@@ -4,15 +4,70 @@ Imports System.Windows.Forms
 ' equipment with its post-draw dialog. Each job draws far from the other tests' objects.
 Public Class Jobs19Tests
 
-    ''' <summary>Clicks OK on the job's dialogs, filling the public connection's pressure.</summary>
+    ''' <summary>
+    ''' Clicks OK on the job's dialogs, filling the public connection's pressure; cold water where
+    ''' the form offers it (a fitting placed on a pipe of another system changes the saved choice).
+    ''' </summary>
     Private Shared Sub Ok(f As Form)
         If TypeOf f Is WeltaVex.PublicConnectionPDForm Then CType(f, WeltaVex.PublicConnectionPDForm).PressureTextBox.Text = "4"
-        CType(f.Controls.Find("OKBtn", True)(0), Button).PerformClick()
+        If f.GetType() Is GetType(WeltaVex.PipeForm) Then CType(f, WeltaVex.PipeForm).DiameterComboBox.SelectedIndex = CType(f, WeltaVex.PipeForm).DiameterComboBox.FindStringExact("20")
+        For Each c As ComboBox In f.Controls.Find("SystemComboBox", True).OfType(Of ComboBox)().Where(Function(x) x.FindStringExact("Hidegvíz") >= 0)
+            c.SelectedIndex = c.FindStringExact("Hidegvíz")
+        Next
+        Dim ok As Button = f.Controls.Find("OKBtn", True).OfType(Of Button)().FirstOrDefault()
+        If ok IsNot Nothing Then ok.PerformClick() Else f.DialogResult = DialogResult.OK
+    End Sub
+
+    ''' <summary>Host.Run, also answering a dialog that a dialog opens (the host's timer does not tick inside its own tick).</summary>
+    Private Shared Function RunNested(dialog As Action(Of Form), ParamArray lines As String()) As String
+        Dim idle As EventHandler = Sub()
+                                       For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
+                                           If f.Modal AndAlso f.Tag IsNot "answered" Then f.Tag = "answered" : dialog(f)
+                                       Next
+                                   End Sub
+        AddHandler Application.Idle, idle
+        Try
+            Return Run(dialog, lines)
+        Finally
+            RemoveHandler Application.Idle, idle
+        End Try
+    End Function
+
+    ''' <summary>A project made in the palette ("Új..." and the wizard), as soil pipes and radiators need one.</summary>
+    Private Shared Sub NewProject()
+        If WeltaVex.ProjectMan.ProjectManager.Instance.Project IsNot Nothing Then Return
+        Run()
+        Dim all As Func(Of Control, IEnumerable(Of Control)) = Function(c) c.Controls.Cast(Of Control)().SelectMany(Function(x) all(x)).Concat({c})
+        Dim pm As WeltaVex.ProjectManUserControl = Application.OpenForms.Cast(Of Form)().SelectMany(all).OfType(Of WeltaVex.ProjectManUserControl)().First()
+        pm.BeginInvoke(Sub()
+                           pm.ComboBox.DroppedDown = True
+                           pm.ComboBox.DroppedDown = False
+                           pm.ComboBox.SelectedIndex = pm.ComboBox.Items.Cast(Of Object)().ToList().FindIndex(Function(i) i.ToString().Trim() = "Új...")
+                       End Sub)
+        Run(Sub(f)
+                Dim wf As WeltaVex.WizardForm = CType(f, WeltaVex.WizardForm)
+                Dim cdp As WeltaVex.ClientDataPage = CType(wf.Pages(0), WeltaVex.ClientDataPage)
+                cdp.ProjectName = "Jobs19" : cdp.ProjectPath = IO.Path.Combine(IO.Path.GetTempPath(), "jobs19-" & Guid.NewGuid().ToString("N"))
+                cdp.ClientName = "K" : cdp.Country = 1 : cdp.City = "Budapest" : cdp.Zip = "1111" : cdp.Address = "Fő utca 1"
+                Dim sdp As WeltaVex.SiteDataPage = CType(wf.Pages(1), WeltaVex.SiteDataPage)
+                sdp.PropertyID = "1" : sdp.Country = 1 : sdp.City = "Budapest" : sdp.Zip = "1111" : sdp.Address = "Fő utca 1"
+                CType(wf.Pages(3), WeltaVex.FloorsPage).AddFloor("Földszint", 0, Nothing)
+                For i As Integer = 1 To 5
+                    wf.NextButton.PerformClick()
+                Next
+            End Sub, "")
     End Sub
 
     ''' <summary>The LIST entries (type, handle, layer, geometry, Xrecords) of the drawing.</summary>
     Private Shared Function Entities() As List(Of String)
         Return Text.RegularExpressions.Regex.Split(Run("LIST"), "\n(?=\w+  handle )").ToList()
+    End Function
+
+    ''' <summary>The LIST entry of the object of that class at that position, and its id (the handle's value).</summary>
+    Private Shared Function Find(all As List(Of String), cls As String, at As String, Optional ByRef id As String = Nothing) As String
+        Dim e As String = all.Single(Function(x) x.Contains("Objects." & cls & ")") AndAlso x.Contains(": (" & at & ","))
+        id = Convert.ToInt64(Text.RegularExpressions.Regex.Match(e, "handle (\w+)").Groups(1).Value, 16).ToString()
+        Return e
     End Function
 
     ' J15: a water pipe of three runs; an elbow at each bend, its outgoing leg towards the next
@@ -76,17 +131,132 @@ Public Class Jobs19Tests
         Assert.Contains(all, Function(e) e.Contains("Position: (80000,-83000,") AndAlso e.Contains("Objects.Valve") AndAlso e.Contains("layer _PL_COLD_WATER"))
     End Sub
 
-    ' J19: a public connection with its pressure, a sanitary fixture, a pump and a manifold.
+    ' J19: a public connection with its pressure, a sanitary fixture, a pump, the manifolds and a roof drain.
     <Fact>
     Public Sub J19EquipmentPlacedWithTheirConnections()
         Run(AddressOf Ok, "HCAD_PUBLICCONNECTION", "16", "90000,-90000", "0", "*cancel*")
         Run(AddressOf Ok, "HCAD_EQUIPMENT", "11", "93000,-90000", "0", "*cancel*")
         Run(AddressOf Ok, "HCAD_PUMP", "17", "96000,-90000", "0", "*cancel*")
         Run(AddressOf Ok, "HCAD_SANITARYMANIFOLD", "13", "99000,-90000", "0", "*cancel*")
+        Run(AddressOf Ok, "HCAD_CENTRALHEATINGMANIFOLD", "13", "102000,-90000", "0", "*cancel*", "HCAD_FLOORHEATINGMANIFOLD", "13", "105000,-90000", "0", "*cancel*")
+        Run(AddressOf Ok, "HCAD_ROOFDRAINPC", "15", "108000,-90000", "0", "*cancel*")
         Dim all As List(Of String) = Entities()
         Assert.Contains(all, Function(e) e.Contains("Position: (90000,-90000,") AndAlso e.Contains("Objects.PublicConnection") AndAlso e.Contains("_PROP.Pressure: (40 4)"))
         Assert.Contains(all, Function(e) e.Contains("Position: (93000,-90000,") AndAlso e.Contains("Objects.Equipment") AndAlso e.Contains("Connection._CNT: (90 2)"))
         Assert.Contains(all, Function(e) e.Contains("Position: (96000,-90000,") AndAlso e.Contains("Objects.Pump"))
         Assert.Contains(all, Function(e) e.Contains("Position: (99000,-90000,") AndAlso e.Contains("Objects.SanitaryManifold") AndAlso e.Contains("Connection._CNT: (90 5)"))
+        Assert.Contains("Connection._CNT: (90 8)", Find(all, "CentralHeatingManifold", "102000,-90000"))
+        Assert.Contains("Connection._CNT: (90 6)", Find(all, "FloorHeatingManifold", "105000,-90000"))
+        Assert.Contains("Connection._CNT: (90 2)", Find(all, "RoofDrainPC", "108000,-90000"))
+    End Sub
+
+    ' J15: a soil pipe (SoilPipeForm, in a project) keeps its gradient; the family's tee, which the
+    ' jig looks for at the run's end, is a row of the tee table.
+    <Fact>
+    Public Sub J15SoilPipeKeepsItsGradient()
+        NewProject()
+        Run(Sub(f)
+                If TypeOf f Is WeltaVex.SoilPipeForm Then CType(f, WeltaVex.SoilPipeForm).GradientTextBox.Text = "2"
+                Ok(f)
+            End Sub, "HCAD_PIPE", "5", "130000,-130000", "132000,-130000", "*cancel*")
+        Dim pipe As String = Find(Entities(), "SoilPipe", "130000,-130000")
+        Assert.Contains("layer _PL_SOIL", pipe)
+        Assert.Contains("EndPoint: (132000,-130000,", pipe)
+        Assert.Contains("_PROP.gradient: (40 2)", pipe)
+    End Sub
+
+    ' A family id the catalogue does not hold: HCAD_PIPE opens no dialog and draws nothing.
+    <Fact>
+    Public Sub PipeOfAnUnknownFamilyIsRefused()
+        Dim before As Integer = Entities().Count, shown As Boolean = False
+        Run(Sub(f)
+                shown = True
+                Ok(f)
+            End Sub, "HCAD_PIPE", "99")
+        Assert.False(shown)
+        Assert.Equal(before, Entities().Count)
+    End Sub
+
+    ' J18: balancing and pressure valves (StrangValveForm, CPRESS of family 14) and a wall piece the
+    ' code draws, each placed free on its own.
+    <Fact>
+    Public Sub J18FittingsPlacedFree()
+        Run(AddressOf Ok, "HCAD_STRANG", "14", "140000,-140000", "0", "*cancel*", "HCAD_CPRESS", "141000,-140000", "0", "*cancel*")
+        Run(AddressOf Ok, "HCAD_WALLPIECE", "1", "142000,-140000", "0", "*cancel*")
+        Dim all As List(Of String) = Entities()
+        Assert.Contains("TypeId: (1 SV-", Find(all, "StrangValve", "140000,-140000"))
+        Assert.Contains("TypeId: (1 CP-", Find(all, "CPress", "141000,-140000"))
+        Assert.Contains("layer _PL_COLD_WATER", Find(all, "WallPiece", "142000,-140000"))
+    End Sub
+
+    ' The connection rules: a tee put on a pipe cuts it, both halves join its run ends and its
+    ' branch stays free; an elbow put on the pipe's free end snaps to it with one end and keeps
+    ' the other free.
+    <Fact>
+    Public Sub FittingsCutAPipeOrSnapToItsEndLeavingTheOtherEndsFree()
+        Run(AddressOf Ok, "HCAD_PIPE", "1", "150000,-150000", "151000,-150000", "*cancel*")
+        Run(AddressOf Ok, "HCAD_TEE", "1", "150500,-150000", "0", "*cancel*")
+        Run(Sub(f)
+                Dim t As ComboBox = f.Controls.Find("TypeIdComboBox", True).OfType(Of ComboBox)().FirstOrDefault()
+                If t IsNot Nothing Then t.SelectedIndex = t.FindStringExact("Könyök 90° 20")
+                Ok(f)
+            End Sub, "HCAD_ELBOW", "1", "151000,-150000", "0", "0", "*cancel*")
+        Dim all As List(Of String) = Entities(), tee As String = Nothing, half As String = Nothing, elbow As String = Nothing
+        Dim t0 As String = Find(all, "Tee", "150500,-150000", tee)
+        Find(all, "WaterPipe", "150515,-150000", half)
+        Dim e As String = Find(all, "Elbow", "151015,-150000", elbow)
+        Assert.Contains("Connected: (1 " & tee & ")", Find(all, "WaterPipe", "150000,-150000"))
+        Assert.Contains("Connected: (1 " & tee & ")", Find(all, "WaterPipe", "150515,-150000"))
+        Assert.Contains("Connection_1_PROP.Connected: (1 0)", t0)
+        Assert.Contains("Connection_1_PROP.Connected: (1 " & half & ")", e)
+        Assert.Contains("Connection_0_PROP.Connected: (1 0)", e)
+    End Sub
+
+    ' J20: a radiator in room 101 (type, connection, both valves through RadiatorValveForm), then
+    ' HCAD_JOINROOMRADIATOR moves it to another room: the radiator's parent and the rooms' heater lists follow.
+    <Fact>
+    Public Sub J20RadiatorInARoomThenJoinedToAnother()
+        NewProject()
+        Dim fill As Action(Of Form) = Sub(f)
+                                          If TypeOf f Is WeltaVex.RoomForm Then
+                                              Dim r As WeltaVex.RoomForm = f
+                                              r.NumberTextBox.Text = "101" : r.NameTextBox.Text = "Nappali" : r.TemperatureTextBox.Text = "20"
+                                              r.OuterTemperatureTextBox.Text = "-15" : r.HeightTextBox.Text = "2700"
+                                              r.FloorComboBox.SelectedIndex = 0 : r.RoofComboBox.SelectedIndex = 0
+                                              r.TabControl.SelectedTab = r.WallsTabPage
+                                              r.WallAddButton.PerformClick()
+                                              r.LaminatedComboBox.SelectedIndex = 0 : r.SitingComboBox.SelectedIndex = 0
+                                              f.DialogResult = DialogResult.OK
+                                          ElseIf TypeOf f Is WeltaVex.DrawWallForm Then
+                                              Dim w As WeltaVex.DrawWallForm = f
+                                              AddHandler w.VisibleChanged, Sub() If Not w.Visible Then w.Tag = Nothing
+                                              w.WallListView.Items(0).Selected = True
+                                              f.DialogResult = DialogResult.OK
+                                          ElseIf TypeOf f Is WeltaVex.RadiatorForm Then
+                                              Dim uc As WeltaVex.RadiatorUserControl = CType(f, WeltaVex.RadiatorForm).UC
+                                              uc.ConnectTypeComboBox.SelectedIndex = 0
+                                              uc.Valve1Button.PerformClick()
+                                              uc.Valve2Button.PerformClick()
+                                              Ok(f)
+                                          Else
+                                              Ok(f)
+                                          End If
+                                      End Sub
+        For Each x As Integer In {160000, 170000}
+            Dim c As String() = {x & ",-160000", x + 5000 & ",-160000", x + 5000 & ",-156000", x & ",-156000"}
+            RunNested(fill, "HCAD_ROOM", c(0), c(1), c(1), c(2), c(2), c(3), c(3), c(0), x + 2500 & ",-158000")
+        Next
+        Dim all As List(Of String) = Entities(), a As String = Nothing, b As String = Nothing, rad As String = Nothing
+        Find(all, "Room", "160000,-160000", a)
+        Find(all, "Room", "170000,-160000", b)
+        RunNested(fill, "HCAD_RADIATOR", "12", Hex(CLng(a)), "161000,-159900", "0", "*cancel*")
+        Assert.Contains("_PROP.Parent: (1 " & a & ")", Find(Entities(), "Radiator", "161000,-159900", rad))
+        Run("HCAD_JOINROOMRADIATOR", Hex(CLng(rad)), Hex(CLng(b)))
+        all = Entities()
+        Dim radiator As String = Find(all, "Radiator", "161000,-159900")
+        Assert.Contains("_PROP.Parent: (1 " & b & ")", radiator)
+        Assert.Contains("_PROP.Valve1: (1 TSZ-", radiator)
+        Assert.Contains("Heaters_0_PROP.Handle: (1 " & rad & ")", Find(all, "Room", "170000,-160000"))
+        Assert.Contains("Heaters._CNT: (90 0)", Find(all, "Room", "160000,-160000"))
     End Sub
 End Class

@@ -4,8 +4,8 @@ Imports WeltaVex.Objects
 
 Namespace Objects
 ''' <summary>
-''' Holds a drawing handle and a heated power value. This class has no setter or SetValue override
-''' for them.
+''' Holds a drawing handle and a heated power value, set through SetValue (by Room.SetHeater and
+''' when the room's stored list is read back).
 ''' </summary>
 Public Class HeaterItem
     Inherits Item
@@ -35,6 +35,11 @@ Public Class HeaterItem
         End Get
     End Property
 #End Region
+
+    Public Overrides Sub SetValue(ByVal name As String, ByVal value As Object)
+        If name = "Handle" Then m_Handle = New Autodesk.AutoCAD.DatabaseServices.Handle(CLng(value))
+        If name = "HeatedPower" Then m_HeatedPower = CDbl(value)
+    End Sub
 
 End Class
 End Namespace

@@ -40,6 +40,16 @@ Namespace Objects
         Private d2 As Double
         Private d3 As Double
 
+        Public Sub New()
+        End Sub
+
+        ''' <summary>
+        ''' The wrapper cache reads a radiator back from the drawing through this constructor.
+        ''' </summary>
+        Public Sub New(ByVal h As Handle)
+            MyBase.New(h)
+        End Sub
+
         Public Overrides ReadOnly Property TableName() As String
             Get
                 Return "Radiator"
@@ -223,6 +233,41 @@ Namespace Objects
         Protected Overrides Function GetTypeName() As String
             Return m_MainTypeId
         End Function
+
+        ''' <summary>
+        ''' Keeps the radiator's own values, as the form, HCAD_JOINROOMRADIATOR and the
+        ''' calculations set them and as they are read back from the drawing. Parent takes the
+        ''' room handle's value; every other name goes on to Equipment.
+        ''' </summary>
+        Public Overrides Sub SetValue(ByVal name As String, ByVal value As Object)
+            MyBase.SetValue(name, value)
+            Select Case name
+                Case "Volume" : m_Volume = CDbl(value)
+                Case "HeatingPower" : m_HeatingPower = CDbl(value)
+                Case "Pressure" : m_Pressure = CDbl(value)
+                Case "Distance1" : m_Distance1 = CDbl(value)
+                Case "Distance2" : m_Distance2 = CDbl(value)
+                Case "Width" : m_Width = CDbl(value)
+                Case "Height" : m_Height = CDbl(value)
+                Case "Length" : m_Length = CDbl(value)
+                Case "ConnectType" : m_ConnectType = CInt(value)
+                Case "Valve1" : m_Valve1 = CStr(value)
+                Case "Valve2" : m_Valve2 = CStr(value)
+                Case "Valve1Text" : m_Valve1Text = CStr(value)
+                Case "Valve2Text" : m_Valve2Text = CStr(value)
+                Case "Edge1" : m_Edge1 = CBool(value)
+                Case "Edge2" : m_Edge2 = CBool(value)
+                Case "PressureDrop1" : m_PressureDrop1 = CDbl(value)
+                Case "PressureDrop2" : m_PressureDrop2 = CDbl(value)
+                Case "Flow1" : m_Flow1 = CDbl(value)
+                Case "Flow2" : m_Flow2 = CDbl(value)
+                Case "TP1" : m_TP1 = CDbl(value)
+                Case "TP2" : m_TP2 = CDbl(value)
+                Case "ValvePosition" : m_ValvePosition = CStr(value)
+                Case "MainTypeId" : m_MainTypeId = CStr(value)
+                Case "Parent" : m_Room = New Handle(CLng(value))
+            End Select
+        End Sub
 
         ''' <summary>
         ''' HeatingPower starts here as the catalogue value. RecalculateRadiatorPowers later

@@ -738,6 +738,7 @@ Namespace Objects
             End Get
         End Property
 
+        <WeltaVex.Objects.WrapperObjectList("HeaterCount")> _
         Public ReadOnly Property Heaters(ByVal idx As Integer) As WeltaVex.Objects.HeaterItem
             Get
                 If -1 < idx And idx < m_Heaters.Count Then
