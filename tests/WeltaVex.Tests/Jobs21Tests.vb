@@ -9,12 +9,40 @@ Public Class Jobs21Tests
     Private Shared ReadOnly Shown As New List(Of String)
     Private Shared m_Ready As Boolean
     ''' <summary>What the next equipment and pipe dialogs are given: the type, elevation and system.</summary>
-    Private Shared TypeId As String, Elevation As String = "0", Sys As Integer, Dn As String
+    Private Shared TypeId As String, Elevation As String = "0", Sys As Integer, Dn As String, Ticks As String() = {}
 
     Private Shared Sub Answer(f As Form)
         Dim rows As IEnumerable(Of String) = f.Controls.Find("ListView", True).OfType(Of ListView)().SelectMany(Function(lv) lv.Items.Cast(Of ListViewItem)()).Select(Function(i) String.Join(";", i.SubItems.Cast(Of ListViewItem.ListViewSubItem)().Select(Function(s) s.Text)))
         Shown.Add(f.GetType().Name & "|" & f.Text & "|" & String.Join(vbLf, rows) & Convert.ToString(f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)?.GetValue(f)))
         Select Case f.GetType().Name
+            Case "RoomForm"
+                Dim r As RoomForm = CType(f, RoomForm)
+                r.NumberTextBox.Text = "101" : r.NameTextBox.Text = "Nappali" : r.TemperatureTextBox.Text = "20" : r.OuterTemperatureTextBox.Text = "-15" : r.HeightTextBox.Text = "2700"
+                r.FloorComboBox.SelectedIndex = 0 : r.RoofComboBox.SelectedIndex = 0
+                r.TabControl.SelectedTab = r.WallsTabPage
+                r.WallAddButton.PerformClick()
+                r.LaminatedComboBox.SelectedIndex = 0 : r.SitingComboBox.SelectedIndex = 0
+            Case "LabelDialog"
+                For Each n As String In Ticks
+                    CType(f.Controls.Find(n, True)(0), CheckBox).Checked = True
+                Next
+            Case "RadiatorForm"
+                Dim u As RadiatorUserControl = CType(f, RadiatorForm).UC
+                u.ConnectTypeComboBox.SelectedIndex = 0
+                ' The valve dialogs open after this answer returns, so the host's timer answers them too.
+                f.BeginInvoke(Sub()
+                                  u.Valve1Button.PerformClick() : u.Valve2Button.PerformClick()
+                                  CType(f, RadiatorForm).OKBtn.PerformClick()
+                              End Sub)
+                Return
+            Case "RadiatorValveForm"
+                Dim v As RadiatorValveForm = CType(f, RadiatorValveForm)
+                For Each c As ComboBox In {v.ManufacturerComboBox, v.GroupComboBox, v.TypeIdComboBox}
+                    If c.SelectedIndex = -1 AndAlso c.Items.Count > 0 Then c.SelectedIndex = 0
+                Next
+            Case "DrawWallForm"
+                AddHandler f.VisibleChanged, Sub() If Not f.Visible Then f.Tag = Nothing
+                CType(f, DrawWallForm).WallListView.Items(0).Selected = True
             Case "EquipmentForm", "FittingForm"
                 Dim ids As ComboBox = CType(f.Controls.Find("TypeIdComboBox", True)(0), ComboBox)
                 If TypeId Is Nothing Then ids.SelectedIndex = 2 Else FormSupport.SetComboValue(ids, TypeId)
@@ -116,7 +144,7 @@ Public Class Jobs21Tests
         Try
             steps()
         Finally
-            TypeId = Nothing : Elevation = "0" : Sys = 0 : Dn = Nothing
+            TypeId = Nothing : Elevation = "0" : Sys = 0 : Dn = Nothing : Ticks = {}
             Dim db As Autodesk.AutoCAD.DatabaseServices.Database = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Database
             Using tr As Autodesk.AutoCAD.DatabaseServices.Transaction = db.TransactionManager.StartTransaction()
                 For Each e As Autodesk.AutoCAD.DatabaseServices.Entity In Entities().Where(Function(x) Not before.Contains(x.ObjectId))
@@ -176,16 +204,27 @@ Public Class Jobs21Tests
                     End Sub)
     End Sub
 
+    ''' <summary>A WC's soil outlet falling through two 45° bends of HT-110 at 2 % to a sewer connection.</summary>
+    Private Shared Sub SoilNetwork()
+        Dn = "110"
+        Draw("KCS-110", "-700", 5, "HCAD_PUBLICCONNECTION", "16", "20000,-30000", "180", "*cancel*")
+        Draw("WC-1", "0", 5, "HCAD_EQUIPMENT", "11", "23000,-30200", "0", "*cancel*")
+        Draw(Nothing, "0", 5, "HCAD_PIPE", "5", "23000,-30000,0", "22700,-30000,-500", "20000,-30000,-700")
+    End Sub
+
+    ''' <summary>Room 101 (5 x 4 m) with a radiator as its dialog offers it (R22 300x1000 with its valves).</summary>
+    Private Shared Sub RoomWithRadiator()
+        Run(AddressOf Answer, "HCAD_ROOM", "40000,-50000", "45000,-50000", "45000,-50000", "45000,-46000", "45000,-46000", "40000,-46000", "40000,-46000", "40000,-50000", "42500,-48000")
+        Run(AddressOf Answer, "HCAD_RADIATOR", "12", Entities().Last(Function(e) e.Layer = "_PL_ROOM").Handle.ToString(), "41000,-49800", "0", "*cancel*")
+    End Sub
+
     ' J23 soil: a WC's soil outlet falls through two 45° bends of HT-110 (104.6 mm, 2 %) to a sewer connection. The
     ' flow is K * sqrt(sum of DU) = 0.5 (a dwelling) * sqrt(0.25) = 0.25 l/s; the pipe full carries 3.439 l/s at
     ' 0.4005 m/s, so q/Q = 0.0727 reads the chart's row 0.07: fill h/d 0.175, velocity 0.525 * 0.4005 = 0.2103 m/s.
     <Fact>
     Public Sub J23SoilCalculationGivesTheFillOfTheRunToTheSewer()
         WithNetwork(Sub()
-                        Dn = "110"
-                        Draw("KCS-110", "-700", 5, "HCAD_PUBLICCONNECTION", "16", "20000,-30000", "180", "*cancel*")
-                        Draw("WC-1", "0", 5, "HCAD_EQUIPMENT", "11", "23000,-30200", "0", "*cancel*")
-                        Draw(Nothing, "0", 5, "HCAD_PIPE", "5", "23000,-30000,0", "22700,-30000,-500", "20000,-30000,-700")
+                        SoilNetwork()
                         Assert.Contains("MessageBoxForm|WeltaVex|Talált: 1 hálózat. Ellenőrizve: 1." & vbLf & " Nem találtam hibát.", Dialogs("HCAD_CALCSOWATER"))
                         Dim pipe As String = OnLayer("_PL_SOIL").Single(Function(b) b.Contains("EndPoint: (20000,-30000,-700)"))
                         Assert.Contains("_PROP.gradient: (40 2)", pipe)
@@ -236,6 +275,33 @@ Public Class Jobs21Tests
         Dim d As List(Of String) = Dialogs("HCAD_LABELC")
         Assert.StartsWith("LabelDialog|", d(0))
         Assert.Single(OnLayer("_PL_LABEL_CW"), Function(m) m.Contains("Contents: %%C25mm"))
+    End Sub
+
+    ' J24 soil: with gradient and fill ticked in LabelDialog, each soil run of 500 mm or more (the 587 mm bend run and the
+    ' 2440 mm run to the sewer, not the 140 mm drop) gets its diameter, family, gradient and fill on _PL_LABEL_SO.
+    <Fact>
+    Public Sub J24SoilLabelsShowGradientAndFill()
+        WithNetwork(Sub()
+                        SoilNetwork()
+                        Run(AddressOf Answer, "HCAD_CALCSOWATER")
+                        Ticks = {"cbAngle", "cbFill"}
+                        Run(AddressOf Answer, "HCAD_LABELSO")
+                        Dim labels As String() = Entities().OfType(Of Autodesk.AutoCAD.DatabaseServices.MText)().Where(Function(m) m.Layer = "_PL_LABEL_SO").Select(Function(m) m.Contents).ToArray()
+                        Assert.Equal(2, labels.Length)
+                        Assert.All(labels, Sub(l) Assert.Equal(String.Join(vbLf, "%%C110mm", "HT-PP lefolyócső", "2%%d%%d/%%d", "h/d=0.18"), l))
+                    End Sub)
+    End Sub
+
+    ' J26 radiators: the label 300 mm left of and 150 mm behind the radiator names its type, height x length and power.
+    <Fact>
+    Public Sub J26RadiatorLabelsNameTypeSizeAndPower()
+        WithNetwork(Sub()
+                        RoomWithRadiator()
+                        Run("HCAD_LABELRADIATOR")
+                        Dim label As Autodesk.AutoCAD.DatabaseServices.MText = Entities().OfType(Of Autodesk.AutoCAD.DatabaseServices.MText)().Single(Function(m) m.Layer = "_PL_LABEL_RADIATOR")
+                        Assert.Equal("R22-300-1000" & vbLf & "300x1000" & vbLf & "450 W", label.Contents)
+                        Assert.Equal(New Autodesk.AutoCAD.Geometry.Point3d(40700, -49650, 150), label.Location)
+                    End Sub)
     End Sub
 
     ' J25: the pipe picked, LabelDialog, then the label where it is placed.
