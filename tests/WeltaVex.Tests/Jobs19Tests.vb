@@ -33,12 +33,16 @@ Public Class Jobs19Tests
         End Try
     End Function
 
+    ''' <summary>A control and all the controls in it.</summary>
+    Private Shared Function All(c As Control) As IEnumerable(Of Control)
+        Return c.Controls.Cast(Of Control)().SelectMany(AddressOf All).Concat({c})
+    End Function
+
     ''' <summary>A project made in the palette ("Új..." and the wizard), as soil pipes and radiators need one.</summary>
     Private Shared Sub NewProject()
         If WeltaVex.ProjectMan.ProjectManager.Instance.Project IsNot Nothing Then Return
         Run()
-        Dim all As Func(Of Control, IEnumerable(Of Control)) = Function(c) c.Controls.Cast(Of Control)().SelectMany(Function(x) all(x)).Concat({c})
-        Dim pm As WeltaVex.ProjectManUserControl = Application.OpenForms.Cast(Of Form)().SelectMany(all).OfType(Of WeltaVex.ProjectManUserControl)().First()
+        Dim pm As WeltaVex.ProjectManUserControl = Application.OpenForms.Cast(Of Form)().SelectMany(AddressOf All).OfType(Of WeltaVex.ProjectManUserControl)().First()
         pm.BeginInvoke(Sub()
                            pm.ComboBox.DroppedDown = True
                            pm.ComboBox.DroppedDown = False
@@ -131,18 +135,29 @@ Public Class Jobs19Tests
         Assert.Contains(all, Function(e) e.Contains("Position: (80000,-83000,") AndAlso e.Contains("Objects.Valve") AndAlso e.Contains("layer _PL_COLD_WATER"))
     End Sub
 
-    ' J19: a public connection with its pressure, a sanitary fixture, a pump, the manifolds and a roof drain.
+    ''' <summary>OK on an equipment's dialog with the first fitting of the first kind listed on its first connection.</summary>
+    Private Shared Sub WithFitting(f As Form)
+        Dim cu As WeltaVex.EquipmentConnUserControl = All(f).OfType(Of WeltaVex.EquipmentConnUserControl)().First()
+        cu.ConnectedCheckBox.Checked = True
+        cu.KindComboBox.SelectedIndex = 0 : cu.FamilyComboBox.SelectedIndex = 0 : cu.TypeIdComboBox.SelectedIndex = 0 : cu.DirectionComboBox.SelectedIndex = 0
+        Ok(f)
+    End Sub
+
+    ' J19: a public connection with its pressure, a sanitary fixture with the wall piece listed on its
+    ' first connection, a pump, the manifolds and a roof drain.
     <Fact>
     Public Sub J19EquipmentPlacedWithTheirConnections()
         Run(AddressOf Ok, "HCAD_PUBLICCONNECTION", "16", "90000,-90000", "0", "*cancel*")
-        Run(AddressOf Ok, "HCAD_EQUIPMENT", "11", "93000,-90000", "0", "*cancel*")
+        Run(AddressOf WithFitting, "HCAD_EQUIPMENT", "11", "93000,-90000", "0", "*cancel*")
         Run(AddressOf Ok, "HCAD_PUMP", "17", "96000,-90000", "0", "*cancel*")
         Run(AddressOf Ok, "HCAD_SANITARYMANIFOLD", "13", "99000,-90000", "0", "*cancel*")
         Run(AddressOf Ok, "HCAD_CENTRALHEATINGMANIFOLD", "13", "102000,-90000", "0", "*cancel*", "HCAD_FLOORHEATINGMANIFOLD", "13", "105000,-90000", "0", "*cancel*")
         Run(AddressOf Ok, "HCAD_ROOFDRAINPC", "15", "108000,-90000", "0", "*cancel*")
         Dim all As List(Of String) = Entities()
         Assert.Contains(all, Function(e) e.Contains("Position: (90000,-90000,") AndAlso e.Contains("Objects.PublicConnection") AndAlso e.Contains("_PROP.Pressure: (40 4)"))
-        Assert.Contains(all, Function(e) e.Contains("Position: (93000,-90000,") AndAlso e.Contains("Objects.Equipment") AndAlso e.Contains("Connection._CNT: (90 2)"))
+        Dim eq As String = Nothing
+        Assert.Contains("Connection._CNT: (90 2)", Find(all, "Equipment", "93000,-90000", eq))
+        Assert.Contains("Connection_1_PROP.Connected: (1 " & eq & ")", Find(all, "WallPiece", "93000,-90000"))
         Assert.Contains(all, Function(e) e.Contains("Position: (96000,-90000,") AndAlso e.Contains("Objects.Pump"))
         Assert.Contains(all, Function(e) e.Contains("Position: (99000,-90000,") AndAlso e.Contains("Objects.SanitaryManifold") AndAlso e.Contains("Connection._CNT: (90 5)"))
         Assert.Contains("Connection._CNT: (90 8)", Find(all, "CentralHeatingManifold", "102000,-90000"))
