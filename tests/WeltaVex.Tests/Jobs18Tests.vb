@@ -1,5 +1,6 @@
 Imports System.Windows.Forms
 Imports Autodesk.AutoCAD.DatabaseServices
+Imports Acad = Autodesk.AutoCAD.ApplicationServices.Core.Application
 
 ' Issue 18: floor heating, its manifold and schedule, wall and ceiling heating and cooling.
 Public Class Jobs18Tests
@@ -8,15 +9,26 @@ Public Class Jobs18Tests
     Private Shared spacing As Integer
     Private Shared fields As Integer
     Private Shared chosen As Integer()
+    Private Shared number As String = "101"
+    Private Shared placing As Integer = 1
+    ''' <summary>The system and diameter chosen in PipeForm, the file "Mentés" saves to.</summary>
+    Private Shared pipe As String()
+    Private Shared saveTo As String
+    ''' <summary>The texts of the message boxes and the rows of the list windows shown.</summary>
+    Private Shared ReadOnly Shown As New List(Of String)
+    Private Shared Sheet As Autodesk.AutoCAD.ApplicationServices.Document
 
     ' The dialogs as a user fills them: room 101 with one wall type drawn four times; floor
-    ' heating laid by the metre (serpentine pipes) at the spacing asked for, 45/35 °C; a wet wall
-    ' field from 300 to 2000 mm, then a dry ceiling panel, then Befejez; wall heating 40/35 °C in
-    ' 2 circuits.
+    ' heating laid by the metre (serpentine pipes) or on system plates (spiral) at the spacing
+    ' asked for, 45/35 °C; a wet wall field from 300 to 2000 mm, then a dry ceiling panel, then
+    ' Befejez; wall heating 40/35 °C in 2 circuits; the project Jobs18 with its floor and sheet; a
+    ' pipe of the system and diameter asked for; message boxes and lists read and closed.
     Private Shared Sub Answer(f As Form)
+        Dim rows As IEnumerable(Of String) = f.Controls.Find("ListView", True).OfType(Of ListView)().SelectMany(Function(lv) lv.Items.Cast(Of ListViewItem)()).Select(Function(i) String.Join(";", i.SubItems.Cast(Of ListViewItem.ListViewSubItem)().Select(Function(s) s.Text)))
+        Shown.Add(String.Join(vbLf, rows) & Convert.ToString(f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)?.GetValue(f)))
         If TypeOf f Is WeltaVex.RoomForm Then
             Dim r As WeltaVex.RoomForm = f
-            r.NumberTextBox.Text = "101"
+            r.NumberTextBox.Text = number
             r.NameTextBox.Text = "Nappali"
             r.TemperatureTextBox.Text = "20"
             r.OuterTemperatureTextBox.Text = "-15"
@@ -37,7 +49,7 @@ Public Class Jobs18Tests
             h.PipeDistance = spacing
             h.SupplyTemp = 45
             h.ReturnTemp = 35
-            h.PlacingMode = 1
+            h.PlacingMode = placing
             h.UseWhole = True
             h.DisableHatchCheckBox.Checked = True
         ElseIf TypeOf f Is WeltaVex.WallHeatingFieldsDrawing Then
@@ -57,6 +69,38 @@ Public Class Jobs18Tests
             w.TextBox_Heating_Supply.Text = "40"
             w.TextBox_Heating_Return.Text = "35"
             w.TextBox_Circ.Text = "2"
+        ElseIf TypeOf f Is WeltaVex.FloorHeatingManifoldForm AndAlso saveTo IsNot Nothing Then
+            Dim m As WeltaVex.FloorHeatingManifoldForm = f
+            m.BeginInvoke(Sub()
+                              m.FileButton.PerformClick()
+                              m.DialogResult = DialogResult.OK
+                          End Sub)
+            Return
+        ElseIf f.GetType().Name = "DialogForm" Then
+            Dim field As Func(Of String, Object) = Function(n) GetType(FileDialog).GetField(n, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f.GetType().GetField("owner", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f))
+            CType(field("fileNameComboBox"), ComboBox).Text = saveTo
+            CType(field("openSaveButton"), Button).PerformClick()
+            Return
+        ElseIf TypeOf f Is WeltaVex.WizardForm Then
+            Dim wf As WeltaVex.WizardForm = f
+            Dim cdp As WeltaVex.ClientDataPage = wf.Pages(0)
+            cdp.ProjectName = "Jobs18" : cdp.ProjectPath = IO.Path.Combine(IO.Path.GetTempPath(), "jobs18-" & Guid.NewGuid().ToString("N"))
+            cdp.ClientName = "K" : cdp.Country = 1 : cdp.City = "Budapest" : cdp.Zip = "1111" : cdp.Address = "Fő utca 1"
+            Dim sdp As WeltaVex.SiteDataPage = wf.Pages(1)
+            sdp.PropertyID = "1" : sdp.Country = 1 : sdp.City = "Budapest" : sdp.Zip = "1111" : sdp.Address = "Fő utca 1"
+            CType(wf.Pages(3), WeltaVex.FloorsPage).AddFloor("Földszint", 0, Nothing)
+            For i As Integer = 1 To 5
+                wf.NextButton.PerformClick()
+            Next
+            Return
+        ElseIf TypeOf f Is WeltaVex.NewSheetForm Then
+            CType(f, WeltaVex.NewSheetForm).NameTextBox.Text = "FSZ" : CType(f, WeltaVex.NewSheetForm).NumberTextBox.Text = "1"
+        ElseIf TypeOf f Is WeltaVex.PipeForm Then
+            Dim p As WeltaVex.PipeForm = f
+            p.SystemComboBox.SelectedIndex = p.SystemComboBox.Items.Cast(Of WeltaVex.ComboItem)().ToList().FindIndex(Function(i) i.Id.ToString() = pipe(0))
+            p.DiameterComboBox.SelectedIndex = p.DiameterComboBox.Items.Cast(Of WeltaVex.ComboItem)().ToList().FindIndex(Function(i) i.Id.ToString() = pipe(1))
+            p.OKBtn.PerformClick()
+            Return
         ElseIf TypeOf f Is WeltaVex.FloorHeatingManifoldForm Then
             Dim m As WeltaVex.FloorHeatingManifoldForm = f
             m.MixingComboBox.SelectedIndex = 1
@@ -95,10 +139,78 @@ Public Class Jobs18Tests
         End Using
     End Function
 
-    Private Shared Function DrawRoom() As String
-        Run(AddressOf Answer, "HCAD_ROOM", "0,0", "5000,0", "5000,0", "5000,4000", "5000,4000", "0,4000", "0,4000", "0,0", "2500,2000")
+    ''' <summary>The room 5000 x 4000 from (x, 0), its number as asked.</summary>
+    Private Shared Function DrawRoom(Optional x As Integer = 0) As String
+        Dim p As Func(Of Integer, Integer, String) = Function(dx, y) x + dx & "," & y
+        Run(AddressOf Answer, "HCAD_ROOM", p(0, 0), p(5000, 0), p(5000, 0), p(5000, 4000), p(5000, 4000), p(0, 4000), p(0, 4000), p(0, 0), p(2500, 2000))
         Return Last("_PL_ROOM")
     End Function
+
+    ''' <summary>A user's action in the project manager palette while the host waits at its command line.</summary>
+    Private Shared Sub Click(act As Action(Of WeltaVex.ProjectManUserControl))
+        Run()
+        Dim all As Func(Of Control, IEnumerable(Of Control)) = Function(c) c.Controls.Cast(Of Control)().SelectMany(Function(x) all(x)).Concat({c})
+        Dim pm As WeltaVex.ProjectManUserControl = Application.OpenForms.Cast(Of Form)().SelectMany(all).OfType(Of WeltaVex.ProjectManUserControl)().First()
+        pm.BeginInvoke(Sub() act(pm))
+        Run(AddressOf Answer, "")
+    End Sub
+
+    ''' <summary>A floor-heating pipe (family 3, 16 mm) of the system from a manifold outlet down to
+    ''' depth z, along x to the field's connector, along y to yl, up and into the connector.</summary>
+    Private Shared Sub Circuit(system As String, outlet As String, z As Integer, x As Integer, yl As Integer)
+        pipe = {system, "16"}
+        Dim o As String() = outlet.Split(","c)
+        Run(AddressOf Answer, "HCAD_PIPE", "3", outlet & ",-40", outlet & "," & z, x & "," & o(1) & "," & z, x & "," & yl & "," & z, x & "," & yl & ",0", x & ",-25,0")
+    End Sub
+
+    ''' <summary>
+    ''' Runs the action on the sheet of the project Jobs18 (Új... in the palette, Új lap on its
+    ''' floor, Megnyitás), then returns to the drawing it started in. The sheet, made once, holds
+    ''' rooms 101 and 102 with floor heating and between them a PFO-2 manifold joined to each field
+    ''' by a supply (system 6) and a return (system 7) pipe, its main ports fed by the heating
+    ''' supply and return (systems 2 and 3).
+    ''' </summary>
+    Private Shared Sub OnSheet(act As Action)
+        Run()
+        Dim start As Autodesk.AutoCAD.ApplicationServices.Document = Acad.DocumentManager.MdiActiveDocument
+        If Sheet Is Nothing Then
+            Click(Sub(pm)
+                      pm.ComboBox.DroppedDown = True
+                      pm.ComboBox.DroppedDown = False
+                      pm.ComboBox.SelectedIndex = pm.ComboBox.Items.Cast(Of Object)().ToList().FindIndex(Function(i) i.ToString().Trim() = "Új...")
+                  End Sub)
+            Click(Sub(pm)
+                      pm.ProjectElementsTreeView.SelectedNode = pm.ProjectElementsTreeView.Nodes(0).Nodes(0).Nodes(0)
+                      pm.NewSheetToolStripMenuItem2.PerformClick()
+                  End Sub)
+            Click(Sub(pm)
+                      pm.ProjectElementsTreeView.SelectedNode = pm.ProjectElementsTreeView.Nodes(0).Nodes(0).Nodes(0).Nodes(0)
+                      pm.OpenToolStripMenuItem.PerformClick()
+                  End Sub)
+            Sheet = Acad.DocumentManager.MdiActiveDocument
+            spacing = 3 : placing = 1
+            For Each room As Integer In {20000, 27000}
+                number = If(room = 20000, "101", "102")
+                Run(AddressOf Answer, "HCAD_FLOORHEATING", DrawRoom(room), room + 2500 & ",0", "0", room + 2500 & ",1000")
+            Next
+            number = "101"
+            Run(AddressOf Answer, "HCAD_FLOORHEATINGMANIFOLD", "13", "26000,2000", "0", "*cancel*")
+            Circuit("6", "26050,2000", -600, 22425, -500)
+            Circuit("7", "26050,1900", -400, 22575, -400)
+            Circuit("6", "26100,2000", -800, 29425, -700)
+            Circuit("7", "26100,1900", -1000, 29575, -400)
+            pipe = {"2", "25"}
+            Run(AddressOf Answer, "HCAD_PIPE", "1", "25400,2000", "26000,2000")
+            pipe = {"3", "25"}
+            Run(AddressOf Answer, "HCAD_PIPE", "1", "25400,1900", "26000,1900")
+        End If
+        Acad.DocumentManager.MdiActiveDocument = Sheet
+        Try
+            act()
+        Finally
+            Acad.DocumentManager.MdiActiveDocument = start
+        End Try
+    End Sub
 
     ' J11: the field over the whole room at 150 mm, pipes laid by the LISP function; then the
     ' spacing edited to 100 mm: length and power follow.
@@ -115,7 +227,10 @@ Public Class Jobs18Tests
         Assert.Equal(133.0, Prop(fh, "PipeLength"))
         ' The heat output rule worked by hand: 20 m², 150 mm, 16 mm, 45/35 °C in a 20 °C room.
         Assert.Equal(1639.0, Prop(fh, "HeatingPower"))
-        Assert.True(Prop(fh, "PressureDrop") > 0)
+        ' The pressure drop worked by hand: flow 1639 W / (4178.6 J/kgK * 10 K * 992.24 kg/m³) =
+        ' 0.039530 l/s through 12 mm over 133 m at 40 °C, lambda 0.031341 after five Colebrook
+        ' passes: 133 * 8 * 992.24 * (0.039530e-3)² * 0.031341 / (pi² * 0.012^5) = 21053.46 Pa.
+        Assert.Equal(21053.46, Math.Round(CDbl(Prop(fh, "PressureDrop")), 2))
         spacing = 2
         Run(AddressOf Answer, "HCAD_EDITFLOORHEATING", fh)
         Assert.Equal(200.0, Prop(fh, "PipeLength"))
@@ -154,5 +269,70 @@ Public Class Jobs18Tests
         Assert.Equal(4, Prop(grp, "Connection._CNT"))
         Assert.Equal({6, 7, 6, 7}, Enumerable.Range(0, 4).Select(Function(i) CInt(Prop(grp, "Connection_" & i & "_PROP.System"))))
         Assert.Contains("Line", parts)
+    End Sub
+
+    ' J11 laid on system plates: the LISP function's spiral, rings 75, 225, 375... mm from the
+    ' walls, the supply inwards on the even ones, the return out on the odd ones, joined in the
+    ' middle; the length still follows the area and the spacing.
+    <Fact>
+    Public Sub FloorHeatingLaidAsASpiral()
+        Dim room As String = DrawRoom()
+        spacing = 3 : placing = 2
+        Run(AddressOf Answer, "HCAD_FLOORHEATING", room, "2500,0", "0", "2500,1000")
+        placing = 1
+        Dim fh As String = Last("_PL_FLOORHEATING")
+        Dim db = Acad.DocumentManager.MdiActiveDocument.Database
+        Using tr = db.TransactionManager.StartTransaction()
+            Dim br As BlockReference = tr.GetObject(db.GetObjectId(False, New Handle(Convert.ToInt64(fh, 16)), 0), OpenMode.ForRead)
+            Dim lines As List(Of List(Of String)) = CType(tr.GetObject(br.BlockTableRecord, OpenMode.ForRead), BlockTableRecord).Cast(Of ObjectId)().Select(Function(id) TryCast(tr.GetObject(id, OpenMode.ForRead), Polyline)).Where(Function(l) l IsNot Nothing).Select(Function(l) Enumerable.Range(0, l.NumberOfVertices).Select(Function(k) l.GetPoint3dAt(k).ToString()).ToList()).ToList()
+            Assert.Equal(3, lines.Count)
+            Assert.Equal({"(75,75,0)", "(75,3925,0)", "(4925,3925,0)", "(4925,75,0)"}, lines(1).Skip(3).Take(4))
+            Assert.Equal({"(225,3775,0)", "(225,225,0)"}, lines(2).Skip(lines(2).Count - 5).Take(2))
+            Assert.Equal(lines(1).Last(), lines(2).First())
+        End Using
+        Assert.Equal(133.0, Prop(fh, "PipeLength"))
+    End Sub
+
+    ' J12 (joined and saved): the manifold's outlets joined by pipes on systems 6 and 7 to the two
+    ' fields and its main ports to the heating supply and return; the collector dialog, after the
+    ' project-wide calculation, lists a valve position per circuit and "Mentés" saves the list.
+    <Fact>
+    Public Sub FloorHeatingManifoldJoinedAndItsListSaved()
+        Dim list As String() = Nothing
+        OnSheet(Sub()
+                    Dim m As String = Last("0")
+                    Assert.Equal({6, 7, 6, 7}, Enumerable.Range(2, 4).Select(Function(i) CInt(Prop(m, "Connection_" & i & "_PROP.System"))))
+                    Assert.DoesNotContain("0", Enumerable.Range(0, 6).Select(Function(i) CStr(Prop(m, "Connection_" & i & "_PROP.Connected"))))
+                    saveTo = IO.Path.Combine(IO.Path.GetTempPath(), "jobs18-" & Guid.NewGuid().ToString("N") & ".csv")
+                    Run(AddressOf Answer, "HCAD_EDITFLOORHEATINGMANIFOLDCOLLECTOR", m)
+                    list = IO.File.ReadAllLines(saveTo)
+                    saveTo = Nothing
+                End Sub)
+        Assert.Contains("Típuskód:;PFO-2", list)
+        Assert.StartsWith("1. Kör;", list(list.Length - 2))
+        Assert.Matches("^2\. Kör;.* Pa;2\.5$", list.Last())
+    End Sub
+
+    ' J30: the calculation finds the manifold's network without error; the schedule lists the
+    ' manifold, then one row per circuit: room, length, the field's 133 m, valve position, pressure
+    ' drop, flow and power. Lengths worked by hand: 133 m plus the pipes' straight runs (14.67 m
+    ' and 16.37 m) less 8 bends of 128 mm radius, each 2 * 128 - pi/2 * 128 = 54.9 mm shorter.
+    ' The longer circuit is the reference with its valve open (2.5), the other is throttled to the
+    ' same pressure drop; the flow carries the circuit's power at 45 °C (4179.5 J/kgK, 990.25
+    ' kg/m³) and 10 K.
+    <Fact>
+    Public Sub FloorHeatingCalculatedAndScheduledPerCircuit()
+        OnSheet(Sub()
+                    Shown.Clear()
+                    Run(AddressOf Answer, "HCAD_CALCFLOORHEATING", "HCAD_FLOORHEATINGDATASCHEDULE")
+                End Sub)
+        Assert.Equal("Talált: 1 hálózat. Ellenőrizve: 1." & vbLf & " Nem találtam hibát.", Shown(0))
+        Dim rows As String() = Shown(1).Split(ChrW(10))
+        Assert.StartsWith("PFO-2;", rows(0))
+        Dim c As List(Of String()) = rows.Skip(1).Where(Function(r) r <> "").Select(Function(r) r.Split(";"c)).ToList()
+        Assert.Equal({"1;101;147.23;133", "2;102;148.93;133"}, c.Select(Function(r) String.Join(";", r(1), r(3), r(6), r(7))))
+        Assert.True(CDbl(c(0)(8)) < 2.5 AndAlso c(1)(8) = "2.5")
+        Assert.Equal(c(0)(9), c(1)(9))
+        Assert.All(c, Sub(r) Assert.Equal(Math.Round(CDbl(r(11)) * 1000 / (4179.5 * 10 * 990.25), 4), CDbl(r(10))))
     End Sub
 End Class

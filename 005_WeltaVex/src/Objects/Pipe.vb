@@ -460,7 +460,8 @@ Public Class Pipe
 
 	Private Function GetArcLength(ByVal a As Arc) As Double
 		If a.EndAngle = a.StartAngle Then Return 0
-		Return a.Radius * Math.Abs(a.StartAngle - a.EndAngle)
+		' The arc runs counter-clockwise from StartAngle to EndAngle, also across angle 0.
+		Return a.Radius * ((a.EndAngle - a.StartAngle + 2 * Math.PI) Mod (2 * Math.PI))
 	End Function
 
 	Public Sub CreateArc(ByVal center As Geometry.Point3d, ByVal radius As Double, ByVal angle As Double)
