@@ -9,7 +9,7 @@ Public Class Jobs21Tests
     Private Shared ReadOnly Shown As New List(Of String)
     Private Shared m_Ready As Boolean
     ''' <summary>What the next equipment and pipe dialogs are given: the type, elevation and system.</summary>
-    Private Shared TypeId As String, Elevation As String = "0", Sys As Integer, Dn As String, Ticks As String() = {}
+    Private Shared TypeId As String, Elevation As String = "0", Sys As Integer, Dn As String, Ticks As String() = {}, SaveAs As String
 
     Private Shared Sub Answer(f As Form)
         Dim rows As IEnumerable(Of String) = f.Controls.Find("ListView", True).OfType(Of ListView)().SelectMany(Function(lv) lv.Items.Cast(Of ListViewItem)()).Select(Function(i) String.Join(";", i.SubItems.Cast(Of ListViewItem.ListViewSubItem)().Select(Function(s) s.Text)))
@@ -22,6 +22,18 @@ Public Class Jobs21Tests
                 r.TabControl.SelectedTab = r.WallsTabPage
                 r.WallAddButton.PerformClick()
                 r.LaminatedComboBox.SelectedIndex = 0 : r.SitingComboBox.SelectedIndex = 0
+            Case "QueryListForm"
+                If SaveAs IsNot Nothing Then
+                    f.BeginInvoke(Sub()
+                                      CType(f, QueryListForm).SaveBtn.PerformClick()
+                                      CType(f, QueryListForm).CloseBtn.PerformClick()
+                                  End Sub)
+                    Return
+                End If
+            Case "DialogForm"
+                f.Controls.OfType(Of ComboBox)().Single(Function(c) c.Text.StartsWith("Jobs21")).Text = SaveAs
+                f.Controls.OfType(Of Button)().Single(Function(c) c.Text = "Save").PerformClick()
+                Return
             Case "LabelDialog"
                 For Each n As String In Ticks
                     CType(f.Controls.Find(n, True)(0), CheckBox).Checked = True
@@ -330,6 +342,19 @@ Public Class Jobs21Tests
         Assert.StartsWith("ListOfResourcesDialog|", d(0))
         Dim list As String = d.Single(Function(f) f.StartsWith("QueryListForm|Jobs21_anyaglista_hideg|"))
         Assert.True(list.Contains("PPR-25-4M"), list)
+    End Sub
+
+    ' J27 saved: Mentés in the list window writes the list, one row a line, to the file named in the save dialog.
+    <Fact>
+    Public Sub J27MaterialListIsSavedToTheFileNamed()
+        Ready()
+        SaveAs = IO.Path.Combine(IO.Path.GetTempPath(), "jobs21-" & Guid.NewGuid().ToString("N") & ".csv")
+        Try
+            Run(AddressOf Answer, "HCAD_MATERIALC")
+            Assert.Contains("PPR-25-4M;PP-R vízcső PN20;PPR-25-4M;25;;;4000 (Tekercs);3;1", IO.File.ReadAllLines(SaveAs))
+        Finally
+            SaveAs = Nothing
+        End Try
     End Sub
 
     ' J28 and J29: the room and radiator schedules open their list windows for the project.
