@@ -52,6 +52,7 @@ Public Class Jobs21Tests
                 For Each c As ComboBox In {v.ManufacturerComboBox, v.GroupComboBox, v.TypeIdComboBox}
                     If c.SelectedIndex = -1 AndAlso c.Items.Count > 0 Then c.SelectedIndex = 0
                 Next
+                v.TypeIdComboBox.SelectedIndex = Math.Max(0, v.TypeIdComboBox.Items.Cast(Of ComboItem)().ToList().FindIndex(Function(i) CStr(i.Id).EndsWith("-PPR20")))
             Case "DrawWallForm"
                 AddHandler f.VisibleChanged, Sub() If Not f.Visible Then f.Tag = Nothing
                 CType(f, DrawWallForm).WallListView.Items(0).Selected = True
@@ -243,6 +244,26 @@ Public Class Jobs21Tests
                         Assert.Contains("_PROP.Velocity: (40 0.25)", pipe)
                         Assert.Contains("_PROP.hperd: (40 0.175)", pipe)
                         Assert.Contains("_PROP.v_flow: (40 0.2102", pipe)
+                    End Sub)
+    End Sub
+
+    ' J23 heating: a boiler feeds the radiator in room 101 (R22 300x1000 with PP-R 20 valves) and takes its return. Its
+    ' 451 W at 55/45 °C (supply: cp 4182.4, rho 985.73) is 451/(4182.4*10*985.73/1000) = 0.010939 l/s; the thermostatic
+    ' valve fully open (N, Kv 0.9) takes (0.010939*3.6/0.9)^2 bar = 191.47 Pa, the lockshield (Kv 1.8) 47.50 Pa.
+    <Fact>
+    Public Sub J23HeatingCalculationSetsTheRadiatorValves()
+        WithNetwork(Sub()
+                        RoomWithRadiator()
+                        Draw("GK-24", "1400", 0, "HCAD_FURNACE", "17", "43000,-49000", "0", "*cancel*")
+                        Dn = "20"
+                        Draw(Nothing, "0", 2, "HCAD_PIPE", "1", "42940,-49000,1400", "42940,-49000,0", "41450,-49000,0", "41450,-49800,0", "41450,-49800,100")
+                        Draw(Nothing, "0", 3, "HCAD_PIPE", "1", "43060,-49000,1400", "43060,-49000,-200", "41400,-49000,-200", "41400,-49800,-200", "41400,-49800,100")
+                        Assert.Contains("MessageBoxForm|WeltaVex|Talált: 2 hálózat. Ellenőrizve: 2." & vbLf & " Nem találtam hibát.", Dialogs("HCAD_CALCHEATING"))
+                        Dim radiator As String = OnLayer("0").Single(Function(b) b.Contains("WeltaVex.Objects.Radiator"))
+                        Assert.Contains("_PROP.Flow1: (40 0.010939", radiator)
+                        Assert.Contains("_PROP.TP1: (40 191.47", radiator)
+                        Assert.Contains("_PROP.TP2: (40 47.49", radiator)
+                        Assert.Contains("_PROP.ValvePosition: (1 N)", radiator)
                     End Sub)
     End Sub
 
