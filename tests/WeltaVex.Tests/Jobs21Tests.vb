@@ -40,7 +40,7 @@ Public Class Jobs21Tests
                 Next
             Case "RadiatorForm"
                 Dim u As RadiatorUserControl = CType(f, RadiatorForm).UC
-                u.ConnectTypeComboBox.SelectedIndex = 0
+                u.ConnectTypeComboBox.SelectedIndex = 0 : u.ElevationTextBox.Text = "150"
                 ' The valve dialogs open after this answer returns, so the host's timer answers them too.
                 f.BeginInvoke(Sub()
                                   u.Valve1Button.PerformClick() : u.Valve2Button.PerformClick()
@@ -225,6 +225,17 @@ Public Class Jobs21Tests
         Draw(Nothing, "0", 5, "HCAD_PIPE", "5", "23000,-30000,0", "22700,-30000,-500", "20000,-30000,-700")
     End Sub
 
+    ''' <summary>A boiler's supply and return in PP-R 20 to the radiator in room 101.</summary>
+    Private Shared Sub HeatingNetwork()
+        RoomWithRadiator()
+        Draw("GK-24", "1400", 0, "HCAD_FURNACE", "17", "43000,-49000", "0", "*cancel*")
+        Dn = "20"
+        ' The pipes end where the radiator's valves put its connections.
+        Dim z As String = OnLayer("0").Last(Function(b) b.Contains("Objects.Radiator")).Split(New String() {"Connection_0_PROP.Point.z: (40 "}, StringSplitOptions.None)(1).Split(")"c)(0)
+        Draw(Nothing, "0", 2, "HCAD_PIPE", "1", "42940,-49000,1400", "42940,-49000,0", "41450,-49000,0", "41450,-49800,0", "41450,-49800," & z)
+        Draw(Nothing, "0", 3, "HCAD_PIPE", "1", "43060,-49000,1400", "43060,-49000,-200", "41400,-49000,-200", "41400,-49800,-200", "41400,-49800," & z)
+    End Sub
+
     ''' <summary>Room 101 (5 x 4 m) with a radiator as its dialog offers it (R22 300x1000 with its valves).</summary>
     Private Shared Sub RoomWithRadiator()
         Run(AddressOf Answer, "HCAD_ROOM", "40000,-50000", "45000,-50000", "45000,-50000", "45000,-46000", "45000,-46000", "40000,-46000", "40000,-46000", "40000,-50000", "42500,-48000")
@@ -253,11 +264,7 @@ Public Class Jobs21Tests
     <Fact>
     Public Sub J23HeatingCalculationSetsTheRadiatorValves()
         WithNetwork(Sub()
-                        RoomWithRadiator()
-                        Draw("GK-24", "1400", 0, "HCAD_FURNACE", "17", "43000,-49000", "0", "*cancel*")
-                        Dn = "20"
-                        Draw(Nothing, "0", 2, "HCAD_PIPE", "1", "42940,-49000,1400", "42940,-49000,0", "41450,-49000,0", "41450,-49800,0", "41450,-49800,100")
-                        Draw(Nothing, "0", 3, "HCAD_PIPE", "1", "43060,-49000,1400", "43060,-49000,-200", "41400,-49000,-200", "41400,-49800,-200", "41400,-49800,100")
+                        HeatingNetwork()
                         Assert.Contains("MessageBoxForm|WeltaVex|Talált: 2 hálózat. Ellenőrizve: 2." & vbLf & " Nem találtam hibát.", Dialogs("HCAD_CALCHEATING"))
                         Dim radiator As String = OnLayer("0").Single(Function(b) b.Contains("WeltaVex.Objects.Radiator"))
                         Assert.Contains("_PROP.Flow1: (40 0.010939", radiator)
@@ -334,6 +341,20 @@ Public Class Jobs21Tests
                         Dim label As Autodesk.AutoCAD.DatabaseServices.MText = Entities().OfType(Of Autodesk.AutoCAD.DatabaseServices.MText)().Single(Function(m) m.Layer = "_PL_LABEL_RADIATOR")
                         Assert.Equal("R22-300-1000" & vbLf & "300x1000" & vbLf & "450 W", label.Contents)
                         Assert.Equal(New Autodesk.AutoCAD.Geometry.Point3d(40700, -49650, 150), label.Location)
+                    End Sub)
+    End Sub
+
+    ' J24 heating: supply and return runs (systems 2 and 3) of 500 mm or more are labelled on _PL_LABEL_HE after sizing.
+    <Fact>
+    Public Sub J24HeatingLabelsTheSupplyAndReturnRuns()
+        WithNetwork(Sub()
+                        HeatingNetwork()
+                        Run(AddressOf Answer, "HCAD_CALCHEATING")
+                        Run(AddressOf Answer, "HCAD_LABELHEATING")
+                        Dim labels As List(Of Autodesk.AutoCAD.DatabaseServices.MText) = Entities().OfType(Of Autodesk.AutoCAD.DatabaseServices.MText)().Where(Function(m) m.Layer = "_PL_LABEL_HE").ToList()
+                        Assert.Equal(6, labels.Count)
+                        Assert.All(labels, Sub(l) Assert.StartsWith("%%C20mm", l.Contents))
+                        Assert.Contains(labels, Function(l) l.Location.Z < -100)
                     End Sub)
     End Sub
 
