@@ -2,13 +2,14 @@
 Imports WeltaVex
 
 ' J23-J29 in a project "Jobs21" whose floor sheet holds a cold-water run: a 3 m DN25 pipe with a
-' public connection (4 bar) at one end and an end point at the other, placed after the pipe.
+' public connection (4 bar) at one end and an end point at the other, placed after the pipe. The
+' other systems' networks are drawn by their tests beside it and erased after them.
 Public Class Jobs21Tests
 
     ''' <summary>The dialogs the commands opened: type, title, and the rows of a list window.</summary>
     Private Shared ReadOnly Shown As New List(Of String)
     Private Shared m_Ready As Boolean
-    ''' <summary>What the next equipment and pipe dialogs are given: the type, elevation and system.</summary>
+    ''' <summary>What the next dialogs are given: type, elevation, system, diameter, the label options ticked, the file a list is saved to.</summary>
     Private Shared TypeId As String, Elevation As String = "0", Sys As Integer, Dn As String, Ticks As String() = {}, SaveAs As String
 
     Private Shared Sub Answer(f As Form)
@@ -30,7 +31,7 @@ Public Class Jobs21Tests
                                   End Sub)
                     Return
                 End If
-            Case "DialogForm"
+            Case "DialogForm" ' the save dialog
                 f.Controls.OfType(Of ComboBox)().Single(Function(c) c.Text.StartsWith("Jobs21")).Text = SaveAs
                 f.Controls.OfType(Of Button)().Single(Function(c) c.Text = "Save").PerformClick()
                 Return
