@@ -197,6 +197,16 @@ Public Class Jobs21Tests
                     End Sub)
     End Sub
 
+    ''' <summary>A water heater's hot outlet to an end point through a DN20 tee, whose branch returns to the heater's circulation inlet.</summary>
+    Private Shared Sub CirculationNetwork()
+        Dn = "20"
+        Draw("WH-200", "0", 0, "HCAD_WATERHEATER", "17", "23000,-20000", "0", "*cancel*")
+        Draw("VP-20", "1500", 1, "HCAD_ENDPOINT", "16", "26000,-20000", "0", "*cancel*")
+        Draw(Nothing, "0", 1, "HCAD_PIPE", "1", "23150,-20000,1200", "23150,-20000,1500", "26000,-20000,1500")
+        Draw("PPR-T90-20", "1500", 1, "HCAD_TEE", "1", "25000,-20000,1500", "90", "*cancel*")
+        Draw(Nothing, "0", 4, "HCAD_PIPE", "1", "23000,-19750,900", "23000,-19000,900", "23000,-19000,2000", "25000,-19000,2000", "25000,-20000,2000", "25000,-20000,1515")
+    End Sub
+
     ' J23 circulation: a water heater's hot outlet feeds an end point through a DN20 tee, whose branch returns to the
     ' heater's circulation inlet (5215 mm of pipe in five runs). The flow is the heat lost over that length,
     ' 5215*11/(4184.4*2*1000) kg/s at 60 °C, as *1000/972 = 0.0070521 l/s; the 1970 mm run of DN20 (13.2 mm, lambda
@@ -204,12 +214,7 @@ Public Class Jobs21Tests
     <Fact>
     Public Sub J23CirculationCalculationSizesTheReturnToTheWaterHeater()
         WithNetwork(Sub()
-                        Dn = "20"
-                        Draw("WH-200", "0", 0, "HCAD_WATERHEATER", "17", "23000,-20000", "0", "*cancel*")
-                        Draw("VP-20", "1500", 1, "HCAD_ENDPOINT", "16", "26000,-20000", "0", "*cancel*")
-                        Draw(Nothing, "0", 1, "HCAD_PIPE", "1", "23150,-20000,1200", "23150,-20000,1500", "26000,-20000,1500")
-                        Draw("PPR-T90-20", "1500", 1, "HCAD_TEE", "1", "25000,-20000,1500", "90", "*cancel*")
-                        Draw(Nothing, "0", 4, "HCAD_PIPE", "1", "23000,-19750,900", "23000,-19000,900", "23000,-19000,2000", "25000,-19000,2000", "25000,-20000,2000", "25000,-20000,1515")
+                        CirculationNetwork()
                         Assert.Contains("MessageBoxForm|WeltaVex|Talált: 1 hálózat. Ellenőrizve: 1." & vbLf & " Nem találtam hibát.", Dialogs("HCAD_CALCCIRC"))
                         Dim pipe As String = OnLayer("_PL_CIRCULATION").Single(Function(b) b.Contains("_PROP.Length: (40 1970)"))
                         Assert.Contains("_PROP.Velocity: (40 0.0070520", pipe)
@@ -356,6 +361,19 @@ Public Class Jobs21Tests
                         Assert.Equal(6, labels.Count)
                         Assert.All(labels, Sub(l) Assert.StartsWith("%%C20mm", l.Contents))
                         Assert.Contains(labels, Function(l) l.Location.Z < -100)
+                    End Sub)
+    End Sub
+
+    ' J24 hot water: the hot runs and, under the same command, the circulation's runs of 500 mm or more are labelled on
+    ' _PL_LABEL_HW: 1820 and 985 mm of hot, 735, 1070, 1970 and 970 mm of circulation (not the 285 and 470 mm risers).
+    <Fact>
+    Public Sub J24HotWaterLabelsTheHotAndCirculationRuns()
+        WithNetwork(Sub()
+                        CirculationNetwork()
+                        Run(AddressOf Answer, "HCAD_LABELH")
+                        Dim labels As List(Of Autodesk.AutoCAD.DatabaseServices.MText) = Entities().OfType(Of Autodesk.AutoCAD.DatabaseServices.MText)().Where(Function(m) m.Layer = "_PL_LABEL_HW").ToList()
+                        Assert.Equal(6, labels.Count)
+                        Assert.Contains(labels, Function(l) l.Location.DistanceTo(New Autodesk.AutoCAD.Geometry.Point3d(24000, -19000, 2000)) < 0.001 AndAlso l.Contents = "%%C20mm" & vbLf & "PP-R vízcső PN20")
                     End Sub)
     End Sub
 
