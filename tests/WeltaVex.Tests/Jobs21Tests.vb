@@ -266,7 +266,8 @@ Public Class Jobs21Tests
 
     ' J23 heating: a boiler feeds the radiator in room 101 (R22 300x1000 with PP-R 20 valves) and takes its return. Its
     ' 451 W at 55/45 °C (supply: cp 4182.4, rho 985.73) is 451/(4182.4*10*985.73/1000) = 0.010939 l/s; the thermostatic
-    ' valve fully open (N, Kv 0.9) takes (0.010939*3.6/0.9)^2 bar = 191.47 Pa, the lockshield (Kv 1.8) 47.50 Pa.
+    ' valve fully open (N, Kv 0.9) takes (0.010939*3.6/0.9)^2 bar = 191.47 Pa, the lockshield (Kv 1.8) 47.50 Pa. The
+    ' boiler's 1385 mm supply drop of DN20 (mu 0.000506, lambda 0.03982 after five Colebrook passes) loses 13.160 Pa.
     <Fact>
     Public Sub J23HeatingCalculationSetsTheRadiatorValves()
         WithNetwork(Sub()
@@ -277,6 +278,7 @@ Public Class Jobs21Tests
                         Assert.Contains("_PROP.TP1: (40 191.47", radiator)
                         Assert.Contains("_PROP.TP2: (40 47.49", radiator)
                         Assert.Contains("_PROP.ValvePosition: (1 N)", radiator)
+                        Assert.Contains("_PROP.p_s: (40 13.160", OnLayer("_PL_HEATINGSUPPLY").Single(Function(l) l.Contains("_PROP.Length: (40 1385)")))
                     End Sub)
     End Sub
 
