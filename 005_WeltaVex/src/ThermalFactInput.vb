@@ -1,29 +1,16 @@
 Option Compare Text
 
 ''' <summary>
-''' Asks for the thermal conductivity of a layer whose material has no table value; the caller
-''' reads TextBox1.
+''' Asks for the thermal conductivity of a layer whose material has no table value: the number
+''' dialog of NewThickness with its own texts; the caller reads TextBox1.
 ''' </summary>
 Public Class ThermalFactInput
-    Private Sub OKButton_Click(sender As Object, e As System.EventArgs) Handles OKButton.Click
-        ' Invalid text keeps the dialog open.
-        If Not CheckFloat(TextBox1.Text, False) Then
-            MsgBox("Kérem, adjon meg egy számot!")
-            TextBox1.Focus()
-        Else
-            DialogResult = DialogResult.OK
-            Close()
-        End If
-    End Sub
+    Inherits NewThickness
 
     Private Sub ThermalFactInput_Load(sender As Object, e As System.EventArgs) Handles MyBase.Load
         Me.Text = "Hővezetési tényező"
         Label1.Text = "Kérem, adja meg a hővezetési tényezőt!"
-        OKButton.Text = "OK"
-        TextBox1.Focus()
-    End Sub
-
-    Private Sub ThermalFactInput_Activated(sender As Object, e As System.EventArgs) Handles MyBase.Activated
-        TextBox1.Focus()
+        Label2.Text = "W/mK"
+        Me.ClientSize = New System.Drawing.Size(237, 162)
     End Sub
 End Class

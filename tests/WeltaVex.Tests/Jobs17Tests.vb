@@ -122,12 +122,12 @@ Public Class Jobs17Tests
                     u = s.UTextBox.Text
                     s.StoreButton.PerformClick()
                     CType(f, LaminatedForm).CloseButton.PerformClick()
-                ElseIf TypeOf f Is NewThickness Then
-                    CType(f, NewThickness).TextBox1.Text = "300"
-                    CType(f, NewThickness).OKButton.PerformClick()
                 ElseIf TypeOf f Is ThermalFactInput Then
                     CType(f, ThermalFactInput).TextBox1.Text = "0.5"
                     CType(f, ThermalFactInput).OKButton.PerformClick()
+                ElseIf TypeOf f Is NewThickness Then
+                    CType(f, NewThickness).TextBox1.Text = "300"
+                    CType(f, NewThickness).OKButton.PerformClick()
                 ElseIf TypeOf f Is OpeningForm Then
                     Dim o As OpeningForm = CType(f, OpeningForm)
                     o.AddButton.PerformClick()
