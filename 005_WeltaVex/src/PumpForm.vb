@@ -1,15 +1,10 @@
 Option Compare Text
 
 ''' <summary>
-''' Pump dialog: the equipment control with the pump's connection list.
+''' Pump dialog: the equipment dialog, with the pump's connection list, under its own caption.
 ''' </summary>
 Public Class PumpForm
-
-    Public Overrides ReadOnly Property UserControl As EQFittingBaseUserControl
-        Get
-            Return UC
-        End Get
-    End Property
+    Inherits EquipmentForm
 
     Private Sub PumpForm_Load(sender As Object, e As System.EventArgs) Handles MyBase.Load
         Me.Text = "Szivattyú"
