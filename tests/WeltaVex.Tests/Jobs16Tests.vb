@@ -43,10 +43,8 @@ Public Class Jobs16Tests
     End Sub
 
     ''' <summary>The open file dialog answered with a typed file name and Open (its form is the same at the next opening).</summary>
-    Private Shared Sub ChooseFile(pm As ProjectManUserControl, f As Form, file As String)
-        Dim field As Func(Of String, Object) = Function(n) GetType(FileDialog).GetField(n, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(pm.OpenDialog)
-        CType(field("fileNameComboBox"), ComboBox).Text = file
-        CType(field("openSaveButton"), Button).PerformClick()
+    Private Shared Sub ChooseFile(f As Form, file As String)
+        Steps.ChooseFile(f, file)
         f.Tag = Nothing
     End Sub
 
@@ -100,7 +98,7 @@ Public Class Jobs16Tests
         Dim pm As ProjectManUserControl = Palette()
         CloseProject()
         Assert.Null(pm.ActiveProject)
-        Pick(Sub(f) ChooseFile(pm, f, dst.Replace("\", "/")), "Megnyitás...")
+        Pick(Sub(f) ChooseFile(f, dst.Replace("\", "/")), "Megnyitás...")
         Assert.Equal({"Nyitott", "Földszint", "Emelet"}, {pm.ActiveProject.Name}.Concat(pm.ActiveProject.Floors.Select(Function(fl) fl.Name)).ToArray())
         CloseProject()
         Pick(Nothing, "Nyitott.dst")
@@ -120,7 +118,7 @@ Public Class Jobs16Tests
                                                                               If TypeOf f Is NewSheetForm Then CType(f, NewSheetForm).NameTextBox.Text = text : CType(f, NewSheetForm).OKButton.PerformClick()
                                                                               If TypeOf f Is RenameForm Then CType(f, RenameForm).NameTextBox.Text = text : CType(f, RenameForm).OKButton.PerformClick()
                                                                               If f.GetType().Name = "MessageBoxForm" Then f.DialogResult = DialogResult.Yes
-                                                                              If f.Text = "Válasszon rajzot" Then ChooseFile(pm, f, IO.Path.Combine(folder, "FSZ.dwg"))
+                                                                              If f.Text = "Válasszon rajzot" Then ChooseFile(f, IO.Path.Combine(folder, "FSZ.dwg"))
                                                                           End Sub
         Menu(pm.NewSubsetToolStripMenuItem, answer("Részletek"))
         Menu(pm.NewSheetToolStripMenuItem2, answer("FSZ"), "Szintek", "Földszint")

@@ -222,26 +222,7 @@ Public Class Jobs17Tests
     ''' <summary>A project made in the palette ("Új..." and the wizard), as HCAD_ROOMREAD needs one.</summary>
     Private Shared Sub NewProject()
         If ProjectMan.ProjectManager.Instance.Project IsNot Nothing Then Return
-        Run()
-        Dim all As Func(Of Control, IEnumerable(Of Control)) = Function(c) c.Controls.Cast(Of Control)().SelectMany(Function(x) all(x)).Concat({c})
-        Dim pm As ProjectManUserControl = Application.OpenForms.Cast(Of Form)().SelectMany(all).OfType(Of ProjectManUserControl)().First()
-        pm.BeginInvoke(Sub()
-                           pm.ComboBox.DroppedDown = True
-                           pm.ComboBox.DroppedDown = False
-                           pm.ComboBox.SelectedIndex = pm.ComboBox.Items.Cast(Of Object)().ToList().FindIndex(Function(i) i.ToString().Trim() = "Új...")
-                       End Sub)
-        Run(Sub(f)
-                Dim wf As WizardForm = CType(f, WizardForm)
-                Dim cdp As ClientDataPage = CType(wf.Pages(0), ClientDataPage)
-                cdp.ProjectName = "Jobs17" : cdp.ProjectPath = IO.Path.Combine(IO.Path.GetTempPath(), "jobs17-" & Guid.NewGuid().ToString("N"))
-                cdp.ClientName = "K" : cdp.Country = 1 : cdp.City = "Budapest" : cdp.Zip = "1111" : cdp.Address = "Fő utca 1"
-                Dim sdp As SiteDataPage = CType(wf.Pages(1), SiteDataPage)
-                sdp.PropertyID = "1" : sdp.Country = 1 : sdp.City = "Budapest" : sdp.Zip = "1111" : sdp.Address = "Fő utca 1"
-                CType(wf.Pages(3), FloorsPage).AddFloor("Földszint", 0, Nothing)
-                For i As Integer = 1 To 5
-                    wf.NextButton.PerformClick()
-                Next
-            End Sub, "")
+        Steps.NewProject("Jobs17", 0, "Földszint")
     End Sub
 
     ''' <summary>
@@ -269,9 +250,7 @@ Public Class Jobs17Tests
                     shown.Add(Convert.ToString(f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f)))
                     f.DialogResult = If(contour, DialogResult.Yes, DialogResult.No)
                 Else
-                    Dim field As Func(Of String, Object) = Function(n) GetType(FileDialog).GetField(n, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(Application.OpenForms.OfType(Of ReadRoom)().First().OpenFileDialog1)
-                    CType(field("fileNameComboBox"), ComboBox).Text = file
-                    CType(field("openSaveButton"), Button).PerformClick()
+                    Steps.ChooseFile(f, file)
                     f.Tag = Nothing
                 End If
             End Sub, {"HCAD_ROOMREAD"}.Concat(lines).ToArray())

@@ -77,21 +77,7 @@ Public Class Jobs18Tests
                           End Sub)
             Return
         ElseIf f.GetType().Name = "DialogForm" Then
-            Dim field As Func(Of String, Object) = Function(n) GetType(FileDialog).GetField(n, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f.GetType().GetField("owner", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f))
-            CType(field("fileNameComboBox"), ComboBox).Text = saveTo
-            CType(field("openSaveButton"), Button).PerformClick()
-            Return
-        ElseIf TypeOf f Is WeltaVex.WizardForm Then
-            Dim wf As WeltaVex.WizardForm = f
-            Dim cdp As WeltaVex.ClientDataPage = wf.Pages(0)
-            cdp.ProjectName = "Jobs18" : cdp.ProjectPath = IO.Path.Combine(IO.Path.GetTempPath(), "jobs18-" & Guid.NewGuid().ToString("N"))
-            cdp.ClientName = "K" : cdp.Country = 1 : cdp.City = "Budapest" : cdp.Zip = "1111" : cdp.Address = "Fő utca 1"
-            Dim sdp As WeltaVex.SiteDataPage = wf.Pages(1)
-            sdp.PropertyID = "1" : sdp.Country = 1 : sdp.City = "Budapest" : sdp.Zip = "1111" : sdp.Address = "Fő utca 1"
-            CType(wf.Pages(3), WeltaVex.FloorsPage).AddFloor("Földszint", 0, Nothing)
-            For i As Integer = 1 To 5
-                wf.NextButton.PerformClick()
-            Next
+            Steps.ChooseFile(f, saveTo)
             Return
         ElseIf TypeOf f Is WeltaVex.NewSheetForm Then
             CType(f, WeltaVex.NewSheetForm).NameTextBox.Text = "FSZ" : CType(f, WeltaVex.NewSheetForm).NumberTextBox.Text = "1"
@@ -148,10 +134,7 @@ Public Class Jobs18Tests
 
     ''' <summary>A user's action in the project manager palette while the host waits at its command line.</summary>
     Private Shared Sub Click(act As Action(Of WeltaVex.ProjectManUserControl))
-        Run()
-        Dim all As Func(Of Control, IEnumerable(Of Control)) = Function(c) c.Controls.Cast(Of Control)().SelectMany(Function(x) all(x)).Concat({c})
-        Dim pm As WeltaVex.ProjectManUserControl = Application.OpenForms.Cast(Of Form)().SelectMany(all).OfType(Of WeltaVex.ProjectManUserControl)().First()
-        pm.BeginInvoke(Sub() act(pm))
+        Steps.Palette(act)
         Run(AddressOf Answer, "")
     End Sub
 
@@ -174,11 +157,7 @@ Public Class Jobs18Tests
         Run()
         Dim start As Autodesk.AutoCAD.ApplicationServices.Document = Acad.DocumentManager.MdiActiveDocument
         If Sheet Is Nothing Then
-            Click(Sub(pm)
-                      pm.ComboBox.DroppedDown = True
-                      pm.ComboBox.DroppedDown = False
-                      pm.ComboBox.SelectedIndex = pm.ComboBox.Items.Cast(Of Object)().ToList().FindIndex(Function(i) i.ToString().Trim() = "Új...")
-                  End Sub)
+            Steps.NewProject("Jobs18", 0, "Földszint")
             Click(Sub(pm)
                       pm.ProjectElementsTreeView.SelectedNode = pm.ProjectElementsTreeView.Nodes(0).Nodes(0).Nodes(0)
                       pm.NewSheetToolStripMenuItem2.PerformClick()

@@ -41,25 +41,7 @@ Public Class Jobs19Tests
     ''' <summary>A project made in the palette ("Új..." and the wizard), as soil pipes and radiators need one.</summary>
     Private Shared Sub NewProject()
         If WeltaVex.ProjectMan.ProjectManager.Instance.Project IsNot Nothing Then Return
-        Run()
-        Dim pm As WeltaVex.ProjectManUserControl = Application.OpenForms.Cast(Of Form)().SelectMany(AddressOf All).OfType(Of WeltaVex.ProjectManUserControl)().First()
-        pm.BeginInvoke(Sub()
-                           pm.ComboBox.DroppedDown = True
-                           pm.ComboBox.DroppedDown = False
-                           pm.ComboBox.SelectedIndex = pm.ComboBox.Items.Cast(Of Object)().ToList().FindIndex(Function(i) i.ToString().Trim() = "Új...")
-                       End Sub)
-        Run(Sub(f)
-                Dim wf As WeltaVex.WizardForm = CType(f, WeltaVex.WizardForm)
-                Dim cdp As WeltaVex.ClientDataPage = CType(wf.Pages(0), WeltaVex.ClientDataPage)
-                cdp.ProjectName = "Jobs19" : cdp.ProjectPath = IO.Path.Combine(IO.Path.GetTempPath(), "jobs19-" & Guid.NewGuid().ToString("N"))
-                cdp.ClientName = "K" : cdp.Country = 1 : cdp.City = "Budapest" : cdp.Zip = "1111" : cdp.Address = "Fő utca 1"
-                Dim sdp As WeltaVex.SiteDataPage = CType(wf.Pages(1), WeltaVex.SiteDataPage)
-                sdp.PropertyID = "1" : sdp.Country = 1 : sdp.City = "Budapest" : sdp.Zip = "1111" : sdp.Address = "Fő utca 1"
-                CType(wf.Pages(3), WeltaVex.FloorsPage).AddFloor("Földszint", 0, Nothing)
-                For i As Integer = 1 To 5
-                    wf.NextButton.PerformClick()
-                Next
-            End Sub, "")
+        Steps.NewProject("Jobs19", 0, "Földszint")
     End Sub
 
     ''' <summary>The LIST entries (type, handle, layer, geometry, Xrecords) of the drawing.</summary>

@@ -77,18 +77,6 @@ Public Class Jobs21Tests
                 FormSupport.SetComboValue(CType(f.Controls.Find("SystemComboBox", True)(0), ComboBox), Sys)
                 Dim dns As ComboBox = CType(f.Controls.Find("DiameterComboBox", True)(0), ComboBox)
                 dns.SelectedIndex = If(Dn Is Nothing, If(TypeOf f Is PublicConnectionPDForm, 5, dns.SelectedIndex), dns.Items.Cast(Of ComboItem)().ToList().FindIndex(Function(i) CStr(i.Id) = Dn))
-            Case "WizardForm"
-                Dim wf As WizardForm = CType(f, WizardForm)
-                Dim cdp As ClientDataPage = CType(wf.Pages(0), ClientDataPage)
-                cdp.ProjectName = "Jobs21" : cdp.ProjectPath = IO.Path.Combine(IO.Path.GetTempPath(), "jobs21-" & Guid.NewGuid().ToString("N"))
-                cdp.ClientName = "K" : cdp.Country = 1 : cdp.City = "Budapest" : cdp.Zip = "1111" : cdp.Address = "Fő utca 1"
-                Dim sdp As SiteDataPage = CType(wf.Pages(1), SiteDataPage)
-                sdp.PropertyID = "1" : sdp.Country = 1 : sdp.City = "Budapest" : sdp.Zip = "1111" : sdp.Address = "Fő utca 1"
-                CType(wf.Pages(3), FloorsPage).AddFloor("Földszint", 0, Nothing)
-                For i As Integer = 1 To 5
-                    wf.NextButton.PerformClick()
-                Next
-                Return
             Case "NewSheetForm" : CType(f, NewSheetForm).NameTextBox.Text = "FSZ" : CType(f, NewSheetForm).NumberTextBox.Text = "1"
         End Select
         Dim ok As Button = {"OKBtn", "OKButton", "btnOk"}.SelectMany(Function(n) f.Controls.Find(n, True)).OfType(Of Button)().FirstOrDefault()
@@ -98,10 +86,7 @@ Public Class Jobs21Tests
 
     ''' <summary>A user's action in the project manager palette while the host waits at its command line.</summary>
     Private Shared Sub Click(act As Action(Of ProjectManUserControl))
-        Run()
-        Dim all As Func(Of Control, IEnumerable(Of Control)) = Function(c) c.Controls.Cast(Of Control)().SelectMany(Function(x) all(x)).Concat({c})
-        Dim pm As ProjectManUserControl = Application.OpenForms.Cast(Of Form)().SelectMany(all).OfType(Of ProjectManUserControl)().First()
-        pm.BeginInvoke(Sub() act(pm))
+        Steps.Palette(act)
         Run(AddressOf Answer, "")
     End Sub
 
@@ -109,11 +94,7 @@ Public Class Jobs21Tests
     Private Shared Sub Ready()
         If m_Ready Then Return
         m_Ready = True
-        Click(Sub(pm)
-                  pm.ComboBox.DroppedDown = True
-                  pm.ComboBox.DroppedDown = False
-                  pm.ComboBox.SelectedIndex = pm.ComboBox.Items.Cast(Of Object)().ToList().FindIndex(Function(i) i.ToString().Trim() = "Új...")
-              End Sub)
+        Steps.NewProject("Jobs21", 0, "Földszint")
         Click(Sub(pm)
                   pm.ProjectElementsTreeView.SelectedNode = pm.ProjectElementsTreeView.Nodes(0).Nodes(0).Nodes(0)
                   pm.NewSheetToolStripMenuItem2.PerformClick()

@@ -16,29 +16,8 @@ Public Class Jobs22Tests
 
     ''' <summary>"Új..." in the project manager palette, the wizard filled in: floors Földszint and Emelet, each 3000 high.</summary>
     Private Shared Function NewProject() As ProjectMan.Project
-        Run()
-        Dim all As Func(Of Control, IEnumerable(Of Control)) = Function(c) c.Controls.Cast(Of Control)().SelectMany(Function(x) all(x)).Concat({c})
-        Dim pm As ProjectManUserControl = Application.OpenForms.Cast(Of Form)().SelectMany(all).OfType(Of ProjectManUserControl)().First()
-        Palette = pm
-        pm.BeginInvoke(Sub()
-                           pm.ComboBox.DroppedDown = True
-                           pm.ComboBox.DroppedDown = False
-                           pm.ComboBox.SelectedIndex = pm.ComboBox.Items.Cast(Of Object)().ToList().FindIndex(Function(i) i.ToString() = "Új...")
-                       End Sub)
-        Run(Sub(f)
-                Dim wf As WizardForm = CType(f, WizardForm)
-                Dim cdp As ClientDataPage = CType(wf.Pages(0), ClientDataPage)
-                cdp.ProjectName = "Demo" : cdp.ProjectPath = IO.Path.Combine(IO.Path.GetTempPath(), "jobs22-" & Guid.NewGuid().ToString("N"))
-                cdp.ClientName = "Kiss Béla" : cdp.Country = 1 : cdp.City = "Budapest" : cdp.Zip = "1111" : cdp.Address = "Fő utca 1"
-                Dim sdp As SiteDataPage = CType(wf.Pages(1), SiteDataPage)
-                sdp.PropertyID = "123/4" : sdp.Country = 1 : sdp.City = "Budapest" : sdp.Zip = "1111" : sdp.Address = "Fő utca 1"
-                CType(wf.Pages(3), FloorsPage).AddFloor("Földszint", 3000, Nothing)
-                CType(wf.Pages(3), FloorsPage).AddFloor("Emelet", 3000, Nothing)
-                For i As Integer = 1 To 5
-                    wf.NextButton.PerformClick()
-                Next
-            End Sub, "")
-        Return pm.ActiveProject
+        Palette = Steps.NewProject("Demo", 3000, "Földszint", "Emelet")
+        Return Palette.ActiveProject
     End Function
 
     ''' <summary>The model space's entities of the active drawing, read through the host API.</summary>

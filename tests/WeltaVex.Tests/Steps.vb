@@ -1,0 +1,47 @@
+''' <summary>
+''' A user's steps that several job tests take: a file dialog answered, an action in the project
+''' manager palette, a new project made through its wizard.
+''' </summary>
+Public Module Steps
+
+    ''' <summary>A file dialog (f, the form Mono shows for it) answered with a typed file name and its Open or Save button.</summary>
+    Public Sub ChooseFile(ByVal f As Form, ByVal file As String)
+        Dim flags As Reflection.BindingFlags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
+        Dim dialog As Object = f.GetType().GetField("owner", flags).GetValue(f)
+        CType(GetType(FileDialog).GetField("fileNameComboBox", flags).GetValue(dialog), ComboBox).Text = file
+        CType(GetType(FileDialog).GetField("openSaveButton", flags).GetValue(dialog), Button).PerformClick()
+    End Sub
+
+    ''' <summary>A user's action in the project manager palette, run when the host next waits at its command line.</summary>
+    Public Function Palette(ByVal act As Action(Of WeltaVex.ProjectManUserControl)) As WeltaVex.ProjectManUserControl
+        Run()
+        Dim all As Func(Of Control, IEnumerable(Of Control)) = Function(c) c.Controls.Cast(Of Control)().SelectMany(Function(x) all(x)).Concat({c})
+        Dim pm As WeltaVex.ProjectManUserControl = Application.OpenForms.Cast(Of Form)().SelectMany(all).OfType(Of WeltaVex.ProjectManUserControl)().First()
+        pm.BeginInvoke(Sub() act(pm))
+        Return pm
+    End Function
+
+    ''' <summary>"Új..." in the palette and the wizard filled in: a project in a new temporary folder with the given floors, each of the given height.</summary>
+    Public Function NewProject(ByVal name As String, ByVal height As Integer, ByVal ParamArray floors As String()) As WeltaVex.ProjectManUserControl
+        Dim pm As WeltaVex.ProjectManUserControl = Palette(Sub(p)
+                                                      p.ComboBox.DroppedDown = True
+                                                      p.ComboBox.DroppedDown = False
+                                                      p.ComboBox.SelectedIndex = p.ComboBox.Items.Cast(Of Object)().ToList().FindIndex(Function(i) i.ToString().Trim() = "Új...")
+                                                  End Sub)
+        Run(Sub(f)
+                Dim wf As WeltaVex.WizardForm = CType(f, WeltaVex.WizardForm)
+                Dim cdp As WeltaVex.ClientDataPage = CType(wf.Pages(0), WeltaVex.ClientDataPage)
+                cdp.ProjectName = name : cdp.ProjectPath = IO.Path.Combine(IO.Path.GetTempPath(), name.ToLower() & "-" & Guid.NewGuid().ToString("N"))
+                cdp.ClientName = "K" : cdp.Country = 1 : cdp.City = "Budapest" : cdp.Zip = "1111" : cdp.Address = "Fő utca 1"
+                Dim sdp As WeltaVex.SiteDataPage = CType(wf.Pages(1), WeltaVex.SiteDataPage)
+                sdp.PropertyID = "1" : sdp.Country = 1 : sdp.City = "Budapest" : sdp.Zip = "1111" : sdp.Address = "Fő utca 1"
+                For Each floor As String In floors
+                    CType(wf.Pages(3), WeltaVex.FloorsPage).AddFloor(floor, height, Nothing)
+                Next
+                For i As Integer = 1 To 5
+                    wf.NextButton.PerformClick()
+                Next
+            End Sub, "")
+        Return pm
+    End Function
+End Module
