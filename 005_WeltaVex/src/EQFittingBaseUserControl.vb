@@ -185,7 +185,6 @@ Public Class EQFittingBaseUserControl
     Private Sub ElevationTextBox_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles ElevationTextBox.Validating
         If Not ElevationTextBox.Text.Equals("") AndAlso Not FormSupport.CheckFloat(ElevationTextBox.Text, False) Then
             e.Cancel = True
-            ElevationTextBox.Select()
             Me.ErrorProvider.SetError(ElevationTextBox, "Az értéknek számnak kell lennie")
         Else
             Me.ErrorProvider.Clear()
@@ -211,7 +210,6 @@ Public Class EQFittingBaseUserControl
 		Dim cuc As Double = CType(c.Text, Double)
         If cuc < 0 Or 360 <= cuc Then
             e.Cancel = True
-            c.Select()
             ErrorProvider.SetError(c,
                                    "A szög 0 és 360 fok közé kell essen!")
         End If

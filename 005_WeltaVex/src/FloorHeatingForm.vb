@@ -514,7 +514,6 @@ Public Class FloorHeatingForm
         ' the focus here until the value passes.
         ErrorProvider.Clear()
         If Not CheckTextBoxDouble(ErrorProvider, SupplyTempTextBox, "Az értéknek pozitív számnak kell lennie", True, 0, "") Then
-            SupplyTempTextBox.Select()
             e.Cancel = True
         End If
     End Sub
@@ -522,7 +521,6 @@ Public Class FloorHeatingForm
     Private Sub ReturnTempTextBox_Validating(ByVal sender As Object, ByVal e As CancelEventArgs) Handles ReturnTempTextBox.Validating
         ErrorProvider.Clear()
         If Not CheckTextBoxDouble(ErrorProvider, ReturnTempTextBox, "Az értéknek pozitív számnak kell lennie", True, 0, "") Then
-            ReturnTempTextBox.Select()
             e.Cancel = True
         End If
     End Sub
@@ -625,7 +623,6 @@ Public Class FloorHeatingForm
         ' factor.
         If ThermalFactorTextBox.Enabled AndAlso _
             Not CheckTextBoxDouble(ErrorProvider, ThermalFactorTextBox, "", False, 0, "Az értéknek pozitív számnak vagy nullának kell lennie") Then
-            ThermalFactorTextBox.Select()
             e.Cancel = True
         End If
     End Sub

@@ -232,7 +232,6 @@ Public Class IsometricPlanForm
             ' This handler also runs for BlockMultTextBox, together with
             ' BlockMultTextBox_Validating.
             If Not FormSupport.CheckTextBoxInteger(ErrorProvider, TB, "Az értéknek pozitív egész számnak kell lennie", True) Then
-                TB.Select()
                 e.Cancel = True
                 Exit Sub
             End If
@@ -278,7 +277,6 @@ Public Class IsometricPlanForm
         ErrorProvider.Clear()
         If BlockMultTextBox.Text <> "" Then
             If Not FormSupport.CheckTextBoxDouble(ErrorProvider, BlockMultTextBox, "Az értéknek pozitív számnak kell lennie", True, 0.0, "") Then
-                BlockMultTextBox.Select()
                 e.Cancel = True
                 Exit Sub
             End If

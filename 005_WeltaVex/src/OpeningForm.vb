@@ -74,7 +74,6 @@ Public Class OpeningForm
         ErrorProvider1.Clear()
         If FormSupport.CheckTextBoxDouble(ErrorProvider1, WidthTextBox, "Az értéknek pozitív számnak kell lennie", True, 0, "") = False Then
 
-            WidthTextBox.Select()
             e.Cancel = True
         End If
 
@@ -83,7 +82,6 @@ Public Class OpeningForm
     Private Sub HeightTextBox_Validating(sender As Object, e As CancelEventArgs) Handles HeightTextBox.Validating
         ErrorProvider1.Clear()
         If FormSupport.CheckTextBoxDouble(ErrorProvider1, HeightTextBox, "Az értéknek pozitív számnak kell lennie", True, 0, "") = False Then
-            HeightTextBox.Select()
             e.Cancel = True
         End If
     End Sub
@@ -91,7 +89,6 @@ Public Class OpeningForm
     Private Sub TextBox1_Validating(sender As Object, e As CancelEventArgs) Handles UTextBox.Validating
         ErrorProvider1.Clear()
         If FormSupport.CheckTextBoxDouble(ErrorProvider1, UTextBox, "Az értéknek pozitív számnak kell lennie", True, 0, "") = False Then
-            UTextBox.Select()
             e.Cancel = True
         End If
     End Sub
@@ -100,7 +97,6 @@ Public Class OpeningForm
         ErrorProvider1.Clear()
         ' Only an empty name or a single space is rejected.
         If NameTextBox.Text = "" Or NameTextBox.Text = " " Then
-            NameTextBox.Select()
             e.Cancel = True
         End If
     End Sub

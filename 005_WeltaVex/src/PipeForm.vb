@@ -209,7 +209,6 @@ Partial Public Class PipeForm
         If Not ElevationTextBox.Text.Equals("") Then
             If Not FormSupport.CheckFloat(ElevationTextBox.Text, False) Then
                 e.Cancel = True
-                ElevationTextBox.Select()
                 ErrorProvider.SetError(ElevationTextBox, "Az értéknek számnak kell lennie")
                 Exit Sub
             End If
@@ -565,7 +564,6 @@ Partial Public Class PipeForm
     Private Function ValidateOffset(ByVal tb As TextBox) As Boolean
         If Not tb.Text.Equals("") Then
             If Not FormSupport.CheckFloat(tb.Text, False) Then
-                tb.Select()
                 ErrorProvider.SetError(tb, "Az értéknek számnak kell lennie")
                 Return True
             End If

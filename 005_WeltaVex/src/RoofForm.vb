@@ -277,7 +277,6 @@ Public Class RoofForm
     Private Sub FontSizeTextBox_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles FontSizeTextBox.Validating
         ErrorProvider.Clear()
         If Not CheckTextBoxInteger(ErrorProvider, FontSizeTextBox, "Az értéknek pozitív egész számnak kell lennie", True) Then
-            FontSizeTextBox.Select()
             e.Cancel = True
         End If
     End Sub
@@ -287,7 +286,6 @@ Public Class RoofForm
         ' An empty gradient is accepted; only non-empty text is checked.
         If RoofGradTextBox.Text <> "" Then
             If Not CheckTextBoxDouble(ErrorProvider, RoofGradTextBox, "Az értéknek pozitív számnak kell lennie", True, 0.0, "") Then
-                RoofGradTextBox.Select()
                 e.Cancel = True
             End If
         End If
@@ -296,7 +294,6 @@ Public Class RoofForm
     Private Sub RoofHeightTextBox_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles RoofHeightTextBox.Validating
         ErrorProvider.Clear()
         If Not CheckTextBoxInteger(ErrorProvider, RoofHeightTextBox, "Az értéknek pozitív egész számnak kell lennie", True) Then
-            RoofHeightTextBox.Select()
             e.Cancel = True
         End If
     End Sub
@@ -362,7 +359,6 @@ Public Class RoofForm
         ErrorProvider.Clear()
         If RoofGradRadTextBox.Text <> "" Then
             If Not CheckTextBoxDouble(ErrorProvider, RoofGradRadTextBox, "Az értéknek pozitív számnak kell lennie", True, 0.0, "") Then
-                RoofGradRadTextBox.Select()
                 e.Cancel = True
             End If
         End If
@@ -416,7 +412,6 @@ Public Class RoofForm
         ' The area is checked only when it is the active input; in other states the box is
         ' skipped.
         If Fictive AndAlso IsAreaSelected AndAlso Not CheckTextBoxDouble(ErrorProvider, AreaTextBox, "Az értéknek pozitív számnak kell lennie", True, 0.0, "") Then
-            AreaTextBox.Select()
             e.Cancel = True
         End If
     End Sub
@@ -430,7 +425,6 @@ Public Class RoofForm
         ErrorProvider.Clear()
         ' Unlike the other integer fields, this one passes False, and its message allows zero.
         If Not CheckTextBoxInteger(ErrorProvider, RoofPlusRainTextBox, "Az értéknek pozitív egésznek vagy nullának kell lennie", False) Then
-            RoofPlusRainTextBox.Select()
             e.Cancel = True
         End If
     End Sub
@@ -442,7 +436,6 @@ Public Class RoofForm
 
     Private Sub TextBox_Waterqty_Validating(sender As System.Object, e As System.ComponentModel.CancelEventArgs) Handles TextBox_Waterqty.Validating
         If Fictive AndAlso Not IsAreaSelected AndAlso Not CheckTextBoxDouble(ErrorProvider, TextBox_Waterqty, "Az értéknek pozitív számnak kell lennie", True, 0.0, "") Then
-            TextBox_Waterqty.Select()
             e.Cancel = True
         End If
     End Sub

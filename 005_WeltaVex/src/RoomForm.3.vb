@@ -50,7 +50,6 @@ Partial Public Class RoomForm
         ' Empty text passes here. Whether an opening is complete is checked when the form closes.
         If OpeningWidthTextBox.Text <> "" Then
             If Not CheckTextBoxInteger(ErrorProvider, OpeningWidthTextBox, "Az értéknek pozitív egész számnak kell lennie", True) Then
-                OpeningWidthTextBox.Select()
                 e.Cancel = True
             End If
         End If
@@ -60,7 +59,6 @@ Partial Public Class RoomForm
         ErrorProvider.Clear()
         If OpeningHeightTextBox.Text <> "" Then
             If Not CheckTextBoxInteger(ErrorProvider, OpeningHeightTextBox, "Az értéknek pozitív egész számnak kell lennie", True) Then
-                OpeningHeightTextBox.Select()
                 e.Cancel = True
             End If
         End If
@@ -70,7 +68,6 @@ Partial Public Class RoomForm
         ErrorProvider.Clear()
         If OpeningUTextBox.Text <> "" Then
             If Not CheckTextBoxDouble(ErrorProvider, OpeningUTextBox, "Az értéknek pozitív számnak kell lennie", True, 0, "") Then
-                OpeningUTextBox.Select()
                 e.Cancel = True
             End If
         End If
@@ -231,7 +228,6 @@ Partial Public Class RoomForm
     Private Sub TemperatureTextBox_Validating(sender As Object, e As CancelEventArgs) Handles TemperatureTextBox.Validating
         ErrorProvider.Clear()
         If TemperatureTextBox.Text <> "" AndAlso Not CheckTextBoxDouble(ErrorProvider, TemperatureTextBox, "Az értéknek pozitív számnak kell lennie", True, 0, "") Then
-            TemperatureTextBox.Select()
             e.Cancel = True
         Else
             Dim ot As Integer = 0
@@ -242,7 +238,6 @@ Partial Public Class RoomForm
                 ' is skipped. Equal values are rejected, so 20 inside with 20 outside fails.
                 If ot >= CInt(TemperatureTextBox.Text) Then
                     ErrorProvider.SetError(TemperatureTextBox, "A belső hőmérséklet nagyobb kell legyen, mint a külső!")
-                    TemperatureTextBox.Select()
                     e.Cancel = True
                 End If
             Catch ex As Exception
@@ -253,7 +248,6 @@ Partial Public Class RoomForm
     Private Sub OuterTemperatureTextBox_Validating(sender As Object, e As CancelEventArgs) Handles OuterTemperatureTextBox.Validating
         ErrorProvider.Clear()
         If OuterTemperatureTextBox.Text <> "" AndAlso Not CheckTextBoxDouble(ErrorProvider, OuterTemperatureTextBox, "Az értéknek számnak kell lennie", False, 0, "") Then
-            OuterTemperatureTextBox.Select()
             e.Cancel = True
         Else
             Dim it As Integer = 0
@@ -263,7 +257,6 @@ Partial Public Class RoomForm
                 it = CInt(TemperatureTextBox.Text)
                 If it <> 0 AndAlso it <= CInt(OuterTemperatureTextBox.Text) Then
                     ErrorProvider.SetError(OuterTemperatureTextBox, "A belső hőmérséklet nagyobb kell legyen, mint a külső!")
-                    OuterTemperatureTextBox.Select()
                     e.Cancel = True
                 End If
             Catch ex As Exception
@@ -275,7 +268,6 @@ Partial Public Class RoomForm
         ErrorProvider.Clear()
         If HeightTextBox.Text <> "" Then
             If Not CheckTextBoxDouble(ErrorProvider, HeightTextBox, "Az értéknek pozitív számnak kell lennie", True, 0, "") Then
-                HeightTextBox.Select()
                 e.Cancel = True
             End If
         End If
@@ -286,7 +278,6 @@ Partial Public Class RoomForm
         ' Unlike most fields, empty text is not exempted here; it always goes through
         ' CheckTextBoxDouble.
         If Not CheckTextBoxDouble(ErrorProvider, TimeFactorTextBox, "Az értéknek pozitív számnak kell lennie", True, 0, "") Then
-            TimeFactorTextBox.Select()
             e.Cancel = True
         End If
     End Sub
@@ -295,7 +286,6 @@ Partial Public Class RoomForm
         ErrorProvider.Clear()
         If OtherPowerTextBox.Text <> "" Then
             If Not CheckTextBoxDouble(ErrorProvider, OtherPowerTextBox, "Az értéknek számnak kell lennie", False, 0, "") Then
-                OtherPowerTextBox.Select()
                 e.Cancel = True
             End If
         End If
@@ -305,7 +295,6 @@ Partial Public Class RoomForm
         ErrorProvider.Clear()
         If FiltrationValueTextBox.Text <> "" Then
             If Not CheckTextBoxDouble(ErrorProvider, FiltrationValueTextBox, "Az értéknek pozitív számnak kell lennie", True, 0, "") Then
-                FiltrationValueTextBox.Select()
                 e.Cancel = True
             End If
         End If
@@ -315,7 +304,6 @@ Partial Public Class RoomForm
         ErrorProvider.Clear()
         If FontSizeTextBox.Text <> "" Then
             If Not CheckTextBoxInteger(ErrorProvider, FontSizeTextBox, "Az értéknek pozitív egész számnak kell lennie", True) Then
-                FontSizeTextBox.Select()
                 e.Cancel = True
             End If
         End If
@@ -347,7 +335,6 @@ Partial Public Class RoomForm
         ' A disabled box is not checked, so its empty text is accepted.
         If TextBox_Ground.Enabled Then
             If Not CheckTextBoxInteger(ErrorProvider, TextBox_Ground, "Az értéknek egész számnak kell lennie", False) Then
-                TextBox_Ground.Select()
                 e.Cancel = True
             End If
         End If
@@ -356,7 +343,6 @@ Partial Public Class RoomForm
         ErrorProvider.Clear()
         If TextBox_Roof.Enabled Then
             If Not CheckTextBoxInteger(ErrorProvider, TextBox_Roof, "Az értéknek egész számnak kell lennie", False) Then
-                TextBox_Roof.Select()
                 e.Cancel = True
             End If
         End If
@@ -387,7 +373,6 @@ Partial Public Class RoomForm
         ErrorProvider.Clear()
         If TextBox_Beside.Enabled Then
             If Not CheckTextBoxInteger(ErrorProvider, TextBox_Beside, "Az értéknek egész számnak kell lennie", False) Then
-                TextBox_Beside.Select()
                 e.Cancel = True
             End If
         End If
@@ -581,7 +566,6 @@ Partial Public Class RoomForm
     Private Sub FloorHeightTextBox_Validating(sender As Object, e As CancelEventArgs) Handles FloorHeightTextBox.Validating
         ErrorProvider.Clear()
         If Not CheckTextBoxDouble(ErrorProvider, FloorHeightTextBox, "Az értéknek pozitív számnak kell lennie", True, 0, "") Then
-            FloorHeightTextBox.Select()
             e.Cancel = True
         End If
     End Sub
@@ -618,13 +602,11 @@ Partial Public Class RoomForm
     Private Sub InclinationTextBox_Validating(sender As Object, e As CancelEventArgs) Handles InclinationTextBox.Validating
         ErrorProvider.Clear()
         If Not CheckTextBoxInteger(ErrorProvider, InclinationTextBox, "Az értéknek pozitív egész számnak kell lennie (0-180)", True) Then
-            InclinationTextBox.Select()
             e.Cancel = True
         Else
             ' Values above 179 are rejected even after the integer check has passed.
             If Convert.ToInt32(InclinationTextBox.Text) > 179 Then
                 ErrorProvider.SetError(InclinationTextBox, "Az értéknek pozitív egész számnak kell lennie (0-180)")
-                InclinationTextBox.Select()
                 e.Cancel = True
             End If
         End If
@@ -650,7 +632,6 @@ Partial Public Class RoomForm
     Private Sub PieceTextBox_Validating(sender As Object, e As CancelEventArgs) Handles PieceTextBox.Validating
         ErrorProvider.Clear()
         If Not CheckTextBoxInteger(ErrorProvider, PieceTextBox, "Az értéknek pozitív egész számnak kell lennie", True) Then
-            PieceTextBox.Select()
             e.Cancel = True
         End If
     End Sub

@@ -164,7 +164,6 @@ Partial Public Class RoomForm
         ' Clears every error on the shared provider, not only this box's.
         ErrorProvider.Clear()
         If CheckTextBoxInteger(ErrorProvider, FiltrationPersonTextBox, "Az értéknek pozitív egész számnak kell lennie", True) = False Then
-            FiltrationPersonTextBox.Select()
             ' Cancelling keeps focus here until the text is a positive whole number.
             e.Cancel = True
         End If
@@ -178,7 +177,6 @@ Partial Public Class RoomForm
 
         ErrorProvider.Clear()
         If CheckTextBoxInteger(ErrorProvider, txtHeatLoad, "Az értéknek pozitív egész számnak kell lennie", True) = False Then
-            txtHeatLoad.Select()
             e.Cancel = True
         End If
     End Sub
@@ -187,7 +185,6 @@ Partial Public Class RoomForm
 
         ErrorProvider.Clear()
         If CheckTextBoxInteger(ErrorProvider, TextBox_CoolingTemp, "Az értéknek pozitív egész számnak kell lennie", True) = False Then
-            TextBox_CoolingTemp.Select()
             e.Cancel = True
         End If
     End Sub

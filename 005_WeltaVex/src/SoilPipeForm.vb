@@ -65,7 +65,6 @@ Public Class SoilPipeForm
     Private Sub GradientTextBox_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles GradientTextBox.Validating
         If Not PipeSystem = 8 AndAlso Not GradientTextBox.Text.Equals("") AndAlso Not CheckFloat(GradientTextBox.Text, False) Then
             e.Cancel = True
-            GradientTextBox.Select()
             ErrorProvider.SetError(GradientTextBox, "Az értéknek számnak kell lennie")
         Else
             e.Cancel = False

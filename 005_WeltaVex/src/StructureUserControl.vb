@@ -847,11 +847,9 @@ Public Class StructureUserControl
             Return
         End If
         If Not CheckTextBoxInteger(ErrorProvider1, AdjustmentTextBox, "Az értéknek pozitív egész számnak kell lennie (1-100)", True) Then
-            AdjustmentTextBox.Select()
             e.Cancel = True
         ElseIf Convert.ToInt32(AdjustmentTextBox.Text) > 100 Then
             ErrorProvider1.SetError(AdjustmentTextBox, "Az értéknek pozitív egész számnak kell lennie (1-100)")
-            AdjustmentTextBox.Select()
             e.Cancel = True
         End If
     End Sub

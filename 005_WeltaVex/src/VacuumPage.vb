@@ -209,7 +209,6 @@ Public Class VacuumPage
         If Not (VacuumRiskFactorTextBox.Text = "") Then
             If Not FormSupport.CheckTextBoxDouble(ErrorProvider, Me.VacuumRiskFactorTextBox, "Az értéknek pozitív számnak kell lennie") Then
                 ' Puts focus back in the box so the user can correct the value.
-                VacuumRiskFactorTextBox.Select()
                 e.Cancel = True
             End If
         End If

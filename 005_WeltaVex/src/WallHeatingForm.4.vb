@@ -147,7 +147,7 @@ Partial Public Class WallHeatingForm
                     .Size = New Size(47, 22)
                 End With
                 ' Dynamic textboxes use the same handlers as the designer ones. This Validating
-                ' handler takes EventArgs, so it can re-select the box but never cancel.
+                ' handler takes EventArgs, so it never cancels.
                 AddHandler t.Validating, AddressOf HandleDynamicWetregisterTextboxValidating
                 AddHandler t.TextChanged, AddressOf HandleDynamicWetregisterTextboxTextchanged
                 wetgroupboxes(whichcircle).Controls.Add(t)
@@ -380,7 +380,6 @@ Partial Public Class WallHeatingForm
         ErrorProvider.Clear()
         ' Cancelling keeps focus in the box until the value passes.
         If FormSupport.CheckTextBoxDouble(ErrorProvider, TextBox_Lambda, "", False, 0, "Az értéknek pozitív számnak vagy nullának kell lennie") = False Then
-            TextBox_Lambda.Select()
             e.Cancel = True
         End If
     End Sub
@@ -390,7 +389,6 @@ Partial Public Class WallHeatingForm
         ' Unlike the lambda box, this does not cancel, so focus can still leave with an invalid
         ' value.
         If FormSupport.CheckTextBoxInteger(ErrorProvider, TextBox_FontSize, "Az értéknek pozitív egész számnak kell lennie", True) = False Then
-            TextBox_FontSize.Select()
         End If
     End Sub
 
@@ -419,7 +417,6 @@ Partial Public Class WallHeatingForm
     Private Sub TextBox_Circ_Validating(ByVal sender As System.Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles TextBox_Circ.Validating
         ErrorProvider.Clear()
         If FormSupport.CheckTextBoxInteger(ErrorProvider, TextBox_Circ, "Az értéknek pozitív egész számnak kell lennie", True) = False Then
-            TextBox_Circ.Select()
         End If
     End Sub
 
@@ -623,7 +620,6 @@ Partial Public Class WallHeatingForm
     Private Sub Textbox_Validating(ByVal textbox As TextBox)
         ErrorProvider.Clear()
         If FormSupport.CheckTextBoxInteger(ErrorProvider, textbox, "Az értéknek pozitív egész számnak kell lennie", True) = False Then
-            textbox.Select()
         End If
     End Sub
 

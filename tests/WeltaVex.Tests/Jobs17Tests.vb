@@ -160,6 +160,30 @@ Public Class Jobs17Tests
         Assert.Contains("Teszt ablak", rows("openings", "name"))
     End Sub
 
+    ' J7: a new opening's empty name keeps the focus when the width box is clicked; named, the
+    ' focus moves on, and the opening is stored with OK.
+    <Fact>
+    Public Sub J7EmptyOpeningNameIsRefusedAndTheFormGoesOn()
+        Dim focus As New List(Of String)
+        Run(Sub(f)
+                Dim o As OpeningForm = CType(f, OpeningForm)
+                o.AddButton.PerformClick()
+                o.NameTextBox.Focus()
+                o.WidthTextBox.Focus()
+                focus.Add(o.ActiveControl.Name)
+                o.NameTextBox.Text = "Bejárati ajtó"
+                o.WidthTextBox.Focus()
+                focus.Add(o.ActiveControl.Name)
+                o.WidthTextBox.Text = "1000" : o.HeightTextBox.Text = "2100" : o.UTextBox.Text = "1.4"
+                Pick(o.OpeningTypeComboBox, "Ajtó")
+                o.OKButton.PerformClick()
+            End Sub, "HCAD_OPENING")
+        Assert.Equal({"NameTextBox", "WidthTextBox"}, focus)
+        Dim t As Database.Table = Database.DatabaseManager.Instance.UserTable("openings")
+        t.Last()
+        Assert.Equal("Bejárati ajtó", t.Fields.FieldByName("name").Value)
+    End Sub
+
     ' J8: the room block and its stamp on _PL_ROOM, 20 m², and its heat demand: floor 0.2964 and
     ' ceiling 0.1373 W/m²K x 20 m² x 35 K; walls 0.25 x (48.6 - 1.8) m² x 35 K; the window
     ' 1.1 x 1.8 x 35 plus its edge 5.4 m x 0.15 x 35, less the south-west sun 25 x 1.8; air change
