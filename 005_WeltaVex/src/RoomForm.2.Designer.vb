@@ -1218,7 +1218,6 @@ Partial Class RoomForm
         'OkButton
         '
         Me.OkButton.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.OkButton.DialogResult = System.Windows.Forms.DialogResult.OK
         Me.OkButton.Location = New System.Drawing.Point(860, 622)
         Me.OkButton.Margin = New System.Windows.Forms.Padding(4, 4, 4, 4)
         Me.OkButton.Name = "OkButton"

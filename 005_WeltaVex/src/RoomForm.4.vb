@@ -110,7 +110,7 @@ Partial Public Class RoomForm
     End Sub
 
     Private Sub OkButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OkButton.Click
-
+        DialogResult = Windows.Forms.DialogResult.OK
     End Sub
 
     Private Sub FiltrationComboBox_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles FiltrationComboBox.SelectedIndexChanged

@@ -197,6 +197,19 @@ Public Class Jobs17Tests
         Assert.StartsWith("_PL_ROOM: 101 Nappali" & vbCrLf & "Hőszükséglet: 1081W", Room("Stamp"))
     End Sub
 
+    ' J8 with the window's Darab typed as 2: both stored and counted, J8's demand plus a second
+    ' window (1.1 x 1.8 x 35 + 5.4 x 0.15 x 35 - 25 x 1.8) less its wall (0.25 x 1.8 x 35): 1118 W.
+    <Fact>
+    Public Sub J8RoomStoresItsWindowCount()
+        DrawRoom(Sub(r)
+                     r.WallListView.Items(0).Selected = True
+                     r.OpeningListView.Items(0).Selected = True
+                     r.PieceTextBox.Text = "2"
+                 End Sub)
+        Assert.Equal("2", Room("Walls_0_PROP.Openings_0_PROP.Piece"))
+        Assert.Equal("1118", Room("HeatingPower"))
+    End Sub
+
     ' J9: 22 °C instead of 20: every loss grows by 37/35, the sun gain stays.
     <Fact>
     Public Sub J9EditedTemperatureChangesHeatDemandAndStamp()
