@@ -70,7 +70,6 @@ Partial Class WallHeatingFieldsDrawing
         'Button_Draw
         '
         Me.Button_Draw.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.Button_Draw.DialogResult = System.Windows.Forms.DialogResult.Yes
         Me.Button_Draw.Location = New System.Drawing.Point(120, 206)
         Me.Button_Draw.Margin = New System.Windows.Forms.Padding(2, 2, 2, 2)
         Me.Button_Draw.Name = "Button_Draw"

@@ -5,7 +5,7 @@ Public Class WallHeatingFieldsDrawing
 
     ''' <summary>
     ''' Set to 1 when a Draw click fails validation. FormClosing then cancels the close that the
-    ''' button's DialogResult would cause, so the user can correct the input.
+    ''' click's DialogResult asks for, so the user can correct the input.
     ''' </summary>
     Dim wetwall As Integer = 0
 
@@ -225,6 +225,7 @@ Public Class WallHeatingFieldsDrawing
                 wetwall = 1
             End If
         End If
+        DialogResult = Windows.Forms.DialogResult.Yes
     End Sub
 
     Private Sub WallHeatingFieldsDrawing_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles MyBase.FormClosing

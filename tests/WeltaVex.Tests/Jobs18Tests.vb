@@ -250,6 +250,30 @@ Public Class Jobs18Tests
         Assert.Contains("Line", parts)
     End Sub
 
+    ' J13: a wet wall field from 1800 up to 200 is refused on Lehelyez (the mark on the bottom, the
+    ' dialog stays open); 300 to 2000 is then drawn; Befejez ends.
+    <Fact>
+    Public Sub WetWallFieldWithItsBottomOverItsTopIsRefused()
+        Dim room As String = DrawRoom()
+        Dim shown As New List(Of String)
+        Run(Sub(f)
+                Dim d As WeltaVex.WallHeatingFieldsDrawing = f
+                AddHandler d.VisibleChanged, Sub() If Not d.Visible Then d.Tag = Nothing
+                If shown.Count > 0 Then d.Button_End.PerformClick() : Return
+                d.ComboBox_System.SelectedIndex = 0 : d.ComboBox_Type.SelectedIndex = 0
+                d.TextBox_PosB.Text = "1800" : d.TextBox_PosT.Text = "200"
+                d.Button_Draw.PerformClick()
+                shown.Add(d.DialogResult.ToString() & " " & d.ErrorProvider.GetError(d.TextBox_PosB))
+                d.TextBox_PosB.Text = "300" : d.TextBox_PosT.Text = "2000"
+                d.Button_Draw.PerformClick()
+            End Sub, "HCAD_DRAWFIELD", room, "0,1000", "0,3000")
+        Assert.Equal({"None Az alsó pozíciónak kisebbnek kell lennie a felső pozíciónál!"}, shown)
+        Dim text As String = Run("LIST")
+        Dim field As String = text.Substring(text.LastIndexOf("Line  handle " & Last("_PL_SURFACEHC", "Line")))
+        Assert.Contains("_PROP.Room: (1 " & Convert.ToInt64(room, 16) & ")", field)
+        Assert.Contains("_PROP.Bottom: (90 300)", field)
+    End Sub
+
     ' J11 laid on system plates: the LISP function's spiral, rings 75, 225, 375... mm from the
     ' walls, the supply inwards on the even ones, the return out on the odd ones, joined in the
     ' middle; the length still follows the area and the spacing.
