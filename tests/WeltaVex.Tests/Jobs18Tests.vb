@@ -250,6 +250,21 @@ Public Class Jobs18Tests
         Assert.Contains("Line", parts)
     End Sub
 
+    ' J13/J14: the room keeps the wet field of its wall-heating group as surface heating, so the room
+    ' label drawn afterwards shows the group's power: 2 circuits of 22 m and 23 m at 75 mm, 7.035 W a
+    ' metre at 40/35 °C in the 20 °C room (as the wet group's label in Jobs17), 316.58 W.
+    <Fact>
+    Public Sub RoomLabelShowsTheWallHeatingGroupsPower()
+        Dim room As String = DrawRoom()
+        fields = 0
+        Run(AddressOf Answer, "HCAD_DRAWFIELD", room, "0,1000", "0,3000", "2500,2000", "0")
+        Run(AddressOf Answer, "HCAD_WALLHEATING", Last("_PL_SURFACEHC", "Line"), "300", "0,1500", "0", "300", "0,2500", "0")
+        Dim power As String = CDbl(Prop(Last("_PL_SURFACEHC"), "HeatingPower")).ToString("F2")
+        Dim text As String = Run("HCAD_HCROOMLABEL", room, "150", "6000,2000", "LIST")
+        Assert.Equal("316.58", power)
+        Assert.Contains("Fűtési teljesítmény: " & power & "W", text.Substring(text.LastIndexOf("MText")))
+    End Sub
+
     ' J11 laid on system plates: the LISP function's spiral, rings 75, 225, 375... mm from the
     ' walls, the supply inwards on the even ones, the return out on the odd ones, joined in the
     ' middle; the length still follows the area and the spacing.

@@ -8,7 +8,7 @@ Namespace Objects
 		Inherits Item
 
 		''' <summary>
-		''' Read only through Handle; nothing in this class assigns it.
+		''' Set through SetValue (by Room.SetCooler and when the room's stored list is read back).
 		''' </summary>
 		Private m_Handle As Handle
 		Private m_HeatedPower As Double
@@ -44,6 +44,12 @@ Namespace Objects
 				Return m_CooledPower
 			End Get
 		End Property
+
+		Public Overrides Sub SetValue(ByVal name As String, ByVal value As Object)
+			If name = "Handle" Then m_Handle = New Handle(CLng(value))
+			If name = "HeatedPower" Then m_HeatedPower = CDbl(value)
+			If name = "CooledPower" Then m_CooledPower = CDbl(value)
+		End Sub
 
 	End Class
 End Namespace

@@ -720,6 +720,7 @@ Namespace Objects
             End Get
         End Property
 
+        <WeltaVex.Objects.WrapperObjectList("CoolerCount")> _
         Public ReadOnly Property Coolers(ByVal idx As Integer) As WeltaVex.Objects.CoolerItem
             Get
                 ' Out-of-range indexes return Nothing instead of throwing, unlike Walls(idx) and
