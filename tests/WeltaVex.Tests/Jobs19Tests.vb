@@ -4,15 +4,18 @@ Imports System.Windows.Forms
 ' equipment with its post-draw dialog. Each job draws far from the other tests' objects.
 Public Class Jobs19Tests
 
+    ''' <summary>The system Ok chooses, the type and elevation Fill gives.</summary>
+    Private Shared Sys As String = "Hidegvíz", TypeId As String, Elevation As String
+
     ''' <summary>
-    ''' Clicks OK on the job's dialogs, filling the public connection's pressure; cold water where
-    ''' the form offers it (a fitting placed on a pipe of another system changes the saved choice).
+    ''' Clicks OK on the job's dialogs, filling the public connection's pressure; the system Sys (cold
+    ''' water) where the form offers it (a fitting placed on a pipe of another system changes the saved choice).
     ''' </summary>
     Private Shared Sub Ok(f As Form)
         If TypeOf f Is WeltaVex.PublicConnectionPDForm Then CType(f, WeltaVex.PublicConnectionPDForm).PressureTextBox.Text = "4"
         If f.GetType() Is GetType(WeltaVex.PipeForm) Then CType(f, WeltaVex.PipeForm).DiameterComboBox.SelectedIndex = CType(f, WeltaVex.PipeForm).DiameterComboBox.FindStringExact("20")
-        For Each c As ComboBox In f.Controls.Find("SystemComboBox", True).OfType(Of ComboBox)().Where(Function(x) x.FindStringExact("Hidegvíz") >= 0)
-            c.SelectedIndex = c.FindStringExact("Hidegvíz")
+        For Each c As ComboBox In f.Controls.Find("SystemComboBox", True).OfType(Of ComboBox)().Where(Function(x) x.FindStringExact(Sys) >= 0)
+            c.SelectedIndex = c.FindStringExact(Sys)
         Next
         Dim ok As Button = f.Controls.Find("OKBtn", True).OfType(Of Button)().FirstOrDefault()
         If ok IsNot Nothing Then ok.PerformClick() Else f.DialogResult = DialogResult.OK
@@ -209,44 +212,57 @@ Public Class Jobs19Tests
         Assert.Contains("Connection_0_PROP.Connected: (1 0)", e)
     End Sub
 
+    ''' <summary>
+    ''' Room 101 with one wall type, a radiator with both valves (of PP-R 20), the sheet FSZ; the
+    ''' type and elevation where given; OK on the rest.
+    ''' </summary>
+    Private Shared Sub Fill(f As Form)
+        If TypeOf f Is WeltaVex.RoomForm Then
+            Dim r As WeltaVex.RoomForm = f
+            r.NumberTextBox.Text = "101" : r.NameTextBox.Text = "Nappali" : r.TemperatureTextBox.Text = "20"
+            r.OuterTemperatureTextBox.Text = "-15" : r.HeightTextBox.Text = "2700"
+            r.FloorComboBox.SelectedIndex = 0 : r.RoofComboBox.SelectedIndex = 0
+            r.TabControl.SelectedTab = r.WallsTabPage
+            r.WallAddButton.PerformClick()
+            r.LaminatedComboBox.SelectedIndex = 0 : r.SitingComboBox.SelectedIndex = 0
+            f.DialogResult = DialogResult.OK
+            Return
+        ElseIf TypeOf f Is WeltaVex.DrawWallForm Then
+            Dim w As WeltaVex.DrawWallForm = f
+            AddHandler w.VisibleChanged, Sub() If Not w.Visible Then w.Tag = Nothing
+            w.WallListView.Items(0).Selected = True
+            f.DialogResult = DialogResult.OK
+            Return
+        ElseIf TypeOf f Is WeltaVex.RadiatorForm Then
+            Dim uc As WeltaVex.RadiatorUserControl = CType(f, WeltaVex.RadiatorForm).UC
+            uc.ConnectTypeComboBox.SelectedIndex = 0
+            uc.Valve1Button.PerformClick()
+            uc.Valve2Button.PerformClick()
+        ElseIf TypeOf f Is WeltaVex.RadiatorValveForm Then
+            Dim v As WeltaVex.RadiatorValveForm = f
+            v.TypeIdComboBox.SelectedIndex = Math.Max(0, v.TypeIdComboBox.Items.Cast(Of WeltaVex.ComboItem)().ToList().FindIndex(Function(i) CStr(i.Id).EndsWith("-PPR20")))
+        ElseIf TypeOf f Is WeltaVex.NewSheetForm Then
+            CType(f, WeltaVex.NewSheetForm).NameTextBox.Text = "FSZ"
+        ElseIf TypeId IsNot Nothing Then
+            WeltaVex.FormSupport.SetComboValue(f.Controls.Find("TypeIdComboBox", True).OfType(Of ComboBox)().First(), TypeId)
+            f.Controls.Find("ElevationTextBox", True).First().Text = Elevation
+        End If
+        Ok(f)
+    End Sub
+
     ' J20: a radiator in room 101 (type, connection, both valves through RadiatorValveForm), then
     ' HCAD_JOINROOMRADIATOR moves it to another room: the radiator's parent and the rooms' heater lists follow.
     <Fact>
     Public Sub J20RadiatorInARoomThenJoinedToAnother()
         NewProject()
-        Dim fill As Action(Of Form) = Sub(f)
-                                          If TypeOf f Is WeltaVex.RoomForm Then
-                                              Dim r As WeltaVex.RoomForm = f
-                                              r.NumberTextBox.Text = "101" : r.NameTextBox.Text = "Nappali" : r.TemperatureTextBox.Text = "20"
-                                              r.OuterTemperatureTextBox.Text = "-15" : r.HeightTextBox.Text = "2700"
-                                              r.FloorComboBox.SelectedIndex = 0 : r.RoofComboBox.SelectedIndex = 0
-                                              r.TabControl.SelectedTab = r.WallsTabPage
-                                              r.WallAddButton.PerformClick()
-                                              r.LaminatedComboBox.SelectedIndex = 0 : r.SitingComboBox.SelectedIndex = 0
-                                              f.DialogResult = DialogResult.OK
-                                          ElseIf TypeOf f Is WeltaVex.DrawWallForm Then
-                                              Dim w As WeltaVex.DrawWallForm = f
-                                              AddHandler w.VisibleChanged, Sub() If Not w.Visible Then w.Tag = Nothing
-                                              w.WallListView.Items(0).Selected = True
-                                              f.DialogResult = DialogResult.OK
-                                          ElseIf TypeOf f Is WeltaVex.RadiatorForm Then
-                                              Dim uc As WeltaVex.RadiatorUserControl = CType(f, WeltaVex.RadiatorForm).UC
-                                              uc.ConnectTypeComboBox.SelectedIndex = 0
-                                              uc.Valve1Button.PerformClick()
-                                              uc.Valve2Button.PerformClick()
-                                              Ok(f)
-                                          Else
-                                              Ok(f)
-                                          End If
-                                      End Sub
         For Each x As Integer In {160000, 170000}
             Dim c As String() = {x & ",-160000", x + 5000 & ",-160000", x + 5000 & ",-156000", x & ",-156000"}
-            RunNested(fill, "HCAD_ROOM", c(0), c(1), c(1), c(2), c(2), c(3), c(3), c(0), x + 2500 & ",-158000")
+            RunNested(AddressOf Fill, "HCAD_ROOM", c(0), c(1), c(1), c(2), c(2), c(3), c(3), c(0), x + 2500 & ",-158000")
         Next
         Dim all As List(Of String) = Entities(), a As String = Nothing, b As String = Nothing, rad As String = Nothing
         Find(all, "Room", "160000,-160000", a)
         Find(all, "Room", "170000,-160000", b)
-        RunNested(fill, "HCAD_RADIATOR", "12", Hex(CLng(a)), "161000,-159900", "0", "*cancel*")
+        RunNested(AddressOf Fill, "HCAD_RADIATOR", "12", Hex(CLng(a)), "161000,-159900", "0", "*cancel*")
         Assert.Contains("_PROP.Parent: (1 " & a & ")", Find(Entities(), "Radiator", "161000,-159900", rad))
         Run("HCAD_JOINROOMRADIATOR", Hex(CLng(rad)), Hex(CLng(b)))
         all = Entities()
@@ -255,5 +271,52 @@ Public Class Jobs19Tests
         Assert.Contains("_PROP.Valve1: (1 TSZ-", radiator)
         Assert.Contains("Heaters_0_PROP.Handle: (1 " & rad & ")", Find(all, "Room", "170000,-160000"))
         Assert.Contains("Heaters._CNT: (90 0)", Find(all, "Room", "160000,-160000"))
+    End Sub
+
+    ' J18/J23: a balancing valve SV-20 (its catalogue family 14, zeta 5) in the supply from a boiler (GK-24) to the
+    ' radiator of room 101, on the sheet FSZ of the project. The heating calculation adds its loss to the 880 mm run
+    ' before it: the radiator's 451 W at 55/45 °C (cp 4182.4, rho 985.73) is 0.010939 l/s, 0.079938 m/s in DN20
+    ' (13.2 mm), so 5 * 985.73/2 * 0.079938² = 15.747 Pa beside the run's own 8.362 Pa (13.160 Pa per 1385 mm).
+    <Fact>
+    Public Sub J18StrangValveKeepsItsFamilyAndZetaForTheHeatingCalculation()
+        NewProject()
+        Dim start As Autodesk.AutoCAD.ApplicationServices.Document = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
+        Steps.Palette(Sub(pm)
+                          pm.ProjectElementsTreeView.SelectedNode = pm.ProjectElementsTreeView.Nodes(0).Nodes(0).Nodes(0)
+                          pm.NewSheetToolStripMenuItem2.PerformClick()
+                      End Sub)
+        Run(AddressOf Fill, "")
+        Steps.Palette(Sub(pm)
+                          pm.ProjectElementsTreeView.SelectedNode = pm.ProjectElementsTreeView.Nodes(0).Nodes(0).Nodes(0).Nodes(0)
+                          pm.OpenToolStripMenuItem.PerformClick()
+                      End Sub)
+        Run("")
+        Try
+            RunNested(AddressOf Fill, "HCAD_ROOM", "0,0", "5000,0", "5000,0", "5000,4000", "5000,4000", "0,4000", "0,4000", "0,0", "2500,2000")
+            Dim room As String = Nothing
+            Find(Entities(), "Room", "0,0", room)
+            RunNested(AddressOf Fill, "HCAD_RADIATOR", "12", Hex(CLng(room)), "1000,200", "0", "*cancel*")
+            TypeId = "GK-24" : Elevation = "1400"
+            Run(AddressOf Fill, "HCAD_FURNACE", "17", "3000,1000", "0", "*cancel*")
+            TypeId = "SV-20" : Elevation = "0"
+            Run(AddressOf Fill, "HCAD_STRANG", "14", "2000,1000", "0", "*cancel*")
+            ' The pipes end where the radiator's valves put its connections (z 100) and at the valve's ends (45 mm out).
+            Sys = "Fűtés előremenő"
+            Run(AddressOf Ok, "HCAD_PIPE", "1", "2940,1000,1400", "2940,1000,0", "2045,1000,0", "*cancel*", "HCAD_PIPE", "1", "1955,1000,0", "1450,1000,0", "1450,200,0", "1450,200,100", "*cancel*")
+            Sys = "Fűtés visszatérő"
+            Run(AddressOf Ok, "HCAD_PIPE", "1", "3060,1000,1400", "3060,1000,-200", "1400,1000,-200", "1400,200,-200", "1400,200,100", "*cancel*")
+            Run(AddressOf Ok, "HCAD_CALCHEATING")
+            Dim all As List(Of String) = Entities()
+            Dim valve As String = Find(all, "StrangValve", "2000,1000")
+            Assert.Contains("_PROP.Family: (90 14)", valve)
+            Assert.Contains("_PROP.KFactor: (40 5)", valve)
+            Dim supply As String = Find(all, "WaterPipe", "2925,1000")
+            Assert.Contains("_PROP.Length: (40 880)", supply)
+            Assert.Contains("_PROP.p_s: (40 8.3616", supply)
+            Assert.Contains("_PROP.p_sum: (40 24.109", supply)
+        Finally
+            Sys = "Hidegvíz" : TypeId = Nothing
+            Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument = start
+        End Try
     End Sub
 End Class

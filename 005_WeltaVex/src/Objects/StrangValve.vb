@@ -41,6 +41,7 @@ Public Class StrangValve
 
 
    Protected Overrides Sub Init(ByVal ds As IndexDataSet)
+      MyBase.Init(ds)
       Dim c0 As EquipmentConnection
       Dim c1 As EquipmentConnection
       Dim dia0 As Object
