@@ -163,7 +163,7 @@ Public Class SiteDataPage
         ' The same fill runs in Load. Whichever runs first adds the item, and the count check
         ' stops duplicates.
         If Me.AboveComboBox.Items.Count = 0 Then
-            AboveComboBox.Items.AddRange(New Object() {"Balti tenger"})
+            AboveComboBox.Items.AddRange(New Object() {New ComboItem("Balti tenger", "Balti tenger")})
         End If
 
         ' Preselecting the first entry means Above is not left unselected once the page has been
@@ -249,7 +249,7 @@ Public Class SiteDataPage
         Me.ElevationLabel.Text = "Magasság:"
 
         If Me.AboveComboBox.Items.Count = 0 Then
-            AboveComboBox.Items.AddRange(New Object() {"Balti tenger"})
+            AboveComboBox.Items.AddRange(New Object() {New ComboItem("Balti tenger", "Balti tenger")})
         End If
 
     End Sub

@@ -85,7 +85,7 @@ Public Class Jobs16Tests
         Dim p As New ProjectMan.Project
         p.OpenProject(dst)
         Assert.True(CBool(p.GetProperty("WeltaVexProject")))
-        Assert.Equal({"Kiss Béla", "Budapest", "55"}, {p.GetPropertyStr("ClientName"), p.GetPropertyStr("SiteCity"), p.GetPropertyStr("HC_Forw")})
+        Assert.Equal({"Kiss Béla", "Budapest", "Balti tenger", "55"}, {p.GetPropertyStr("ClientName"), p.GetPropertyStr("SiteCity"), p.GetPropertyStr("Above"), p.GetPropertyStr("HC_Forw")})
         Assert.Equal({"Földszint:0", "Emelet:3000"}, p.Floors.Select(Function(fl) fl.Name & ":" & fl.Height).ToArray())
         p.CloseProject()
         Assert.Equal(dst, IO.File.ReadAllLines(IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.Personal), "WeltaVex_recent.log"))(0))
