@@ -36,7 +36,7 @@ Namespace Drawing
         ''' Shared tolerance for the direction, parallel and zero-length tests here. Changing it
         ''' affects every caller at once.
         ''' </summary>
-        Public Shared Tolerance As Tolerance
+        Public Shared Tolerance As New Tolerance(DELTA, DELTA)
 
         ''' <summary>
         ''' Puts a coupling at end idx (0 or 1) of p when the pipe system on that end has a
