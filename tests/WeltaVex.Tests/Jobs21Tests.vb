@@ -178,29 +178,40 @@ Public Class Jobs21Tests
                     End Sub)
     End Sub
 
-    ''' <summary>A water heater's hot outlet to an end point through a DN20 tee, whose branch returns to the heater's circulation inlet.</summary>
+    ''' <summary>A public connection's DN25 run to a water heater, whose DN25 hot run feeds an end point through a 25 tee; the tee's branch returns in DN25 to a 25x20 reducer on a DN20 stub at the heater's circulation inlet.</summary>
     Private Shared Sub CirculationNetwork()
-        Dn = "20"
+        Draw("KC-25", "0", 0, "HCAD_PUBLICCONNECTION", "16", "20000,-20000", "180", "*cancel*")
         Draw("WH-200", "0", 0, "HCAD_WATERHEATER", "17", "23000,-20000", "0", "*cancel*")
-        Draw("VP-20", "1500", 1, "HCAD_ENDPOINT", "16", "26000,-20000", "0", "*cancel*")
+        Draw("VP-25", "1500", 1, "HCAD_ENDPOINT", "16", "26000,-20000", "0", "*cancel*")
+        Draw(Nothing, "0", 0, "HCAD_PIPE", "1", "20000,-20000", "22850,-20000", "22850,-20000,200", "*cancel*")
         Draw(Nothing, "0", 1, "HCAD_PIPE", "1", "23150,-20000,1200", "23150,-20000,1500", "26000,-20000,1500")
-        Draw("PPR-T90-20", "1500", 1, "HCAD_TEE", "1", "25000,-20000,1500", "90", "*cancel*")
-        Draw(Nothing, "0", 4, "HCAD_PIPE", "1", "23000,-19750,900", "23000,-19000,900", "23000,-19000,2000", "25000,-19000,2000", "25000,-20000,2000", "25000,-20000,1515")
+        Draw("PPR-T90-25", "1500", 1, "HCAD_TEE", "1", "25000,-20000,1500", "90", "*cancel*")
+        Dn = "20"
+        Draw(Nothing, "0", 4, "HCAD_PIPE", "1", "23000,-19750,900", "23000,-19500,900", "*cancel*")
+        Draw("PPR-KS-25x20", "900", 4, "HCAD_COUPLING", "1", "23000,-19500,900", "90", "*cancel*")
+        Dn = "25"
+        Draw(Nothing, "0", 4, "HCAD_PIPE", "1", "23000,-19469,900", "23000,-19000,900", "23000,-19000,2000", "25000,-19000,2000", "25000,-20000,2000", "25000,-20000,1516")
     End Sub
 
-    ' J23 circulation: a water heater's hot outlet feeds an end point through a DN20 tee, whose branch returns to the
-    ' heater's circulation inlet (5215 mm of pipe in five runs). The flow is the heat lost over that length,
-    ' 5215*11/(4184.4*2*1000) kg/s at 60 °C, as *1000/972 = 0.0070521 l/s; the 1970 mm run of DN20 (13.2 mm, lambda
-    ' 0.04342 after five Colebrook passes) loses 8.46 Pa, 11.84 with 40 % for its fittings.
+    ' J23 circulation: the cold and hot runs pass; the flow is the heat lost over the circulation's 5175 mm (250, 453,
+    ' 1068, 1968, 968 and 468 mm between its fittings), 5175*11/(4184.4*2*1000) kg/s at 60 °C, as *1000/972 = 0.0069980
+    ' l/s, 0.051 m/s in DN20 (13.2 mm), so it is all sized to DN20: the tee's branch takes a 25x20 reducer, the one at
+    ' the inlet goes. The 468 mm run on it (lambda 0.04352 after five Colebrook passes) loses 1.9837 Pa, 2.7772 with 40 %.
     <Fact>
     Public Sub J23CirculationCalculationSizesTheReturnToTheWaterHeater()
         WithNetwork(Sub()
                         CirculationNetwork()
-                        Assert.Contains("MessageBoxForm|WeltaVex|Talált: 1 hálózat. Ellenőrizve: 1." & vbLf & " Nem találtam hibát.", Dialogs("HCAD_CALCCIRC"))
-                        Dim pipe As String = OnLayer("_PL_CIRCULATION").Single(Function(b) b.Contains("_PROP.Length: (40 1970)"))
-                        Assert.Contains("_PROP.Velocity: (40 0.0070520", pipe)
-                        Assert.Contains("_PROP.p_s: (40 8.4600", pipe)
-                        Assert.Contains("_PROP.p_sum: (40 11.844", pipe)
+                        For Each c As String In {"HCAD_CALCCWATER", "HCAD_CALCHWATER", "HCAD_CALCCIRC"}
+                            Assert.Contains(Dialogs(c), Function(d) d.StartsWith("MessageBoxForm|WeltaVex|Talált: ") AndAlso d.EndsWith(vbLf & " Nem találtam hibát."))
+                        Next
+                        Dim reducer As String = OnLayer("_PL_CIRCULATION").Single(Function(b) b.Contains("_PROP.TypeId: (1 PPR-SZ-25x20)"))
+                        Dim linked As String = "Connected: (1 " & Convert.ToInt64(reducer.Split(New String() {"handle "}, StringSplitOptions.None)(1).Split(" "c)(0), 16) & ")"
+                        Assert.Contains("Connection_1_PROP." & linked, OnLayer("_PL_HOT_WATER").Single(Function(b) b.Contains("(1 PPR-T90-25)")))
+                        Dim pipe As String = OnLayer("_PL_CIRCULATION").Single(Function(b) b.StartsWith("Line ") AndAlso b.Contains(linked))
+                        Assert.Contains("_PROP.Diameter: (1 20)", pipe)
+                        Assert.Contains("_PROP.Velocity: (40 0.0069979", pipe)
+                        Assert.Contains("_PROP.p_s: (40 1.9837", pipe)
+                        Assert.Contains("_PROP.p_sum: (40 2.7772", pipe)
                     End Sub)
     End Sub
 
@@ -348,15 +359,15 @@ Public Class Jobs21Tests
     End Sub
 
     ' J24 hot water: the hot runs and, under the same command, the circulation's runs of 500 mm or more are labelled on
-    ' _PL_LABEL_HW: 1820 and 985 mm of hot, 735, 1070, 1970 and 970 mm of circulation (not the 285 and 470 mm risers).
+    ' _PL_LABEL_HW: 1818 and 984 mm of hot, 1068, 1968 and 968 mm of circulation (not the 284, 250, 453 and 468 mm runs).
     <Fact>
     Public Sub J24HotWaterLabelsTheHotAndCirculationRuns()
         WithNetwork(Sub()
                         CirculationNetwork()
                         Run(AddressOf Answer, "HCAD_LABELH")
                         Dim labels As List(Of Autodesk.AutoCAD.DatabaseServices.MText) = Entities().OfType(Of Autodesk.AutoCAD.DatabaseServices.MText)().Where(Function(m) m.Layer = "_PL_LABEL_HW").ToList()
-                        Assert.Equal(6, labels.Count)
-                        Assert.Contains(labels, Function(l) l.Location.DistanceTo(New Autodesk.AutoCAD.Geometry.Point3d(24000, -19000, 2000)) < 0.001 AndAlso l.Contents = "%%C20mm" & vbLf & "PP-R vízcső PN20")
+                        Assert.Equal(5, labels.Count)
+                        Assert.Contains(labels, Function(l) l.Location.DistanceTo(New Autodesk.AutoCAD.Geometry.Point3d(24000, -19000, 2000)) < 0.001 AndAlso l.Contents = "%%C25mm" & vbLf & "PP-R vízcső PN20")
                     End Sub)
     End Sub
 
