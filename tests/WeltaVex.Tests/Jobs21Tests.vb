@@ -388,14 +388,15 @@ Public Class Jobs21Tests
         Assert.True(list.Contains("PPR-25-4M"), list)
     End Sub
 
-    ' J27 saved: Mentés in the list window writes the list, one row a line, to the file named in the save dialog.
+    ' J27 saved: Mentés in the list window writes the list, one row a line, to the file named in the save dialog; the
+    ' 3 m of PPR-25, sold in 4 m bars only, is one bar whatever the dialog's choice.
     <Fact>
     Public Sub J27MaterialListIsSavedToTheFileNamed()
         Ready()
         SaveAs = IO.Path.Combine(IO.Path.GetTempPath(), "jobs21-" & Guid.NewGuid().ToString("N") & ".csv")
         Try
             Run(AddressOf Answer, "HCAD_MATERIALC")
-            Assert.Contains("PPR-25-4M;PP-R vízcső PN20;PPR-25-4M;25;;;4000 (Tekercs);3;1", IO.File.ReadAllLines(SaveAs))
+            Assert.Contains("PPR-25-4M;PP-R vízcső PN20;PPR-25-4M;25;;;4 (Szál);3;1", IO.File.ReadAllLines(SaveAs))
         Finally
             SaveAs = Nothing
         End Try
@@ -406,5 +407,23 @@ Public Class Jobs21Tests
     Public Sub J28J29SchedulesOpenTheirListWindows()
         Assert.StartsWith("QueryListForm|Jobs21 - Helyiségek|", Dialogs("HCAD_ROOMDATALIST").Single())
         Assert.StartsWith("QueryListForm|Jobs21 - Radiátor|", Dialogs("HCAD_SCHEDULERADIATORPROP").Single())
+    End Sub
+
+    ' J27 bars or coils: 6460 mm of ML 16 (sold in 5 m bars and 200 m coils) in coils (the dialog's default) is
+    ' Floor(6.46/200) = 0 whole coils and a rest, so 1 coil for 6.46 m; in bars (Szálban) it is cut into a 5 m bar and
+    ' a bar for the 1.46 m left: 2 bars, 10 m of bar.
+    <Fact>
+    Public Sub J27MaterialListGivesBarsOrCoilsAsChosen()
+        WithNetwork(Sub()
+                        Dn = "16"
+                        Run(AddressOf Answer, "HCAD_PIPE", "3", "0,-60000", "6460,-60000", "*cancel*")
+                        Assert.Contains("ML-16-TEK;Ötrétegű PE-Xc/Al/PE cső;ML-16-TEK;16;;;200 (Tekercs);6.46;1", Dialogs("HCAD_MATERIALC").Last())
+                        Shown.Clear()
+                        Run(Sub(f)
+                                If TypeOf f Is ListOfResourcesDialog Then CType(f, ListOfResourcesDialog).PieceRadioButton.Checked = True
+                                Answer(f)
+                            End Sub, "HCAD_MATERIALC")
+                        Assert.Contains("ML-16-5M;Ötrétegű PE-Xc/Al/PE cső;ML-16-5M;16;;;5 (Szál);10;2", Shown.Last())
+                    End Sub)
     End Sub
 End Class
