@@ -159,7 +159,7 @@ Public Class RoomSchedule
 										If i > 1 Then ht = i.ToString
 										RadiatorDict.Add(rep.Room.RoomNumber & rep.Room.RoomName & ht, rep)
 										i = 0
-									Catch caex As Exception
+									Catch caex As System.Exception
 										i += 1
 									End Try
 								Loop
@@ -440,7 +440,7 @@ Public Class RoomSchedule
 										If i > 1 Then hst = i.ToString
 										RadiatorDict.Add(rep.Room.RoomNumber & rep.Room.RoomName & hst, rep)
 										i = 0
-									Catch caex As Exception
+									Catch caex As System.Exception
 										i += 1
 									End Try
 								Loop
@@ -465,7 +465,7 @@ Public Class RoomSchedule
 										If cvt.Category = "Megjegyzések" OrElse cvt.Category = "Fizikai" OrElse cvt.Category = "Helyiség" Then
 											dic.Item(cvt.Category).Add(prop)
 										End If
-									Catch ex As Exception
+									Catch ex As System.Exception
 
 									End Try
 								Next
@@ -490,7 +490,7 @@ Public Class RoomSchedule
 													table.AddRow(str, Nothing, Nothing)
 												End If
 											End If
-										Catch ex As Exception
+										Catch ex As System.Exception
 										End Try
 									Next
 									table.BlankRow()
@@ -508,14 +508,14 @@ Public Class RoomSchedule
 						VersionShift.ShowModal(lf, True)
 					End Using
 					documentBlocker.End()
-				Catch ex As Exception
+				Catch ex As System.Exception
 					documentBlocker.Cancel()
 					Throw
 				End Try
 			Finally
 				_Project.Unlock()
 			End Try
-		Catch ex As Exception
+		Catch ex As System.Exception
 			ErrorHandler.Instance.ErrorMessage(ex, MsgBoxStyle.OkOnly)
 		End Try
 		System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
@@ -602,7 +602,7 @@ Public Class RoomSchedule
 										If i > 1 Then hst = i.ToString
 										RadiatorDict.Add(rep.Room.RoomNumber & rep.Room.RoomName & hst, rep)
 										i = 0
-									Catch caex As Exception
+									Catch caex As System.Exception
 										i += 1
 									End Try
 								Loop

@@ -426,4 +426,21 @@ Public Class Jobs21Tests
                         Assert.Contains("ML-16-5M;Ötrétegű PE-Xc/Al/PE cső;ML-16-5M;16;;;5 (Szál);10;2", Shown.Last())
                     End Sub)
     End Sub
+
+    ' J28: two rooms drawn as RoomWithRadiator draws one (101 Nappali, 5 x 4 m), the second keyed apart from the first
+    ' of the same number and name: HCAD_ROOMDATALIST and HCAD_ROOMSCHEDULE give a row for each, HCAD_ROOMFULLSCHEDULE
+    ' the properties of each (Sorszám 101).
+    <Fact>
+    Public Sub J28SchedulesListBothRoomsOfTheProject()
+        WithNetwork(Sub()
+                        For Each x As Integer In {40000, 50000}
+                            Run(AddressOf Answer, "HCAD_ROOM", x & ",-50000", x + 5000 & ",-50000", x + 5000 & ",-50000", x + 5000 & ",-46000", x + 5000 & ",-46000", x & ",-46000", x & ",-46000", x & ",-50000", x + 2500 & ",-48000")
+                        Next
+                        For Each c As String() In {({"HCAD_ROOMDATALIST", "101;Nappali;"}), ({"HCAD_ROOMSCHEDULE", "101;Nappali;"}), ({"HCAD_ROOMFULLSCHEDULE", "Sorszám;101"})}
+                            Dim rows As String() = Dialogs(c(0)).Single().Split(ChrW(10))
+                            Assert.StartsWith("QueryListForm|Jobs21 - Helyiségek|", rows(0))
+                            Assert.Equal(2, rows.Count(Function(r) r.StartsWith(c(1))))
+                        Next
+                    End Sub)
+    End Sub
 End Class
