@@ -245,9 +245,9 @@ Public Class IsometricPlanForm
         ' Cancel, Escape or the close box leaves every stored setting untouched; only an OK result
         ' is saved.
         If (DialogResult <> Windows.Forms.DialogResult.OK) Then Exit Sub
-        ' Validate runs the Validating handlers again, so an empty or rejected field keeps the
-        ' dialog open instead of saving partial input.
-        If (Not Me.Validate()) Then e.Cancel = True : Exit Sub
+        ' ValidateChildren runs every box's Validating handler again, so an empty or rejected field
+        ' keeps the dialog open instead of saving partial input.
+        If (Not Me.ValidateChildren()) Then e.Cancel = True : Exit Sub
 
         ' These five values are saved before the ground check below, so they are stored in both
         ' modes.
@@ -288,8 +288,8 @@ Public Class IsometricPlanForm
     End Sub
 
     ''' <summary>
-    ''' OKBtn carries DialogResult.OK, so whether the dialog stays open is decided by the Validate
-    ''' call in FormClosing, not by these early exits.
+    ''' OKBtn carries DialogResult.OK, so whether the dialog stays open is decided by the
+    ''' ValidateChildren call in FormClosing, not by these early exits.
     ''' </summary>
     Private Sub OKBtn_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OKBtn.Click
         ErrorProvider.Clear()

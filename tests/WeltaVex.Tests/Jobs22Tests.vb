@@ -288,4 +288,28 @@ Public Class Jobs22Tests
         Assert.Equal({"(60000,0,-3000)", "(50000,0,-2940)"}, Entities("Izometria - FSZ - R1 - vetített alaprajz.dwg").OfType(Of Line)().Select(Function(l) l.EndPoint.ToString()).ToArray())
         Acad.DocumentManager.MdiActiveDocument = start
     End Sub
+
+    ' J33's dialog: the unit typed as 250 (500 where 250 is stored already), then the "> 3 m" box emptied by its
+    ' menu's Delete (the focus stays in the unit box, so the emptied box's own Validating never runs): OK keeps
+    ' the dialog open with the mark on that box and stores nothing; with 3 in it again, OK stores the unit.
+    <Fact>
+    Public Sub J33IsometricDialogKeepsABoxEmptiedWithoutItsFocusOnOk()
+        FloorSheet()
+        Dim unit As Func(Of Object) = Function() WeltaVex.Database.UserSettings.Get("UnitTextBox", IsometricPlanForm.Table)
+        Dim seen As New List(Of Object)
+        Dim typed As String = Nothing
+        Run(Sub(f)
+                Dim d As IsometricPlanForm = f
+                typed = If(d.UnitTextBox.Text = "250", "500", "250")
+                seen.Add(unit())
+                d.UnitTextBox.Select() : d.UnitTextBox.Text = typed
+                d.VertGT3TextBox.Text = ""
+                d.OKBtn.PerformClick()
+                seen.AddRange({unit(), d.Visible, d.ErrorProvider.GetError(d.VertGT3TextBox)})
+                d.VertGT3TextBox.Text = "3"
+                d.OKBtn.PerformClick()
+            End Sub, "HCAD_ISOMETRIC")
+        Assert.Equal({seen(0), seen(0), True, "Hiányzó adat!"}, seen)
+        Assert.Equal(CInt(typed), unit())
+    End Sub
 End Class
