@@ -132,12 +132,6 @@ Public Class Jobs18Tests
         Return Last("_PL_ROOM")
     End Function
 
-    ''' <summary>A user's action in the project manager palette while the host waits at its command line.</summary>
-    Private Shared Sub Click(act As Action(Of WeltaVex.ProjectManUserControl))
-        Steps.Palette(act)
-        Run(AddressOf Answer, "")
-    End Sub
-
     ''' <summary>A floor-heating pipe (family 3, 16 mm) of the system from a manifold outlet down to
     ''' depth z, along x to the field's connector, along y to yl, up and into the connector.</summary>
     Private Shared Sub Circuit(system As String, outlet As String, z As Integer, x As Integer, yl As Integer)
@@ -158,14 +152,7 @@ Public Class Jobs18Tests
         Dim start As Autodesk.AutoCAD.ApplicationServices.Document = Acad.DocumentManager.MdiActiveDocument
         If Sheet Is Nothing Then
             Steps.NewProject("Jobs18", 0, "Földszint")
-            Click(Sub(pm)
-                      pm.ProjectElementsTreeView.SelectedNode = pm.ProjectElementsTreeView.Nodes(0).Nodes(0).Nodes(0)
-                      pm.NewSheetToolStripMenuItem2.PerformClick()
-                  End Sub)
-            Click(Sub(pm)
-                      pm.ProjectElementsTreeView.SelectedNode = pm.ProjectElementsTreeView.Nodes(0).Nodes(0).Nodes(0).Nodes(0)
-                      pm.OpenToolStripMenuItem.PerformClick()
-                  End Sub)
+            Steps.OpenNewSheet(AddressOf Answer)
             Sheet = Acad.DocumentManager.MdiActiveDocument
             spacing = 3 : placing = 1
             For Each room As Integer In {20000, 27000}

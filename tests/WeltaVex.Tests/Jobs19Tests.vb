@@ -281,16 +281,7 @@ Public Class Jobs19Tests
     Public Sub J18StrangValveKeepsItsFamilyAndZetaForTheHeatingCalculation()
         NewProject()
         Dim start As Autodesk.AutoCAD.ApplicationServices.Document = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
-        Steps.Palette(Sub(pm)
-                          pm.ProjectElementsTreeView.SelectedNode = pm.ProjectElementsTreeView.Nodes(0).Nodes(0).Nodes(0)
-                          pm.NewSheetToolStripMenuItem2.PerformClick()
-                      End Sub)
-        Run(AddressOf Fill, "")
-        Steps.Palette(Sub(pm)
-                          pm.ProjectElementsTreeView.SelectedNode = pm.ProjectElementsTreeView.Nodes(0).Nodes(0).Nodes(0).Nodes(0)
-                          pm.OpenToolStripMenuItem.PerformClick()
-                      End Sub)
-        Run("")
+        Steps.OpenNewSheet(AddressOf Fill)
         Try
             RunNested(AddressOf Fill, "HCAD_ROOM", "0,0", "5000,0", "5000,0", "5000,4000", "5000,4000", "0,4000", "0,4000", "0,0", "2500,2000")
             Dim room As String = Nothing

@@ -84,25 +84,12 @@ Public Class Jobs21Tests
         If f.Visible Then f.DialogResult = DialogResult.OK
     End Sub
 
-    ''' <summary>A user's action in the project manager palette while the host waits at its command line.</summary>
-    Private Shared Sub Click(act As Action(Of ProjectManUserControl))
-        Steps.Palette(act)
-        Run(AddressOf Answer, "")
-    End Sub
-
     ''' <summary>The project (Új... in the palette), a sheet on its floor (Új lap, then Megnyitás), then the run drawn on it.</summary>
     Private Shared Sub Ready()
         If m_Ready Then Return
         m_Ready = True
         Steps.NewProject("Jobs21", 0, "Földszint")
-        Click(Sub(pm)
-                  pm.ProjectElementsTreeView.SelectedNode = pm.ProjectElementsTreeView.Nodes(0).Nodes(0).Nodes(0)
-                  pm.NewSheetToolStripMenuItem2.PerformClick()
-              End Sub)
-        Click(Sub(pm)
-                  pm.ProjectElementsTreeView.SelectedNode = pm.ProjectElementsTreeView.Nodes(0).Nodes(0).Nodes(0).Nodes(0)
-                  pm.OpenToolStripMenuItem.PerformClick()
-              End Sub)
+        Steps.OpenNewSheet(AddressOf Answer)
         Run(AddressOf Answer, "HCAD_PUBLICCONNECTION", "16", "0,0", "180", "*cancel*", "HCAD_ENDPOINT", "16", "3000,0", "0", "*cancel*", "HCAD_PIPE", "1", "0,0", "3000,0", "*cancel*")
     End Sub
 

@@ -1,6 +1,6 @@
 ''' <summary>
 ''' A user's steps that several job tests take: a file dialog answered, an action in the project
-''' manager palette, a new project made through its wizard.
+''' manager palette, a new project made through its wizard, a new sheet opened on its first floor.
 ''' </summary>
 Public Module Steps
 
@@ -20,6 +20,20 @@ Public Module Steps
         pm.BeginInvoke(Sub() act(pm))
         Return pm
     End Function
+
+    ''' <summary>"Új lap" on the project's first floor, its dialog answered by answer, then "Megnyitás" of that sheet.</summary>
+    Public Sub OpenNewSheet(ByVal answer As Action(Of Form))
+        Palette(Sub(pm)
+                    pm.ProjectElementsTreeView.SelectedNode = pm.ProjectElementsTreeView.Nodes(0).Nodes(0).Nodes(0)
+                    pm.NewSheetToolStripMenuItem2.PerformClick()
+                End Sub)
+        Run(answer, "")
+        Palette(Sub(pm)
+                    pm.ProjectElementsTreeView.SelectedNode = pm.ProjectElementsTreeView.Nodes(0).Nodes(0).Nodes(0).Nodes(0)
+                    pm.OpenToolStripMenuItem.PerformClick()
+                End Sub)
+        Run(answer, "")
+    End Sub
 
     ''' <summary>"Új..." in the palette and the wizard filled in: a project in a new temporary folder with the given floors, each of the given height.</summary>
     Public Function NewProject(ByVal name As String, ByVal height As Integer, ByVal ParamArray floors As String()) As WeltaVex.ProjectManUserControl
