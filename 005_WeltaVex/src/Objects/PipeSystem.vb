@@ -548,7 +548,7 @@ Namespace Objects
             Dim fO As Boolean = False
             Dim fP0 As Boolean = False
 
-            If Me.Owner.GetType.IsSubclassOf(GetType(Equipment)) Or Me.Owner.GetType Is GetType(Equipment) Then
+            If Me.Owner.GetType.IsSubclassOf(GetType(Equipment)) Or Me.Owner.GetType Is GetType(Equipment) Or TypeOf Me.Owner Is DryWetGroup Then
                 If Me.GetType Is GetType(EquipmentConnection) Then
                     txO = CType(Me, EquipmentConnection).System
                 End If
@@ -564,7 +564,7 @@ Namespace Objects
             Dim fP As Boolean = False
             Dim fP1 As Boolean = False
 
-            If o.GetType.IsSubclassOf(GetType(Equipment)) Or o.GetType Is GetType(Equipment) Then
+            If o.GetType.IsSubclassOf(GetType(Equipment)) Or o.GetType Is GetType(Equipment) Or TypeOf o Is DryWetGroup Then
                 If c.GetType Is GetType(EquipmentConnection) Then
                     txP = CType(c, EquipmentConnection).System
                 End If
