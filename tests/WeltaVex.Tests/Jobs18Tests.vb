@@ -17,12 +17,16 @@ Public Class Jobs18Tests
     ''' <summary>The texts of the message boxes and the rows of the list windows shown.</summary>
     Private Shared ReadOnly Shown As New List(Of String)
     Private Shared Sheet As Autodesk.AutoCAD.ApplicationServices.Document
+    Private Shared circuits As String = "2"
+    ''' <summary>The sheet's wet and dry wall-heating groups and the manifold they hang on.</summary>
+    Private Shared wetGroup, dryGroup, wallManifold As String
 
     ' The dialogs as a user fills them: room 101 with one wall type drawn four times; floor
     ' heating laid by the metre (serpentine pipes) or on system plates (spiral) at the spacing
     ' asked for, 45/35 °C; a wet wall field from 300 to 2000 mm, then a dry ceiling panel, then
-    ' Befejez; wall heating 40/35 °C in 2 circuits; the project Jobs18 with its floor and sheet; a
-    ' pipe of the system and diameter asked for; message boxes and lists read and closed.
+    ' Befejez; wall heating 40/35 °C in 2 circuits (1 on the sheet), Ø16 hoses; the project Jobs18
+    ' with its floor and sheet; a pipe of the system and diameter asked for; message boxes and
+    ' lists read and closed.
     Private Shared Sub Answer(f As Form)
         Dim rows As IEnumerable(Of String) = f.Controls.Find("ListView", True).OfType(Of ListView)().SelectMany(Function(lv) lv.Items.Cast(Of ListViewItem)()).Select(Function(i) String.Join(";", i.SubItems.Cast(Of ListViewItem.ListViewSubItem)().Select(Function(s) s.Text)))
         Shown.Add(String.Join(vbLf, rows) & Convert.ToString(f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)?.GetValue(f)))
@@ -68,7 +72,8 @@ Public Class Jobs18Tests
             w.CheckBox_Heating.Checked = True
             w.TextBox_Heating_Supply.Text = "40"
             w.TextBox_Heating_Return.Text = "35"
-            w.TextBox_Circ.Text = "2"
+            w.TextBox_Circ.Text = circuits
+            w.Diameter = "16"
         ElseIf TypeOf f Is WeltaVex.FloorHeatingManifoldForm AndAlso saveTo IsNot Nothing Then
             Dim m As WeltaVex.FloorHeatingManifoldForm = f
             m.BeginInvoke(Sub()
@@ -133,11 +138,20 @@ Public Class Jobs18Tests
     End Function
 
     ''' <summary>A floor-heating pipe (family 3, 16 mm) of the system from a manifold outlet down to
-    ''' depth z, along x to the field's connector, along y to yl, up and into the connector.</summary>
-    Private Shared Sub Circuit(system As String, outlet As String, z As Integer, x As Integer, yl As Integer)
+    ''' depth z, along x to the connector, along y to yl, up to its height h and into the connector
+    ''' at y (a field's at 0 and -25).</summary>
+    Private Shared Sub Circuit(system As String, outlet As String, z As Integer, x As String, yl As Integer, Optional h As Integer = 0, Optional y As Integer = -25)
         pipe = {system, "16"}
         Dim o As String() = outlet.Split(","c)
-        Run(AddressOf Answer, "HCAD_PIPE", "3", outlet & ",-40", outlet & "," & z, x & "," & o(1) & "," & z, x & "," & yl & "," & z, x & "," & yl & ",0", x & ",-25,0")
+        Run(AddressOf Answer, "HCAD_PIPE", "3", outlet & ",-40", outlet & "," & z, x & "," & o(1) & "," & z, x & "," & yl & "," & z, x & "," & yl & "," & h, x & "," & y & "," & h)
+    End Sub
+
+    ''' <summary>The manifold's main ports at (26000, y) and (26000, y - 100) fed by the heating supply and return.</summary>
+    Private Shared Sub Feed(y As Integer)
+        pipe = {"2", "25"}
+        Run(AddressOf Answer, "HCAD_PIPE", "1", "25400," & y, "26000," & y)
+        pipe = {"3", "25"}
+        Run(AddressOf Answer, "HCAD_PIPE", "1", "25400," & y - 100, "26000," & y - 100)
     End Sub
 
     ''' <summary>
@@ -145,7 +159,8 @@ Public Class Jobs18Tests
     ''' floor, Megnyitás), then returns to the drawing it started in. The sheet, made once, holds
     ''' rooms 101 and 102 with floor heating and between them a PFO-2 manifold joined to each field
     ''' by a supply (system 6) and a return (system 7) pipe, its main ports fed by the heating
-    ''' supply and return (systems 2 and 3).
+    ''' supply and return (systems 2 and 3). Room 102 also holds a wet wall field and a dry ceiling
+    ''' panel, a wall-heating group of one circuit on each, joined the same way to a second PFO-2.
     ''' </summary>
     Private Shared Sub OnSheet(act As Action)
         Run()
@@ -160,15 +175,27 @@ Public Class Jobs18Tests
                 Run(AddressOf Answer, "HCAD_FLOORHEATING", DrawRoom(room), room + 2500 & ",0", "0", room + 2500 & ",1000")
             Next
             number = "101"
+            fields = 0 : circuits = "1"
+            Run(AddressOf Answer, "HCAD_DRAWFIELD", Last("_PL_ROOM"), "27000,1000", "27000,3000", "29500,2000", "0")
+            Dim dry As String = Last("_PL_SURFACEHC")
+            Run(AddressOf Answer, "HCAD_WALLHEATING", Last("_PL_SURFACEHC", "Line"), "300", "27000,1500", "0")
+            wetGroup = Last("_PL_SURFACEHC")
+            Run(AddressOf Answer, "HCAD_WALLHEATING", dry, "300", "28000,2000", "0")
+            dryGroup = Last("_PL_SURFACEHC")
+            circuits = "2"
+            Run(AddressOf Answer, "HCAD_FLOORHEATINGMANIFOLD", "13", "26000,3500", "0", "*cancel*")
+            wallManifold = Last("0")
+            Circuit("6", "26050,3500", -1200, "26962.5", 1000, 300, 1475)
+            Circuit("7", "26050,3400", -1400, "27037.5", 900, 300, 1475)
+            Circuit("6", "26100,3500", -1600, "27962.5", 1500, 300, 1975)
+            Circuit("7", "26100,3400", -1800, "28037.5", 1400, 300, 1975)
+            Feed(3500)
             Run(AddressOf Answer, "HCAD_FLOORHEATINGMANIFOLD", "13", "26000,2000", "0", "*cancel*")
             Circuit("6", "26050,2000", -600, 22425, -500)
             Circuit("7", "26050,1900", -400, 22575, -400)
             Circuit("6", "26100,2000", -800, 29425, -700)
             Circuit("7", "26100,1900", -1000, 29575, -400)
-            pipe = {"2", "25"}
-            Run(AddressOf Answer, "HCAD_PIPE", "1", "25400,2000", "26000,2000")
-            pipe = {"3", "25"}
-            Run(AddressOf Answer, "HCAD_PIPE", "1", "25400,1900", "26000,1900")
+            Feed(2000)
         End If
         Acad.DocumentManager.MdiActiveDocument = Sheet
         Try
@@ -218,7 +245,8 @@ Public Class Jobs18Tests
 
     ' J13: a wet wall field and a dry ceiling panel in the room; wall heating on the wet field in
     ' 2 circuits: one group block on _PL_SURFACEHC holding the field, with a supply and a return
-    ' connection (systems 6, 7) per circuit.
+    ' connection (systems 6, 7) per circuit. On the sheet, floor-heating pipes from a manifold's
+    ' outlets end joined at the wet and the dry group's connectors.
     <Fact>
     Public Sub WallAndCeilingFieldsThenWallHeatingInTwoCircuits()
         Dim room As String = DrawRoom()
@@ -235,6 +263,11 @@ Public Class Jobs18Tests
         Assert.Equal(4, Prop(grp, "Connection._CNT"))
         Assert.Equal({6, 7, 6, 7}, Enumerable.Range(0, 4).Select(Function(i) CInt(Prop(grp, "Connection_" & i & "_PROP.System"))))
         Assert.Contains("Line", parts)
+        OnSheet(Sub()
+                    For Each h As String In {wetGroup, dryGroup, wallManifold}
+                        Assert.DoesNotContain("0", Enumerable.Range(0, CInt(Prop(h, "Connection._CNT"))).Select(Function(i) CStr(Prop(h, "Connection_" & i & "_PROP.Connected"))))
+                    Next
+                End Sub)
     End Sub
 
     ' J13: a wet wall field from 1800 up to 200 is refused on Lehelyez (the mark on the bottom, the
@@ -318,21 +351,36 @@ Public Class Jobs18Tests
         Assert.Matches("^2\. Kör;.* Pa;2\.5$", list.Last())
     End Sub
 
-    ' J30: the calculation finds the manifold's network without error; the schedule lists the
+    ' J30: the calculation finds the manifolds' networks without error; the schedule lists each
     ' manifold, then one row per circuit: room, length, the field's 133 m, valve position, pressure
     ' drop, flow and power. Lengths worked by hand: 133 m plus the pipes' straight runs (14.67 m
     ' and 16.37 m) less 8 bends of 128 mm radius, each 2 * 128 - pi/2 * 128 = 54.9 mm shorter.
     ' The longer circuit is the reference with its valve open (2.5), the other is throttled to the
     ' same pressure drop; the flow carries the circuit's power at 45 °C (4179.5 J/kgK, 990.25
-    ' kg/m³) and 10 K.
+    ' kg/m³) and 10 K. The wall-heating manifold lists the wet circuit (registers of 22 and 23 m)
+    ' and the dry panel (9.6 m). The dry group's loss worked by hand: 60.75 W at the project's
+    ' 45/35 °C is 0.0014652 l/s, 5.2338 kg/h; the register curve at 40 °C gives 13.3274 Pa/m over
+    ' 9.6 m, 127.94 Pa, plus 1.2 * rho * v² / 2 at 0.034068 m/s in the 7.4 mm register tube,
+    ' 0.69 Pa, plus the Ø16 hose's 0.002 Pa: 128.64 Pa. The heating material list then holds the
+    ' floor and wall pipes, rails, Euroconus and couplings by their catalogue codes.
     <Fact>
     Public Sub FloorHeatingCalculatedAndScheduledPerCircuit()
+        Dim drops As Double() = Nothing
         OnSheet(Sub()
                     Shown.Clear()
-                    Run(AddressOf Answer, "HCAD_CALCFLOORHEATING", "HCAD_FLOORHEATINGDATASCHEDULE")
+                    Run(AddressOf Answer, "HCAD_CALCFLOORHEATING", "HCAD_FLOORHEATINGDATASCHEDULE", "HCAD_MATERIALHEATING")
+                    drops = {Prop(dryGroup, "HPressureDrop"), Prop(wetGroup, "Circuits_0_PROP.HPressureDrop")}
                 End Sub)
-        Assert.Equal("Talált: 1 hálózat. Ellenőrizve: 1." & vbLf & " Nem találtam hibát.", Shown(0))
-        Dim rows As String() = Shown(1).Split(ChrW(10))
+        Assert.Equal("Talált: 2 hálózat. Ellenőrizve: 2." & vbLf & " Nem találtam hibát.", Shown(0))
+        Dim manifolds As String() = Shown(1).Split({vbLf & vbLf}, StringSplitOptions.RemoveEmptyEntries)
+        Dim wall As String() = manifolds.Single(Function(m) Not m.Contains(";101;")).Split(ChrW(10))
+        Assert.Equal({"1;102;45", "2;102;9.6"}, wall.Skip(1).Where(Function(r) r <> "").Select(Function(r) r.Split(";"c)).Select(Function(r) String.Join(";", r(1), r(3), r(7))))
+        Assert.Equal(128.64, Math.Round(drops(0), 2))
+        Assert.True(drops(1) > 0 AndAlso drops(1) < Double.MaxValue, drops(1).ToString())
+        Dim list As String = Shown.Last()
+        Assert.DoesNotContain("Adatbázis hiba", list)
+        Assert.All({"ML-16-FH-TEK;Ötrétegű PE-Xc/Al/PE cső;", "WH-16-TEK;Falfűtés cső;", "WH-10-TEK;Falfűtés cső;", vbLf & "WH-SIN;", vbLf & "EK-16;", vbLf & "WH-KS-16x10;"}, Sub(r) Assert.Contains(r, list))
+        Dim rows As String() = manifolds.Single(Function(m) m.Contains(";101;")).Split(ChrW(10))
         Assert.StartsWith("PFO-2;", rows(0))
         Dim c As List(Of String()) = rows.Skip(1).Where(Function(r) r <> "").Select(Function(r) r.Split(";"c)).ToList()
         Assert.Equal({"1;101;147.23;133", "2;102;148.93;133"}, c.Select(Function(r) String.Join(";", r(1), r(3), r(6), r(7))))

@@ -409,7 +409,7 @@ Public Class Jobs21Tests
 
     ' J27 bars or coils: 6460 mm of ML 16 (sold in 5 m bars and 200 m coils) in coils (the dialog's default) is
     ' Floor(6.46/200) = 0 whole coils and a rest, so 1 coil for 6.46 m; in bars (Szálban) it is cut into a 5 m bar and
-    ' a bar for the 1.46 m left: 2 bars, 10 m of bar.
+    ' a bar for the 1.46 m left: 2 bars, 10 m of bar, and a press coupling where they join.
     <Fact>
     Public Sub J27MaterialListGivesBarsOrCoilsAsChosen()
         WithNetwork(Sub()
@@ -422,6 +422,7 @@ Public Class Jobs21Tests
                                 Answer(f)
                             End Sub, "HCAD_MATERIALC")
                         Assert.Contains("ML-16-5M;Ötrétegű PE-Xc/Al/PE cső;ML-16-5M;16;;;5 (Szál);10;2", Shown.Last())
+                        Assert.Contains("ML-K-16;Ötrétegű PE-Xc/Al/PE cső;Préskarmantyú 16;16;16;;;;1", Shown.Last())
                     End Sub)
     End Sub
 
