@@ -31,23 +31,10 @@ Public Class Jobs18Tests
         Dim rows As IEnumerable(Of String) = f.Controls.Find("ListView", True).OfType(Of ListView)().SelectMany(Function(lv) lv.Items.Cast(Of ListViewItem)()).Select(Function(i) String.Join(";", i.SubItems.Cast(Of ListViewItem.ListViewSubItem)().Select(Function(s) s.Text)))
         Shown.Add(String.Join(vbLf, rows) & Convert.ToString(f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)?.GetValue(f)))
         If TypeOf f Is WeltaVex.RoomForm Then
-            Dim r As WeltaVex.RoomForm = f
-            r.NumberTextBox.Text = number
-            r.NameTextBox.Text = "Nappali"
-            r.TemperatureTextBox.Text = "20"
-            r.OuterTemperatureTextBox.Text = "-15"
-            r.HeightTextBox.Text = "2700"
-            r.FloorComboBox.SelectedIndex = 0
-            r.RoofComboBox.SelectedIndex = 0
-            r.TabControl.SelectedTab = r.WallsTabPage
-            r.WallAddButton.PerformClick()
-            r.LaminatedComboBox.SelectedIndex = 0
-            r.SitingComboBox.SelectedIndex = 0
+            Steps.FillRoom(f, number, "Nappali", "20")
             walls = 0
         ElseIf TypeOf f Is WeltaVex.DrawWallForm Then
-            Dim w As WeltaVex.DrawWallForm = f
-            AddHandler w.VisibleChanged, Sub() If Not w.Visible Then w.Tag = Nothing
-            w.WallListView.Items(0).Selected = True
+            Steps.FillWall(f)
         ElseIf TypeOf f Is WeltaVex.FloorHeatingForm Then
             Dim h As WeltaVex.FloorHeatingForm = f
             h.PipeDistance = spacing

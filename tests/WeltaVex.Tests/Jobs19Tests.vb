@@ -218,19 +218,11 @@ Public Class Jobs19Tests
     ''' </summary>
     Private Shared Sub Fill(f As Form)
         If TypeOf f Is WeltaVex.RoomForm Then
-            Dim r As WeltaVex.RoomForm = f
-            r.NumberTextBox.Text = "101" : r.NameTextBox.Text = "Nappali" : r.TemperatureTextBox.Text = "20"
-            r.OuterTemperatureTextBox.Text = "-15" : r.HeightTextBox.Text = "2700"
-            r.FloorComboBox.SelectedIndex = 0 : r.RoofComboBox.SelectedIndex = 0
-            r.TabControl.SelectedTab = r.WallsTabPage
-            r.WallAddButton.PerformClick()
-            r.LaminatedComboBox.SelectedIndex = 0 : r.SitingComboBox.SelectedIndex = 0
+            Steps.FillRoom(f, "101", "Nappali", "20")
             f.DialogResult = DialogResult.OK
             Return
         ElseIf TypeOf f Is WeltaVex.DrawWallForm Then
-            Dim w As WeltaVex.DrawWallForm = f
-            AddHandler w.VisibleChanged, Sub() If Not w.Visible Then w.Tag = Nothing
-            w.WallListView.Items(0).Selected = True
+            Steps.FillWall(f)
             f.DialogResult = DialogResult.OK
             Return
         ElseIf TypeOf f Is WeltaVex.RadiatorForm Then

@@ -17,12 +17,7 @@ Public Class Jobs21Tests
         Shown.Add(f.GetType().Name & "|" & f.Text & "|" & String.Join(vbLf, rows) & Convert.ToString(f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)?.GetValue(f)))
         Select Case f.GetType().Name
             Case "RoomForm"
-                Dim r As RoomForm = CType(f, RoomForm)
-                r.NumberTextBox.Text = "101" : r.NameTextBox.Text = "Nappali" : r.TemperatureTextBox.Text = "20" : r.OuterTemperatureTextBox.Text = "-15" : r.HeightTextBox.Text = "2700"
-                r.FloorComboBox.SelectedIndex = 0 : r.RoofComboBox.SelectedIndex = 0
-                r.TabControl.SelectedTab = r.WallsTabPage
-                r.WallAddButton.PerformClick()
-                r.LaminatedComboBox.SelectedIndex = 0 : r.SitingComboBox.SelectedIndex = 0
+                Steps.FillRoom(f, "101", "Nappali", "20")
             Case "QueryListForm"
                 If SaveAs IsNot Nothing Then
                     f.BeginInvoke(Sub()
@@ -55,8 +50,7 @@ Public Class Jobs21Tests
                 Next
                 v.TypeIdComboBox.SelectedIndex = Math.Max(0, v.TypeIdComboBox.Items.Cast(Of ComboItem)().ToList().FindIndex(Function(i) CStr(i.Id).EndsWith("-PPR20")))
             Case "DrawWallForm"
-                AddHandler f.VisibleChanged, Sub() If Not f.Visible Then f.Tag = Nothing
-                CType(f, DrawWallForm).WallListView.Items(0).Selected = True
+                Steps.FillWall(f)
             Case "EquipmentForm", "FittingForm"
                 Dim ids As ComboBox = CType(f.Controls.Find("TypeIdComboBox", True)(0), ComboBox)
                 If TypeId Is Nothing Then ids.SelectedIndex = 2 Else FormSupport.SetComboValue(ids, TypeId)

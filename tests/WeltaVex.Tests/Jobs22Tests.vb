@@ -84,15 +84,9 @@ Public Class Jobs22Tests
     ''' </summary>
     Private Shared Sub Heating(f As Form)
         If TypeOf f Is RoomForm Then
-            Dim r As RoomForm = f
-            r.NumberTextBox.Text = "101" : r.NameTextBox.Text = "Fürdő" : r.TemperatureTextBox.Text = "24" : r.OuterTemperatureTextBox.Text = "-15" : r.HeightTextBox.Text = "2700"
-            r.FloorComboBox.SelectedIndex = 0 : r.RoofComboBox.SelectedIndex = 0
-            r.TabControl.SelectedTab = r.WallsTabPage
-            r.WallAddButton.PerformClick()
-            r.LaminatedComboBox.SelectedIndex = 0 : r.SitingComboBox.SelectedIndex = 0
+            Steps.FillRoom(f, "101", "Fürdő", "24")
         ElseIf TypeOf f Is DrawWallForm Then
-            AddHandler f.VisibleChanged, Sub() If Not f.Visible Then f.Tag = Nothing
-            CType(f, DrawWallForm).WallListView.Items(0).Selected = True
+            Steps.FillWall(f)
         ElseIf TypeOf f Is WallHeatingFieldsDrawing Then
             Dim d As WallHeatingFieldsDrawing = f
             AddHandler d.VisibleChanged, Sub() If Not d.Visible Then d.Tag = Nothing

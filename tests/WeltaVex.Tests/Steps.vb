@@ -1,8 +1,25 @@
 ''' <summary>
 ''' A user's steps that several job tests take: a file dialog answered, an action in the project
-''' manager palette, a new project made through its wizard, a new sheet opened on its first floor.
+''' manager palette, a new project made through its wizard, a new sheet opened on its first floor,
+''' a room's dialogs filled.
 ''' </summary>
 Public Module Steps
+
+    ''' <summary>The room dialog filled: number, name and temperature as given, -15 °C outside, 2700 mm high, the first floor and roof, one wall of the first wall type and siting.</summary>
+    Public Sub FillRoom(ByVal r As WeltaVex.RoomForm, ByVal number As String, ByVal name As String, ByVal temperature As String)
+        r.NumberTextBox.Text = number : r.NameTextBox.Text = name : r.TemperatureTextBox.Text = temperature
+        r.OuterTemperatureTextBox.Text = "-15" : r.HeightTextBox.Text = "2700"
+        r.FloorComboBox.SelectedIndex = 0 : r.RoofComboBox.SelectedIndex = 0
+        r.TabControl.SelectedTab = r.WallsTabPage
+        r.WallAddButton.PerformClick()
+        r.LaminatedComboBox.SelectedIndex = 0 : r.SitingComboBox.SelectedIndex = 0
+    End Sub
+
+    ''' <summary>The wall dialog, shown again for each wall, with the first wall type chosen each time.</summary>
+    Public Sub FillWall(ByVal w As WeltaVex.DrawWallForm)
+        AddHandler w.VisibleChanged, Sub() If Not w.Visible Then w.Tag = Nothing
+        w.WallListView.Items(0).Selected = True
+    End Sub
 
     ''' <summary>A file dialog (f, the form Mono shows for it) answered with a typed file name and its Open or Save button.</summary>
     Public Sub ChooseFile(ByVal f As Form, ByVal file As String)
