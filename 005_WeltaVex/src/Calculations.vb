@@ -286,7 +286,7 @@ Public Class Calculations
                 'második sor 7-0-sp-20-40
                 cpipe = DatabaseManager.Instance.Item("coupling")
                 If (cpipe IsNot Nothing) Then
-                    Dim cindex As Table.Index = cpipe.GetIndex("Something", "family", "connectivity0", "connectivity1", "diameter0", "diameter1")
+                    Dim cindex As Table.Index = cpipe.GetIndex("family_connectivity0_connectivity1_diameter0_diameter1", "family", "connectivity0", "connectivity1", "diameter0", "diameter1")
                     cindex.SetFilter(f, item.ToString(), itm.ToString(), d0, d1)
                     If cindex.FilterDataSet.RecordCount > 0 Then
                         cindex.FilterDataSet.First()
@@ -343,7 +343,7 @@ Public Class Calculations
         Dim cpipe As Table = DatabaseManager.Instance.Item("coupling")
         Dim cindex As Table.Index
         If (cpipe IsNot Nothing) Then
-            cindex = cpipe.GetIndex("Something", "family", "diameter0", "diameter1")
+            cindex = cpipe.GetIndex("family_diameter0_diameter1", "family", "diameter0", "diameter1")
             cindex.SetFilter(f, d0, d1)
             If cindex.FilterDataSet.RecordCount > 0 Then
                 cindex.FilterDataSet.First()
@@ -361,7 +361,7 @@ Public Class Calculations
         ' cpipe cannot be Nothing here, because a missing table already threw above.
         If tid = "" Then
             'reverse
-            cindex = cpipe.GetIndex("Something", "family", "diameter0", "diameter1")
+            cindex = cpipe.GetIndex("family_diameter0_diameter1", "family", "diameter0", "diameter1")
             cindex.SetFilter(f, d1, d0)
             If cindex.FilterDataSet.RecordCount > 0 Then
                 cindex.FilterDataSet.First()

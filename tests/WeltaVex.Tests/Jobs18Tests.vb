@@ -349,11 +349,22 @@ Public Class Jobs18Tests
     ' 45/35 °C is 0.0014652 l/s, 5.2338 kg/h; the register curve at 40 °C gives 13.3274 Pa/m over
     ' 9.6 m, 127.94 Pa, plus 1.2 * rho * v² / 2 at 0.034068 m/s in the 7.4 mm register tube,
     ' 0.69 Pa, plus the Ø16 hose's 0.002 Pa: 128.64 Pa. The heating material list then holds the
-    ' floor and wall pipes, rails, Euroconus and couplings by their catalogue codes.
+    ' floor and wall pipes, rails, Euroconus and couplings by their catalogue codes, though the
+    ' cold-water list ran first: that one, in bars, lists the press coupling of 6460 mm of ML 16
+    ' and none of the heating items.
     <Fact>
     Public Sub FloorHeatingCalculatedAndScheduledPerCircuit()
         Dim drops As Double() = Nothing
+        Dim water As String = Nothing
         OnSheet(Sub()
+                    pipe = {"0", "16"}
+                    Run(AddressOf Answer, "HCAD_PIPE", "3", "20000,-60000", "26460,-60000")
+                    Shown.Clear()
+                    Run(Sub(f)
+                            If TypeOf f Is WeltaVex.ListOfResourcesDialog Then CType(f, WeltaVex.ListOfResourcesDialog).PieceRadioButton.Checked = True
+                            Answer(f)
+                        End Sub, "HCAD_MATERIALC")
+                    water = Shown.Last()
                     Shown.Clear()
                     Run(AddressOf Answer, "HCAD_CALCFLOORHEATING", "HCAD_FLOORHEATINGDATASCHEDULE", "HCAD_MATERIALHEATING")
                     drops = {Prop(dryGroup, "HPressureDrop"), Prop(wetGroup, "Circuits_0_PROP.HPressureDrop")}
@@ -367,6 +378,8 @@ Public Class Jobs18Tests
         Dim list As String = Shown.Last()
         Assert.DoesNotContain("Adatbázis hiba", list)
         Assert.All({"ML-16-FH-TEK;Ötrétegű PE-Xc/Al/PE cső;", "WH-16-TEK;Falfűtés cső;", "WH-10-TEK;Falfűtés cső;", vbLf & "WH-SIN;", vbLf & "EK-16;", vbLf & "WH-KS-16x10;"}, Sub(r) Assert.Contains(r, list))
+        Assert.Contains(vbLf & "ML-K-16;", water)
+        Assert.All({"EK-16", "WH-"}, Sub(r) Assert.DoesNotContain(r, water))
         Dim rows As String() = manifolds.Single(Function(m) m.Contains(";101;")).Split(ChrW(10))
         Assert.StartsWith("PFO-2;", rows(0))
         Dim c As List(Of String()) = rows.Skip(1).Where(Function(r) r <> "").Select(Function(r) r.Split(";"c)).ToList()

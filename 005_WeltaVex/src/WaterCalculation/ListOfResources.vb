@@ -1177,7 +1177,7 @@ Namespace WaterCalculation
                             End If
                         End If
 
-                    ElseIf TypeOf wr.PipeSystem Is DryWetGroup Then
+                    ElseIf system__1 = 2 AndAlso TypeOf wr.PipeSystem Is DryWetGroup Then
 
 
                         ' Darabszámok meghatározása
@@ -1497,10 +1497,10 @@ Namespace WaterCalculation
                             ' Ha a psr-hez kapcsolt elemek ha falipipe, akkor mindegyikkel a fuggvény meghivása
                             For Each wr_connection As ConnectionReplacer In wr.Connections
 
-                                ' Connections 0 and 1 are skipped. Each further outlet adds one
-                                ' Euroconus for the diameter of its first pipe. Outlets with no
+                                ' Connections 0 and 1 are skipped. In the heating list, each further
+                                ' outlet adds one Euroconus for the diameter of its first pipe. Outlets with no
                                 ' pipe found are skipped.
-                                If Not (wr_connection.Connection.Index <= 1) Then
+                                If system__1 = 2 AndAlso Not (wr_connection.Connection.Index <= 1) Then
 
                                     Dim fpd As String = FirstPipeDiameter(wr_connection.Connected, wr)
 

@@ -54,9 +54,17 @@ Namespace ApplicationServices
             Return Add(New Document(db, "Drawing" & m_NewCount & ".dwg", False))
         End Function
 
-        ''' <summary>Opens a drawing file of the stand-in's format as the active document.</summary>
+        ''' <summary>
+        ''' Opens a drawing file of the stand-in's format as the active document. A file already
+        ''' open for writing is not read again: that document is made active and returned.
+        ''' </summary>
         Friend Function OpenFile(fileName As String, forReadOnly As Boolean) As Document
             Dim path As String = IO.Path.GetFullPath(fileName)
+            Dim open As Document = m_Documents.FirstOrDefault(Function(d) Not d.IsReadOnly AndAlso d.Name = path)
+            If Not forReadOnly AndAlso open IsNot Nothing Then
+                m_Active = open
+                Return open
+            End If
             Dim db As New DatabaseServices.Database(False, True)
             db.ReadDwgFile(path, If(forReadOnly, IO.FileShare.Read, IO.FileShare.ReadWrite), True, "")
             Return Add(New Document(db, path, forReadOnly))
