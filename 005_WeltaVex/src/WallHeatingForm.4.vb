@@ -388,8 +388,7 @@ Partial Public Class WallHeatingForm
         ErrorProvider.Clear()
         ' Unlike the lambda box, this does not cancel, so focus can still leave with an invalid
         ' value.
-        If FormSupport.CheckTextBoxInteger(ErrorProvider, TextBox_FontSize, "Az értéknek pozitív egész számnak kell lennie", True) = False Then
-        End If
+        FormSupport.CheckTextBoxInteger(ErrorProvider, TextBox_FontSize, "Az értéknek pozitív egész számnak kell lennie", True)
     End Sub
 
     Private Sub TextBox_Thickness_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles TextBox_Thickness.Validating
@@ -416,8 +415,7 @@ Partial Public Class WallHeatingForm
 
     Private Sub TextBox_Circ_Validating(ByVal sender As System.Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles TextBox_Circ.Validating
         ErrorProvider.Clear()
-        If FormSupport.CheckTextBoxInteger(ErrorProvider, TextBox_Circ, "Az értéknek pozitív egész számnak kell lennie", True) = False Then
-        End If
+        FormSupport.CheckTextBoxInteger(ErrorProvider, TextBox_Circ, "Az értéknek pozitív egész számnak kell lennie", True)
     End Sub
 
 #End Region
@@ -619,8 +617,7 @@ Partial Public Class WallHeatingForm
 
     Private Sub Textbox_Validating(ByVal textbox As TextBox)
         ErrorProvider.Clear()
-        If FormSupport.CheckTextBoxInteger(ErrorProvider, textbox, "Az értéknek pozitív egész számnak kell lennie", True) = False Then
-        End If
+        FormSupport.CheckTextBoxInteger(ErrorProvider, textbox, "Az értéknek pozitív egész számnak kell lennie", True)
     End Sub
 
     Private Sub ComboBox_Register_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ComboBox_Register.SelectedIndexChanged

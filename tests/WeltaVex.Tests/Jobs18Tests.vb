@@ -360,10 +360,7 @@ Public Class Jobs18Tests
                     pipe = {"0", "16"}
                     Run(AddressOf Answer, "HCAD_PIPE", "3", "20000,-60000", "26460,-60000")
                     Shown.Clear()
-                    Run(Sub(f)
-                            If TypeOf f Is WeltaVex.ListOfResourcesDialog Then CType(f, WeltaVex.ListOfResourcesDialog).PieceRadioButton.Checked = True
-                            Answer(f)
-                        End Sub, "HCAD_MATERIALC")
+                    Run(Steps.InBars(AddressOf Answer), "HCAD_MATERIALC")
                     water = Shown.Last()
                     Shown.Clear()
                     Run(AddressOf Answer, "HCAD_CALCFLOORHEATING", "HCAD_FLOORHEATINGDATASCHEDULE", "HCAD_MATERIALHEATING")

@@ -411,10 +411,7 @@ Public Class Jobs21Tests
                         Run(AddressOf Answer, "HCAD_PIPE", "3", "0,-60000", "6460,-60000", "*cancel*")
                         Assert.Contains("ML-16-TEK;Ötrétegű PE-Xc/Al/PE cső;ML-16-TEK;16;;;200 (Tekercs);6.46;1", Dialogs("HCAD_MATERIALC").Last())
                         Shown.Clear()
-                        Run(Sub(f)
-                                If TypeOf f Is ListOfResourcesDialog Then CType(f, ListOfResourcesDialog).PieceRadioButton.Checked = True
-                                Answer(f)
-                            End Sub, "HCAD_MATERIALC")
+                        Run(Steps.InBars(AddressOf Answer), "HCAD_MATERIALC")
                         Assert.Contains("ML-16-5M;Ötrétegű PE-Xc/Al/PE cső;ML-16-5M;16;;;5 (Szál);10;2", Shown.Last())
                         Assert.Contains("ML-K-16;Ötrétegű PE-Xc/Al/PE cső;Préskarmantyú 16;16;16;;;;1", Shown.Last())
                     End Sub)

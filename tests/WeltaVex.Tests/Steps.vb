@@ -1,7 +1,7 @@
 ''' <summary>
 ''' A user's steps that several job tests take: a file dialog answered, an action in the project
 ''' manager palette, a new project made through its wizard, a new sheet opened on its first floor,
-''' a room's dialogs filled.
+''' a room's dialogs filled, a material list asked for in bars.
 ''' </summary>
 Public Module Steps
 
@@ -20,6 +20,14 @@ Public Module Steps
         AddHandler w.VisibleChanged, Sub() If Not w.Visible Then w.Tag = Nothing
         w.WallListView.Items(0).Selected = True
     End Sub
+
+    ''' <summary>The material list's dialog set to bars (Szálban), then every dialog answered by answer.</summary>
+    Public Function InBars(ByVal answer As Action(Of Form)) As Action(Of Form)
+        Return Sub(f)
+                   If TypeOf f Is WeltaVex.ListOfResourcesDialog Then CType(f, WeltaVex.ListOfResourcesDialog).PieceRadioButton.Checked = True
+                   answer(f)
+               End Sub
+    End Function
 
     ''' <summary>A file dialog (f, the form Mono shows for it) answered with a typed file name and its Open or Save button.</summary>
     Public Sub ChooseFile(ByVal f As Form, ByVal file As String)

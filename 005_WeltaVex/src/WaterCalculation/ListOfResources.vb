@@ -1498,8 +1498,8 @@ Namespace WaterCalculation
                             For Each wr_connection As ConnectionReplacer In wr.Connections
 
                                 ' Connections 0 and 1 are skipped. In the heating list, each further
-                                ' outlet adds one Euroconus for the diameter of its first pipe. Outlets with no
-                                ' pipe found are skipped.
+                                ' outlet adds one Euroconus for the diameter of its first pipe.
+                                ' Outlets with no pipe found are skipped.
                                 If system__1 = 2 AndAlso Not (wr_connection.Connection.Index <= 1) Then
 
                                     Dim fpd As String = FirstPipeDiameter(wr_connection.Connected, wr)
