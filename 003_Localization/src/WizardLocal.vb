@@ -43,8 +43,8 @@ Public Class WizardLocal
     Public Class SiteDataPageLocal
         Public Const Caption As String = "Projekt adatok"
         Public Const PropertyIDLabel As String = "Ingatlan:"
-        Public Const LongitudeLabel As String = "Szélesség:"
-        Public Const LatitudeLabel As String = "Hosszúság:"
+        Public Const LongitudeLabel As String = "Hosszúság:"
+        Public Const LatitudeLabel As String = "Szélesség:"
         Public Const WaterConsLabel As String = "Napi vízfogyasztás (l/fő)"
         Public Const BTypeLabel As String = "Épület típusa:"
         Public Const NorthAngleLabel As String = "Tájolás északhoz képest:"
