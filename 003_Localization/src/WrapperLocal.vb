@@ -333,7 +333,7 @@ Public Class WrapperLocal
         Public Const U As String = "Elem hőátbocsátási tényezője"
         Public Const ValvePosition As String = "Szelep pozíció"
         Public Const WallLength As String = "Fal hossza"
-        Public Const WallHeight As String = "Fal szélessége"
+        Public Const WallHeight As String = "Fal magassága"
 
         Public Const Material As String = "Idom anyaga"
         Public Const ElbowAngle As String = "Idom szöge"
