@@ -127,8 +127,10 @@ Namespace Base
 			Dim w As Wrapper
 			For Each id As Global.Autodesk.AutoCAD.DatabaseServices.ObjectId In objects
 				w = WrapperCache.Instance.Retrieve(document, id, False)
-				w.Owner = Me
-				results.Add(w)
+				If w IsNot Nothing Then
+					w.Owner = Me
+					results.Add(w)
+				End If
 			Next
 
 			wrappers = results.ToArray()
@@ -530,8 +532,8 @@ Namespace Base
 		''' </summary>
 		Private Function CreateLabel(text As String, textSize As Integer, layer As String) As Handle
 			Dim t As New MText()
-			t.Layer = layer
 			t.SetDatabaseDefaults()
+			t.Layer = layer
 			t.Contents = text
 			t.TextHeight = textSize
 
