@@ -40,7 +40,7 @@ Public Class ComboItem
 	''' Tag are ignored.
 	''' </summary>
 	Public Overrides Function Equals(ByVal obj As Object) As Boolean
-		If obj.GetType Is GetType(ComboItem) Then
+		If obj IsNot Nothing AndAlso obj.GetType Is GetType(ComboItem) Then
 			Dim I As ComboItem = TryCast(obj, ComboItem)
 			If I Is Nothing OrElse Not Me.Id.Equals(I.Id) Then
 				Return False
