@@ -63,12 +63,12 @@ Public Class DataCollector
 	''' </summary>
 	Public Shared Sub MergeXML(MainXMLFilePath As String, AddedXMLFilepath As String)
 		Try
-			Dim reader As New XmlTextReader(AddedXMLFilepath)
+			Using reader As New XmlTextReader(AddedXMLFilepath)
 			reader.XmlResolver = Nothing
 			Dim actual As New List(Of String)
 			Dim i As Integer = 0
 			While reader.Read()
-				If (reader.NodeType = XmlNodeType.Element) Then
+				If (reader.NodeType = XmlNodeType.Element) AndAlso Not reader.IsEmptyElement Then
 					i += 1
 					actual.Add(reader.Name)
 				ElseIf (reader.NodeType = XmlNodeType.EndElement) Then
@@ -79,6 +79,7 @@ Public Class DataCollector
 					AddToXML(MainXMLFilePath, actual(0), actual(1), actual(2), reader.Value)
 				End If
 			End While
+			End Using
 		Catch ex As Exception
 		End Try
 
