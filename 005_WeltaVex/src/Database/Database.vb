@@ -111,6 +111,7 @@ Namespace Database
             If m_RecordNo <> -1 Then
                 If m_RecordNo > 0 Then
                     m_RecordNo -= 1
+                    m_Eof = False
                     RecordChanged()
                     DataChanged()
                 Else
@@ -126,6 +127,7 @@ Namespace Database
                 ' m_Eof.
                 If m_RecordNo < m_RecordBuffers.Count - 1 Then
                     m_RecordNo += 1
+                    m_Bof = False
                     RecordChanged()
                     DataChanged()
                 Else
@@ -313,8 +315,8 @@ Namespace Database
             End If
             ' Delete during Insert or Edit goes straight to Browse below. The Cancel hooks do not
             ' run.
-            m_Bof = False
-            m_Eof = False
+            m_Bof = (m_RecordNo = -1)
+            m_Eof = (m_RecordNo = -1)
             If m_State <> DataSetState.Browse Then
                 m_State = DataSetState.Browse
                 StateChanged()
@@ -512,7 +514,7 @@ Namespace Database
     ''' Concrete dataset whose field set can gain and lose fields. Field schema changes are
     ''' forwarded to the four Overridable hooks below.
     ''' </summary>
-    Public Class DataSet
+    <Serializable()> Public Class DataSet
         Inherits DataSetBase
 
         Private m_FieldSet As DataSetFieldSet
