@@ -384,14 +384,14 @@ Public Class Table
                             n.RemoveRecord(record)
                             ' Empty child nodes are pruned, so every branch left in the tree leads
                             ' to at least one record.
-                            If (n.m_Nodes.Count = 0) And (n.m_RecBufs.Count = 0) Then
+                            If (n.m_Nodes.Count = 0) And (n.m_RecBufs.Count = 0) And (n.m_NullNode Is Nothing) Then
                                 m_Nodes.Remove(o)
                                 n.Dispose()
                             End If
                         End If
                     Else
                         m_NullNode.RemoveRecord(record)
-                        If (m_NullNode.m_Nodes.Count = 0) And (m_NullNode.m_RecBufs.Count = 0) Then
+                        If (m_NullNode.m_Nodes.Count = 0) And (m_NullNode.m_RecBufs.Count = 0) And (m_NullNode.m_NullNode Is Nothing) Then
                             m_NullNode.Dispose()
                             m_NullNode = Nothing
                         End If
@@ -425,8 +425,14 @@ Public Class Table
                             ' If the lookup throws, usually because the comparer or default
                             ' ordering cannot compare the key's type, the search is retried with
                             ' the value converted to Integer.
-                            If (m_Nodes.ContainsKey(CType(o, Integer))) Then
-                                Dim n As IndexNode = DirectCast(m_Nodes(CType(o, Integer)), IndexNode)
+                            Dim iv As Integer
+                            Try
+                                iv = CType(o, Integer)
+                            Catch ex2 As Exception
+                                Return (Nothing)
+                            End Try
+                            If (m_Nodes.ContainsKey(iv)) Then
+                                Dim n As IndexNode = DirectCast(m_Nodes(iv), IndexNode)
                                 If (value.Length - 1 = m_Level) Then
                                     Return (n)
                                 Else
