@@ -588,7 +588,7 @@ Partial Class DisciplineDataPage
         Me.ReturnFloorHeatingTemperatureLabel.Name = "ReturnFloorHeatingTemperatureLabel"
         Me.ReturnFloorHeatingTemperatureLabel.Size = New System.Drawing.Size(136, 13)
         Me.ReturnFloorHeatingTemperatureLabel.TabIndex = 15
-        Me.ReturnFloorHeatingTemperatureLabel.Text = "Supply heating temperature"
+        Me.ReturnFloorHeatingTemperatureLabel.Text = "Return heating temperature"
         '
         'Label18
         '
