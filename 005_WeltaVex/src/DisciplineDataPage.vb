@@ -129,9 +129,9 @@ Public Class DisciplineDataPage
     Public Property HC_Forw
         Get
             If SupplyHeatingTemperatureTextBox.Text.Equals("") Then Return Nothing
-            ' The validator accepts decimals, but CInt rounds half to even. For example, "70.5"
-            ' reads as 70 and "71.5" as 72. The same applies to the other temperature getters.
-            Return CInt(SupplyHeatingTemperatureTextBox.Text)
+            ' The validator accepts decimals, so ToDouble keeps the fraction. For example, "70.5"
+            ' reads as 70.5. The same applies to the other temperature getters.
+            Return ToDouble(SupplyHeatingTemperatureTextBox.Text)
         End Get
         Set(ByVal value)
             If value IsNot Nothing Then
@@ -179,7 +179,7 @@ Public Class DisciplineDataPage
     Public Property HC_Bacw
         Get
             If ReturnHeatingTemperatureTextBox.Text.Equals("") Then Return Nothing
-            Return CInt(ReturnHeatingTemperatureTextBox.Text)
+            Return ToDouble(ReturnHeatingTemperatureTextBox.Text)
         End Get
         Set(ByVal value)
             If value IsNot Nothing Then
@@ -231,7 +231,7 @@ Public Class DisciplineDataPage
     Public Property FH_Forw
         Get
             If SupplyFloorHeatingTemperatureTextBox.Text.Equals("") Then Return Nothing
-            Return CInt(SupplyFloorHeatingTemperatureTextBox.Text)
+            Return ToDouble(SupplyFloorHeatingTemperatureTextBox.Text)
         End Get
         Set(ByVal value)
             If value IsNot Nothing Then
@@ -245,7 +245,7 @@ Public Class DisciplineDataPage
     Public Property FH_Bacw
         Get
             If ReturnFloorHeatingTemperatureTextBox.Text.Equals("") Then Return Nothing
-            Return CInt(ReturnFloorHeatingTemperatureTextBox.Text)
+            Return ToDouble(ReturnFloorHeatingTemperatureTextBox.Text)
         End Get
         Set(ByVal value)
             If value IsNot Nothing Then
@@ -259,7 +259,7 @@ Public Class DisciplineDataPage
     Public Property CC_Forw
         Get
             If txtCoolingForw.Text.Equals("") Then Return Nothing
-            Return CInt(txtCoolingForw.Text)
+            Return ToDouble(txtCoolingForw.Text)
         End Get
         Set(ByVal value)
             If value IsNot Nothing Then
@@ -273,7 +273,7 @@ Public Class DisciplineDataPage
     Public Property CC_Bacw
         Get
             If txtCoolingBack.Text.Equals("") Then Return Nothing
-            Return CInt(txtCoolingBack.Text)
+            Return ToDouble(txtCoolingBack.Text)
         End Get
         Set(ByVal value)
             If value IsNot Nothing Then
@@ -535,8 +535,8 @@ Public Class DisciplineDataPage
 
     Private Sub SupplyHeatingTemperatureTextBox_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles SupplyHeatingTemperatureTextBox.Validating
         ErrorProvider.Clear()
-        ' Temperatures are checked as numbers, not integers, although the getters convert them
-        ' with CInt.
+        ' Temperatures are checked as numbers, not integers, and the getters read them
+        ' with ToDouble.
         If Not SupplyHeatingTemperatureTextBox.Text.Equals("") AndAlso Not FormSupport.CheckTextBoxDouble(ErrorProvider, SupplyHeatingTemperatureTextBox, "Az értéknek pozitív számnak kell lennie", True, 0, "") Then e.Cancel = True
     End Sub
 

@@ -208,8 +208,8 @@ Public Class FloorHeatingSchedule
 										Math.Round(flowsum, 4).ToString, _
 										Math.Round(powersum, 2).ToString, _
 										"", "", "", "", _
-										CInt(ProjectManager.Instance.Project.GetProperty("HC_Forw")).ToString, _
-										CInt(ProjectManager.Instance.Project.GetProperty("HC_Bacw")).ToString, _
+										CDbl(ProjectManager.Instance.Project.GetProperty("HC_Forw")).ToString, _
+										CDbl(ProjectManager.Instance.Project.GetProperty("HC_Bacw")).ToString, _
 										mixing _
 									}, Nothing, Nothing)
 									

@@ -329,9 +329,8 @@ Public Class RoomSchedule
 											Dim rad As Radiator = CType(w2, Radiator)
 											' Radiators have no temperatures of their own.
 											' Forward and return water temperatures come from
-											' the project properties, converted to Integer with
-											' CInt.
-											table.AddRow(New String() {(i2 + 1).ToString, rad.TypeName, "", "", CInt(ProjectManager.Instance.Project.GetProperty("HC_Forw")).ToString, CInt(ProjectManager.Instance.Project.GetProperty("HC_Bacw")).ToString, Math.Round(rad.HeatingPower, 2).ToString}, Nothing, Nothing)
+											' the project properties, converted with CDbl.
+											table.AddRow(New String() {(i2 + 1).ToString, rad.TypeName, "", "", CDbl(ProjectManager.Instance.Project.GetProperty("HC_Forw")).ToString, CDbl(ProjectManager.Instance.Project.GetProperty("HC_Bacw")).ToString, Math.Round(rad.HeatingPower, 2).ToString}, Nothing, Nothing)
 											radszallitasa2 += rad.HeatingPower
 										ElseIf TypeOf (w2) Is FloorHeating Then
 											Dim fl As FloorHeating = CType(w2, FloorHeating)
