@@ -196,6 +196,11 @@ Partial Public NotInheritable Class DocumentManager
                 RemoveHandler Application.DocumentManager.DocumentToBeDestroyed, AddressOf OnDocumentToBeDestroyed
                 RemoveHandler Application.DocumentManager.DocumentLockModeChanged, AddressOf OnDocumentLockModeChanged
 
+                For Each openDoc As Autodesk.AutoCAD.ApplicationServices.Document In _
+                  New List(Of Autodesk.AutoCAD.ApplicationServices.Document)(mDocumentHandlers.Keys)
+                    RemoveHandlers(openDoc)
+                Next
+
             Catch ex As Autodesk.AutoCAD.Runtime.Exception
                 ErrorHandler.Instance.ErrorMessage(ex, MsgBoxStyle.OkOnly)
             End Try
