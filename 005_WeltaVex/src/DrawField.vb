@@ -18,6 +18,7 @@ Public Class DrawField
 			' Test command that groups two picked objects into one block.
 			Dim obj1 As Objects.Wrapper = doc.PromptUser(Of Objects.Wrapper)("Select object")
 			Dim obj2 As Objects.Wrapper = doc.PromptUser(Of Objects.Wrapper)("Select 2nd object")
+			If obj1 Is Nothing OrElse obj2 Is Nothing Then Exit Sub
 			doc.CreateBlock({obj1.Handle, obj2.Handle})
 		End Using
 	End Sub
@@ -157,6 +158,8 @@ Public Class DrawField
 			Dim layer As ObjectId = doc.SetLayer(doc.GetLayer(11))
 			Dim h As Handle = doc.DrawLine()
 			If h.Value = 0 Then
+				' DrawLine aborted the cache, so the layer is put back on the database itself.
+				doc.document.Database.Clayer = layer
 				Return Nothing
 			End If
 			doc.SetLayer(layer)
@@ -182,6 +185,8 @@ Public Class DrawField
 				h = .DrawCeilingHeating(room, hatched)
 			End With
 			If h.Value = 0 Then
+				' The drawing was cancelled with its cache, so the layer is put back on the database.
+				doc.document.Database.Clayer = layer
 				Return Nothing
 			End If
 			doc.SetLayer(layer)
