@@ -76,7 +76,7 @@ Namespace Drawing
                                 While Not idx1.FilterDataSet.Eof()
                                     Dim con0 As Integer = CInt(idx1.FilterDataSet.Fields.FieldByName("connectivity0").Value)
                                     Dim con1 As Integer
-                                    If Not idx1.FilterDataSet.Fields.FieldByName("connectivity0").Value Is Nothing Then
+                                    If Not idx1.FilterDataSet.Fields.FieldByName("connectivity1").Value Is Nothing Then
                                         con1 = CInt(idx1.FilterDataSet.Fields.FieldByName("connectivity1").Value)
                                     Else
                                         con1 = con0
@@ -111,7 +111,7 @@ Namespace Drawing
                                     While Not idx1.FilterDataSet.Eof()
                                         Dim con0 As Integer = CInt(idx1.FilterDataSet.Fields.FieldByName("connectivity0").Value)
                                         Dim con1 As Integer
-                                        If Not idx1.FilterDataSet.Fields.FieldByName("connectivity0").Value Is Nothing Then
+                                        If Not idx1.FilterDataSet.Fields.FieldByName("connectivity1").Value Is Nothing Then
                                             con1 = CInt(idx1.FilterDataSet.Fields.FieldByName("connectivity1").Value)
                                         Else
                                             con1 = con0
@@ -430,7 +430,7 @@ Namespace Drawing
                             If freeCon Is Nothing Then
                                 freeCon = oldFit(i)
                             Else
-                                success(i) = False
+                                success(oldFittings.IndexOf(oldFit)) = False
                             End If
                         End If
 
@@ -612,8 +612,7 @@ Namespace Drawing
                 p.Transform(s, s - length * p(0).Vector, doc)
 
                 ' p1 takes over p's old neighbour on the far end, and p's far end now points at
-                ' p1. This requires that end to be connected to a pipe system, because ps and pc
-                ' are used without a Nothing check.
+                ' p1. When that end is not connected to a pipe system, ps and pc stay Nothing.
                 p1(1).SetValue("Connected", p(1).Connected.Value)
                 p1(1).SetValue("ConnectedIndex", p(1).ConnectedIndex)
                 p1(0).SetValue("Connected", p.Handle.Value)
@@ -622,9 +621,11 @@ Namespace Drawing
                 p(1).SetValue("Connected", p1.Handle.Value)
                 p(1).SetValue("ConnectedIndex", 0)
                 ps = TryCast(Objects.WrapperCache.Instance.Retrieve(doc, p1(1).Connected, False), Objects.PipeSystem)
-                pc = ps(p1(1).ConnectedIndex)
-                pc.SetValue("Connected", p1.Handle.Value)
-                pc.SetValue("ConnectedIndex", 1)
+                If ps IsNot Nothing Then
+                    pc = ps(p1(1).ConnectedIndex)
+                    pc.SetValue("Connected", p1.Handle.Value)
+                    pc.SetValue("ConnectedIndex", 1)
+                End If
             Else
                 p1.CreateLine(s, e1 - length * p(1).Vector, doc)
                 p.Transform(e1 - length * p(1).Vector, e1, doc)
@@ -632,14 +633,16 @@ Namespace Drawing
                 p1(0).SetValue("Connected", p(0).Connected.Value)
                 p1(0).SetValue("ConnectedIndex", p(0).ConnectedIndex)
                 p1(1).SetValue("Connected", p.Handle.Value)
-                p1(1).SetValue("ConnectedIndex", 1)
+                p1(1).SetValue("ConnectedIndex", 0)
 
                 p(0).SetValue("Connected", p1.Handle.Value)
                 p(0).SetValue("ConnectedIndex", 1)
                 ps = TryCast(Objects.WrapperCache.Instance.Retrieve(doc, p1(0).Connected, False), Objects.PipeSystem)
-                pc = ps(p1(0).ConnectedIndex)
-                pc.SetValue("Connected", p1.Handle.Value)
-                pc.SetValue("ConnectedIndex", 0)
+                If ps IsNot Nothing Then
+                    pc = ps(p1(0).ConnectedIndex)
+                    pc.SetValue("Connected", p1.Handle.Value)
+                    pc.SetValue("ConnectedIndex", 0)
+                End If
 
             End If
             p1.Modified(doc)
@@ -652,7 +655,7 @@ Namespace Drawing
             InsertCoupling(p, flip, doc, cpl)
 
             If Not cpl Is Nothing Then
-                ps.Modified(doc)
+                If ps IsNot Nothing Then ps.Modified(doc)
                 p.Modified(doc)
                 p1.Modified(doc)
                 cpl.Modified(doc)
@@ -669,13 +672,17 @@ Namespace Drawing
                 If idx = 0 Then
                     p(1).SetValue("Connected", p1(1).Connected.Value)
                     p(1).SetValue("ConnectedIndex", p1(1).ConnectedIndex)
-                    pc.SetValue("Connected", p.Handle.Value)
-                    pc.SetValue("ConnectedIndex", 1)
+                    If pc IsNot Nothing Then
+                        pc.SetValue("Connected", p.Handle.Value)
+                        pc.SetValue("ConnectedIndex", 1)
+                    End If
                 Else
                     p(0).SetValue("Connected", p1(0).Connected.Value)
                     p(0).SetValue("ConnectedIndex", p1(0).ConnectedIndex)
-                    pc.SetValue("Connected", p.Handle.Value)
-                    pc.SetValue("ConnectedIndex", 0)
+                    If pc IsNot Nothing Then
+                        pc.SetValue("Connected", p.Handle.Value)
+                        pc.SetValue("ConnectedIndex", 0)
+                    End If
                 End If
                 p1.EraseOnly(doc)
 
@@ -695,7 +702,7 @@ Namespace Drawing
                 Return CDbl(d)
             End If
             If Not d.Contains("/") Then
-                Return CInt(d.Remove(1)) * 25.4
+                Return CInt(d.Remove(d.IndexOf(Chr(34)))) * 25.4
             End If
             Dim retVal As Double
             Try
@@ -1033,6 +1040,7 @@ connectjump:
 
                         If Not isConnected Then
                             MsgBox("Az idom nem helyezhető a kapcsolatra!")
+                            CancelDrawing()
                             Return False
                         End If
 
@@ -1087,6 +1095,7 @@ connectjump:
                             If Not isPoint2 Then
                                 'hiba
                                 MsgBox("Az idom nem helyezhető a csőre!")
+                                CancelDrawing()
                                 Return False
                             End If
 
@@ -1383,9 +1392,9 @@ connectjump:
 
                                     If Not isConnected Then
                                         MsgBox("Az idom nem helyezhető a kapcsolatra!")
-                                        ' The attempt is abandoned and the loop starts the next
-                                        ' placement. The session opened for this attempt is not
-                                        ' cancelled here.
+                                        ' The attempt is abandoned, the session opened for it is
+                                        ' cancelled, and the loop starts the next placement.
+                                        CancelDrawing()
                                         Continue Do
                                     End If
 
@@ -1440,6 +1449,7 @@ connectjump:
                                     If Not isPoint2 Then
                                         'hiba
                                         MsgBox("Az idom nem helyezhető a csőre!")
+                                        CancelDrawing()
                                         Continue Do
                                     End If
 
@@ -2088,7 +2098,10 @@ connectjump:
 
             Try
                 Dim r As Objects.Room = TryCast(Objects.WrapperCache.Instance.Retrieve(Instance.Document, Id, False), Objects.Room)
-                If r Is Nothing Then Exit Sub
+                If r Is Nothing Then
+                    CancelDrawing()
+                    Exit Sub
+                End If
                 r.Correct(Instance.Document)
 
                 form.Initialize(r)
@@ -2135,7 +2148,10 @@ connectjump:
                 Try
 
                     Dim r As Objects.Room = TryCast(Objects.WrapperCache.Instance.Retrieve(Instance.Document, Id, False), Objects.Room)
-                    If r Is Nothing Then Exit Sub
+                    If r Is Nothing Then
+                        CancelDrawing()
+                        Exit Sub
+                    End If
 
                     r.Initialize(form)
 
@@ -2258,7 +2274,10 @@ connectjump:
             StartDrawing()
             Try
                 Dim r As Objects.Roof = TryCast(Objects.WrapperCache.Instance.Retrieve(Instance.Document, Id, False), Objects.Roof)
-                If r Is Nothing Then Exit Sub
+                If r Is Nothing Then
+                    CancelDrawing()
+                    Exit Sub
+                End If
 
                 form.Initialize(r)
                 form.RoofGrad = r.RoofGrad
@@ -2285,7 +2304,10 @@ connectjump:
             Try
 
                 Dim r As Objects.Roof = TryCast(Objects.WrapperCache.Instance.Retrieve(Instance.Document, Id, False), Objects.Roof)
-                If r Is Nothing Then Exit Sub
+                If r Is Nothing Then
+                    CancelDrawing()
+                    Exit Sub
+                End If
 
                 r.Initialize(form)
                 r.Modified(Document)
@@ -2549,6 +2571,7 @@ connectjump:
             Try
                 Dim fh As Objects.FloorHeating = TryCast(Objects.WrapperCache.Instance.Retrieve(Instance.Document, Id, False), Objects.FloorHeating)
                 If fh Is Nothing Then
+                    CancelDrawing()
                     Exit Sub
                 End If
                 Dim room As Objects.Room = TryCast(Objects.WrapperCache.Instance.Retrieve(Me.Document, fh.Room, False), Objects.Room)
@@ -2573,6 +2596,7 @@ connectjump:
             Try
                 Dim fh As Objects.FloorHeating = TryCast(Objects.WrapperCache.Instance.Retrieve(Instance.Document, Id, False), Objects.FloorHeating)
                 If fh Is Nothing Then
+                    CancelDrawing()
                     Exit Sub
                 End If
                 fh.InitializeByForm(form)
@@ -2681,8 +2705,9 @@ connectjump:
                 Dim sub_ret As Integer
                 Dim ct As Integer = points.Count
                 Dim Move As Vector3d = GetVector(points(0), lines(0))
-                For Each c As Point3d In points
-                    c = c + Move
+                points = New List(Of Point3d)(points)
+                For k As Integer = 0 To points.Count - 1 Step 1
+                    points(k) = points(k) + Move
                 Next
                 poz = False
                 Dim i As Integer = 1
@@ -2702,8 +2727,8 @@ connectjump:
                         If Not poz Then
                             poz = True
                             Move += KivonVect
-                            For Each c As Point3d In points
-                                c = c + KivonVect
+                            For k As Integer = 0 To points.Count - 1 Step 1
+                                points(k) = points(k) + KivonVect
                             Next
                         End If
                     ElseIf sub_ret = 0 Then
