@@ -69,12 +69,12 @@ Namespace Drawing
             ' This is the unit edge direction scaled to 710.
             Dim vPerpBaseLine = (vBaseLine / vBaseLine.Length) * m_IndustrialSoilHeating_BaseLineExtension
 
-            Me.m_IndustrailSoilHeating_BaseLine = New Line(New Point3d(ed.StartPoint.X - Abs(vPerpBaseLine.X),
-                                                                           ed.StartPoint.Y - Abs(vPerpBaseLine.Y),
-                                                                           ed.StartPoint.Z - Abs(vPerpBaseLine.Z)),
-                                                               New Point3d(ed.EndPoint.X + Abs(vPerpBaseLine.X),
-                                                                           ed.EndPoint.Y + Abs(vPerpBaseLine.Y),
-                                                                           ed.EndPoint.Z + Abs(vPerpBaseLine.Z)))
+            Me.m_IndustrailSoilHeating_BaseLine = New Line(New Point3d(ed.StartPoint.X - vPerpBaseLine.X,
+                                                                           ed.StartPoint.Y - vPerpBaseLine.Y,
+                                                                           ed.StartPoint.Z - vPerpBaseLine.Z),
+                                                               New Point3d(ed.EndPoint.X + vPerpBaseLine.X,
+                                                                           ed.EndPoint.Y + vPerpBaseLine.Y,
+                                                                           ed.EndPoint.Z + vPerpBaseLine.Z))
 
             DrawingManager.Instance.SetLayer(m_IndustrailSoilHeating_BaseLine, 7)
 
@@ -133,8 +133,8 @@ Namespace Drawing
             Me.m_ConAngle = vRefBaseLineNormal.GetAngleTo(vBlocksToConnect)
 
             Dim bEqual As Boolean = False
-            ' The loop ends only when both directions are codirectional. On a miss the angle
-            ' becomes PI minus itself and is applied again.
+            ' The loop ends only when both directions are codirectional. On a miss the rotation
+            ' is undone and the negated angle is applied instead.
             While Not bEqual
                 Me.UpdateConAngle(Me.m_ConAngle)
 
@@ -143,8 +143,8 @@ Namespace Drawing
 
                 bEqual = vRefBaseLineNormal.IsCodirectionalTo(vBlocksToConnect)
                 If Not bEqual Then
-                    Me.m_ConAngle = PI - Me.m_ConAngle
-                    Me.UpdateConAngle(Me.m_ConAngle)
+                    Me.UpdateConAngle(-Me.m_ConAngle)
+                    Me.m_ConAngle = -Me.m_ConAngle
                 End If
 
             End While
@@ -390,7 +390,7 @@ Namespace Drawing
                 ' repeats.
                 For nRefBaseLineIndex As Integer = 0 To Me.EdgeCount - 1
                     Dim Fr = Me.Edge(nRefBaseLineIndex)
-                    Dim tempLine = New Line3d(Fr.StartPoint, Fr.EndPoint)
+                    Dim tempLine = New LineSegment3d(Fr.StartPoint, Fr.EndPoint)
 
                     If tempLine.IsOn(m_IndustrialSoilHeating_BaseLineRefPoint) = True Then
 
@@ -446,7 +446,7 @@ Namespace Drawing
                             ' distance at or below the minimum each repeat the drag.
                             For nBasePassIndex As Integer = 0 To Me.EdgeCount - 1
                                 Dim FrTemp = Me.Edge(nBasePassIndex)
-                                Dim tempLineBase = New Line3d(FrTemp.StartPoint, FrTemp.EndPoint)
+                                Dim tempLineBase = New LineSegment3d(FrTemp.StartPoint, FrTemp.EndPoint)
 
                                 If tempLineBase.IsOn(GetBaseLinePoint()) = True Then
                                     bIsOnEdge = True
@@ -625,6 +625,7 @@ Namespace Drawing
             Try
                 hBlock = p_Doc.PlaceDynamicBlockByTypeAndParams(sInsName, 0.0, mat_pos, mat_rot, sBlockParameters, dicCustomProperties, False, pCenterPoint, False, dBlockRotationAngle, "0")
             Catch ex As Autodesk.AutoCAD.Runtime.Exception
+                MessageBox.Show(ex.Message, "WeltaVex", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 Return hBlock
             End Try
 

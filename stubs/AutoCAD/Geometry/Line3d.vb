@@ -1,5 +1,6 @@
 ' Stand-in for the CAD host's unbounded straight line (Autodesk.AutoCAD.Geometry.Line3d and its base
-' LinearEntity3d): a point and a direction, with the on-line, parallel and colinear tests.
+' LinearEntity3d): a point and a direction, with the on-line, parallel and colinear tests; and for its
+' bounded segment (LineSegment3d).
 Namespace Geometry
 
     Public MustInherit Class LinearEntity3d
@@ -44,6 +45,30 @@ Namespace Geometry
             m_Point = point1
             m_Direction = point1.GetVectorTo(point2).GetNormal()
         End Sub
+
+    End Class
+
+    Public Class LineSegment3d
+        Inherits LinearEntity3d
+
+        Private ReadOnly m_Length As Double
+
+        ''' <summary>
+        ''' The segment between both points.
+        ''' </summary>
+        Public Sub New(ByVal point1 As Point3d, ByVal point2 As Point3d)
+            m_Point = point1
+            m_Direction = point1.GetVectorTo(point2).GetNormal()
+            m_Length = point1.DistanceTo(point2)
+        End Sub
+
+        ''' <summary>
+        ''' True when the point lies on the line between the ends, both within EqualPoint.
+        ''' </summary>
+        Public Overrides Function IsOn(ByVal point As Point3d) As Boolean
+            Dim along As Double = m_Point.GetVectorTo(point).DotProduct(m_Direction)
+            Return MyBase.IsOn(point) AndAlso along >= -Tolerance.Standard.EqualPoint AndAlso along <= m_Length + Tolerance.Standard.EqualPoint
+        End Function
 
     End Class
 
