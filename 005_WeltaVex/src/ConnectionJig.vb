@@ -216,6 +216,7 @@ Public Class ConnectionJig
         If m_ConRCircle IsNot Nothing Then
             draw.Geometry.Draw(m_ConRCircle)
         End If
+        Return True
     End Function
 
 #End Region

@@ -82,7 +82,7 @@ Public Class ObjectsJig
                 End If
             End Try
         Next
-
+        Return True
     End Function
 End Class
 End Namespace

@@ -158,6 +158,7 @@ Namespace Drawing
                     draw.Geometry.Draw(Draggable)
                 End Using
             End If
+            Return True
         End Function
 #End Region
 
