@@ -238,7 +238,7 @@ Namespace Drawing
 
                     ' Only the first qualifying connection opens the dialog; cancelling it refuses
                     ' the start.
-                    Dim frm As PipeForm = New PipeForm
+                    Using frm As PipeForm = New PipeForm
                     frm.InitFamily(connFamily)
                     frm.InitForElbowTeeSelect(connSystem, connDiameter)
                     If DialogResult.OK <> VersionShift.ShowModal(frm, True) Then
@@ -261,6 +261,7 @@ Namespace Drawing
                         cancel = False
                         Return DirectCast(c, PipeSystemConnection)
                     End If
+                    End Using
                 Next
                 cancel = True
             End If
@@ -594,7 +595,7 @@ Namespace Drawing
                                                 ' flipped each time the tee has to go on the other
                                                 ' side. If it ends true, the tee and elbow are
                                                 ' turned half a turn about the tee normal.
-                                                Dim r As Boolean = Math.Abs(p1 + om2 - Math.PI) < DrawingManager.Tolerance.EqualPoint
+                                                Dim r As Boolean = Math.Abs(p1 + om2 - Math.PI) < 0.01
                                                 Dim c As Double = ec.Vector.DotProduct(pc(1).Vector)
                                                 Dim p As Point3d
                                                 ' The sign of this dot product tells on which side
@@ -1542,6 +1543,7 @@ Namespace Drawing
                 If m_DualDrawing Then
                     m_Pipe0Dual = TryCast(Activator.CreateInstance(Type.GetType("WeltaVex.Objects." & m_Owner.m_Table)), Pipe)
                     m_Pipe0Dual.SetValue("gradient", m_Owner.m_Gradient)
+                    m_Pipe0Dual.SetValue("FixingMode", m_Owner.FixingMode)
                     m_Pipe0Dual.Initialize(m_Owner.m_Family, m_Owner.m_Diameter.ToLower, m_DualSystem)
                     m_Pipe0Dual.Fixed = m_Owner.IsFixed
                     m_Pipe0Dual.CreateLine(m_StartPoint + m_DualOffset, m_StartPoint + m_DualOffset)
@@ -1555,6 +1557,7 @@ Namespace Drawing
                     m_Elbow.CreateObject(New Point3d(0, 0, 0))
                     m_Pipe1 = TryCast(Activator.CreateInstance(Type.GetType("WeltaVex.Objects." & m_Owner.m_Table)), Pipe)
                     m_Pipe1.SetValue("gradient", m_Owner.m_Gradient)
+                    m_Pipe1.SetValue("FixingMode", m_Owner.FixingMode)
                     m_Pipe1.Initialize(m_Owner.m_Family, m_Owner.m_Diameter.ToLower, m_Owner.m_System)
                     m_Pipe1.Fixed = m_Owner.IsFixed
                     m_Pipe1.CreateLine(m_StartPoint, m_StartPoint)
@@ -2003,7 +2006,7 @@ Namespace Drawing
                         m_Elbow1Dual.CreateObject(New Point3d(0, 0, 0))
                         m_Elbow0Dual.Displace(New Vector3d(distance, 0, 0))
                         m_Elbow1Dual.Rotate(-m_Elbow0.Angle * Math.PI / 180, Vector3d.ZAxis, New Point3d(0, 0, 0))
-                        m_Elbow1Dual.Displace(New Vector3d(-distance, (m_Elbow0.Length1 + m_Elbow1.Length0) * Math.Sin(m_Elbow0.Angle * Math.PI / 180), 0))
+                        m_Elbow1Dual.Displace(New Vector3d(distance * Math.Cos(angElb1), distance * Math.Sin(angElb1), 0))
 
                         m_Elbow0Dual(1).SetValue("Connected", m_Elbow1Dual.Handle.Value)
                         m_Elbow0Dual(1).SetValue("ConnectedIndex", CInt(0))
