@@ -103,7 +103,7 @@ Namespace Drawing
                 For Each selObj As SelectedObject In selection
                     Dim pipe As PlanPipe = TryCast(WrapperCache.Instance.Retrieve(DrawingManager.Instance.Document, selObj.ObjectId, False), PlanPipe)
 
-                    If pipe IsNot Nothing Then
+                    If pipe IsNot Nothing AndAlso Not pipe.Handle.Equals(m_Pipe.Handle) Then
                         ' True means the end point touches an existing pipe.
                         result = True
                         Exit For
