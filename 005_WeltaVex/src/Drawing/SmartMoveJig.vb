@@ -30,7 +30,7 @@ Public Class SmartMoveJig
 		Me.m_WrappersParameter = Wrappers
 		Me.m_Editor = Editor
 
-		Me.m_Wrappers = New List(Of WeltaVex.Objects.Wrapper)
+		Me.m_Wrappers = New List(Of WeltaVex.Objects.Wrapper)(Wrappers.Values)
 
 	End Sub
 
@@ -84,6 +84,7 @@ Public Class SmartMoveJig
 	End Function
 
 	Protected Overrides Function WorldDraw(ByVal draw As Autodesk.AutoCAD.GraphicsInterface.WorldDraw) As Boolean
+		draw.Geometry.PushModelTransform(Matrix3d.Displacement(Me.m_LastPoint.GetVectorTo(Me.m_Point)))
 		For Each w As WeltaVex.Objects.Wrapper In Me.m_Wrappers
 
 			Dim id As ObjectId = DrawingManager.Instance.Document.Database.GetObjectId(False, w.Handle, 0)
@@ -94,6 +95,7 @@ Public Class SmartMoveJig
 			End Using
 
 		Next
+		draw.Geometry.PopModelTransform()
 		Return True
 	End Function
 

@@ -40,6 +40,21 @@ Namespace GraphicsInterface
             Return True
         End Function
 
+        ''' <summary>
+        ''' The model transforms in force, the last pushed on top; what is drawn is recorded as given.
+        ''' </summary>
+        Friend ReadOnly ModelTransforms As New Stack(Of Global.Autodesk.AutoCAD.Geometry.Matrix3d)
+
+        Public Function PushModelTransform(ByVal matrix As Global.Autodesk.AutoCAD.Geometry.Matrix3d) As Boolean
+            ModelTransforms.Push(matrix)
+            Return True
+        End Function
+
+        Public Function PopModelTransform() As Boolean
+            ModelTransforms.Pop()
+            Return True
+        End Function
+
     End Class
 
     Public Class WorldGeometry
