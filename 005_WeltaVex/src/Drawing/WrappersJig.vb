@@ -319,6 +319,9 @@ Public Class WrappersJig
         sts = m_Editor.Drag(Me)
         If sts.Status <> PromptStatus.OK Then Return False
 
+        If Not m_CanDraw Then _
+            Throw New Exception("Nem lehet tükrözni az objektumokat, mert egy vagy több közülük nem tükrözhető az adott tengelyre!")
+
         'Objektumok tárolása
         Store()
 
@@ -429,6 +432,7 @@ Public Class WrappersJig
             kv.Add(idPair.Key.Handle, idPair.Value.Handle)
         Next
 
+        m_NewNonWeltaVexIds.Clear()
         If m_NonWeltaVexIds IsNot Nothing Then
             For Each old As ObjectId In m_NonWeltaVexIds
                 m_NewNonWeltaVexIds.Add(kv(old.Handle))
@@ -491,11 +495,10 @@ Public Class WrappersJig
                             rm.SetBlock(WrapperCache.Instance.CreateBlock(DrawingManager.Instance.Document, btrClone.ObjectId, rm.Position))
 
                             WrapperCache.Instance.SetLayer(DrawingManager.Instance.Document, rm.Handle, Drawing.Layer.GroupEnum.Room)
-                            ' Rooms that received a new block, used by the radiator and floor
-                            ' heating checks below.
-                            wrapperHandles.Add(rm.Handle)
                         End If
                     End If
+                    ' Cloned rooms, used by the radiator and floor heating checks below.
+                    wrapperHandles.Add(rm.Handle)
 
                     For i = 0 To rm.HeaterCount - 1
                         Dim rh As HeaterItem = rm.Heaters(i)
@@ -625,6 +628,7 @@ Public Class WrappersJig
                 db = DrawingManager.Instance.GetDBObject(id)
                 db.UpgradeOpen()
                 db.Erase()
+                db.Dispose()
             Next
         End If
 
@@ -750,8 +754,10 @@ Public Class WrappersJig
             For Each lpw As Wrapper In lp
                 ' New wrappers go into both dictionaries, so CloneObjects and EraseOriginalObjects
                 ' also see them.
-                m_Wrappers.Add(DrawingManager.Instance.Document.Database.GetObjectId(False, lpw.Handle, 0), lpw)
-                m_HandleWrappers.Add(lpw.Handle, lpw)
+                If Not m_HandleWrappers.ContainsKey(lpw.Handle) Then
+                    m_Wrappers.Add(DrawingManager.Instance.Document.Database.GetObjectId(False, lpw.Handle, 0), lpw)
+                    m_HandleWrappers.Add(lpw.Handle, lpw)
+                End If
             Next
 
         End While
@@ -823,8 +829,14 @@ Public Class WrappersJig
                     Next
                     Dim db As DBObject
                     If m_NonWeltaVexIds IsNot Nothing Then
-                        For Each id As ObjectId In m_NonWeltaVexIds
-                            db = DrawingManager.Instance.GetDBObject(id)
+                        Dim hs As New List(Of Handle)(m_NewNonWeltaVexIds)
+                        If hs.Count = 0 Then
+                            For Each id As ObjectId In m_NonWeltaVexIds
+                                hs.Add(id.Handle)
+                            Next
+                        End If
+                        For Each h As Handle In hs
+                            db = DrawingManager.Instance.GetDBObject(h)
                             Try
                                 db.UpgradeOpen()
                                 Dim ent As Entity = db
@@ -836,8 +848,6 @@ Public Class WrappersJig
                     End If
 
                     m_Point = pr.Value
-                Else
-                    m_Point = m_StartPoint
                 End If
 
                 ' m_ActPoint always follows the cursor, so a refused point still places the red
@@ -932,11 +942,8 @@ Public Class WrappersJig
                             Try
                                 db.UpgradeOpen()
                                 Dim ent As Entity = db
-                                If bPrevCanDraw Then
-                                    ent.TransformBy(Matrix3d.Mirroring(tmpMirr2))
-                                Else
-                                    ent.TransformBy(Matrix3d.Mirroring(tmpMirr))
-                                End If
+                                If bPrevCanDraw Then ent.TransformBy(Matrix3d.Mirroring(tmpMirr2))
+                                ent.TransformBy(Matrix3d.Mirroring(tmpMirr))
                             Finally
                                 If db IsNot Nothing Then db.Dispose()
                             End Try
