@@ -81,6 +81,7 @@ Partial Public Class IsometricPlan
                 ' Runs also when the dialog is cancelled, because Exit Sub inside Try still runs
                 ' Finally.
                 m_Project.Unlock()
+                If Not Form Is Nothing Then Form.Dispose()
             End Try
 
         Finally
@@ -198,7 +199,7 @@ Partial Public Class IsometricPlan
             Next
             ' Ground-plan mode erases only after all collectors are traced, so elements reached
             ' from any collector are kept.
-            If m_Ground Then
+            If m_Ground AndAlso copyok Then
                 Using NewDocument.LockDocument()
                     RemoveUnprocessed()
                     Try
@@ -210,8 +211,9 @@ Partial Public Class IsometricPlan
                 End Using
             End If
             WrapperCache.Instance.EndCache(m_Document)
-        Catch ex As Autodesk.AutoCAD.Runtime.Exception
+        Catch ex As System.Exception
             WrapperCache.Instance.AbortCache(m_Document)
+            Throw
         End Try
     End Sub
 
@@ -790,8 +792,8 @@ Partial Public Class IsometricPlan
                 If Not btr Is Nothing Then
                     b = WrapperCache.Instance.CreateBlock(newdoc, btr.ObjectId, p)
                     If Not b Is Nothing Then
+                        If Not b.IsWriteEnabled Then b.UpgradeOpen()
                         b.Layer = "_ISOMETRIC"
-                        b.UpgradeOpen()
                         If scale <> 1 Then
                             b.TransformBy(Matrix3d.Scaling(scale, p))
                         End If
