@@ -327,7 +327,9 @@ Public Class EQFittingBaseUserControl
             Dim db As Database.Table = Database.DatabaseManager.Instance.Item("picture")
             Dim idx As Database.Table.Index = db.GetIndex("family_typeid_primary", "family", "typeid", "primary")
             ' Cleared before the lookup, so a type without a picture row shows nothing.
+            Dim oldImage As Image = PictureBox.Image
             PictureBox.Image = Nothing
+            If oldImage IsNot Nothing Then oldImage.Dispose()
             idx.SetFilter(Family, TypeId, True)
             If idx.FilterDataSet.RecordCount > 0 Then
                 Me.PictureBox.SizeMode = PictureBoxSizeMode.StretchImage
