@@ -10,9 +10,11 @@ Public Class EditFloorsForm
     End Sub
 
     Private Sub EditFloorsForm_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles MyBase.FormClosing
-        ' Runs on every close, Cancel included; the dialog stays open until OnPageNext returns
+        ' Runs on every close; when closing with OK, the dialog stays open until OnPageNext returns
         ' True.
-        e.Cancel = Not Me.FloorsPage.OnPageNext()
+        If Me.DialogResult = System.Windows.Forms.DialogResult.OK Then
+            e.Cancel = Not Me.FloorsPage.OnPageNext()
+        End If
     End Sub
 
 End Class
