@@ -57,6 +57,11 @@ Public Class EndPointPDForm
             e.Cancel = True
             EquivalenceTextBox.Select()
             ErrorProvider.SetError(EquivalenceTextBox, "Az értéknek pozitív számnak kell lennie")
+        ElseIf Me.DialogResult = System.Windows.Forms.DialogResult.OK AndAlso Not EquivalenceWTextbox.Text.Equals("") AndAlso Not FormSupport.CheckFloat(EquivalenceWTextbox.Text, False) Then
+            e.Cancel = True
+            EquivalenceWTextbox.Select()
+            ErrorProvider.Clear()
+            ErrorProvider.SetError(EquivalenceWTextbox, "Az értéknek pozitív számnak kell lennie")
         Else
             ErrorProvider.Clear()
             m_SaveEquivalence = Equivalence
