@@ -90,8 +90,12 @@ Public Class EquipmentConnUserControl
         End Get
     End Property
 
+    Private Function CacheName() As String
+        Return m_Name & ControlChars.NullChar & m_Diameter & ControlChars.NullChar & m_Connectivity.ToString()
+    End Function
+
     ''' <summary>
-    ''' Builds, once per name and index, the kinds, families and type ids whose records pass Filter;
+    ''' Builds, once per name, index, diameter and connectivity, the kinds, families and type ids whose records pass Filter;
     ''' the Load methods then only read these tables.
     ''' </summary>
     Private Sub UpdateDatabase()
@@ -153,10 +157,9 @@ Public Class EquipmentConnUserControl
 
             ' we check if we processed this connection before
             Dim processed_index As Table.Index = fam_table.GetIndex("name_idx", "name", "idx")
-            ' The processed marker is keyed on name and index only, so a later call for the same
-            ' pair with another diameter or connectivity finds the marker and reuses the rows
-            ' already stored.
-            processed_index.SetFilter(m_Name, m_Index)
+            ' The processed marker and the stored rows are keyed on name, diameter and connectivity
+            ' together with the index, so each connection is filtered on its own.
+            processed_index.SetFilter(CacheName(), m_Index)
             If processed_index.FilterDataSet.RecordCount = 0 Then
                 For Each t As Type In Objects.Fitting.FittingTypes
                     Dim type_table_name As String = t.Name.ToLower()
@@ -222,7 +225,7 @@ Public Class EquipmentConnUserControl
 
                                     tid_table.Insert()
                                     Try
-                                        tid_table.Fields.FieldByName("name").Value = m_Name
+                                        tid_table.Fields.FieldByName("name").Value = CacheName()
                                         tid_table.Fields.FieldByName("idx").Value = m_Index
                                         tid_table.Fields.FieldByName("type").Value = t
                                         tid_table.Fields.FieldByName("family").Value = family_id
@@ -257,7 +260,7 @@ Public Class EquipmentConnUserControl
                                             If idx.FilterDataSet.RecordCount <> 0 Then
                                                 fam_conn_table.Insert()
                                                 Try
-                                                    fam_conn_table.Fields.FieldByName("name").Value = m_Name
+                                                    fam_conn_table.Fields.FieldByName("name").Value = CacheName()
                                                     fam_conn_table.Fields.FieldByName("idx").Value = m_Index
                                                     fam_conn_table.Fields.FieldByName("type").Value = t
                                                     fam_conn_table.Fields.FieldByName("family").Value = ff
@@ -278,7 +281,7 @@ Public Class EquipmentConnUserControl
                                 If Not fit Is Nothing Then
                                     kind_table.Insert()
                                     Try
-                                        kind_table.Fields.FieldByName("name").Value = m_Name
+                                        kind_table.Fields.FieldByName("name").Value = CacheName()
                                         kind_table.Fields.FieldByName("idx").Value = m_Index
                                         kind_table.Fields.FieldByName("type").Value = t
                                         kind_table.Fields.FieldByName("typename").Value = fit.NameOfType
@@ -296,7 +299,7 @@ Public Class EquipmentConnUserControl
                 ' store the fact that we processed this exact connection
                 processed_index.FilterDataSet.Insert()
                 Try
-                    processed_index.FilterDataSet.Fields.FieldByName("name").Value = m_Name
+                    processed_index.FilterDataSet.Fields.FieldByName("name").Value = CacheName()
                     processed_index.FilterDataSet.Fields.FieldByName("idx").Value = m_Index
                     processed_index.FilterDataSet.Post()
                 Catch
@@ -316,7 +319,7 @@ Public Class EquipmentConnUserControl
         Dim name_table As Table = DatabaseManager.Instance("conn_kind")
         If Not name_table Is Nothing Then
             Dim name_index As Table.Index = name_table.GetIndex("name_idx", "name", "idx")
-            name_index.SetFilter(m_Name, m_Index)
+            name_index.SetFilter(CacheName(), m_Index)
             name_index.FilterDataSet.First()
             While Not name_index.FilterDataSet.Eof()
                 Dim item As New ComboItem(name_index.FilterDataSet.Fields.FieldByName("type").Value, name_index.FilterDataSet.Fields.FieldByName("typename").Value.ToString())
@@ -340,7 +343,7 @@ Public Class EquipmentConnUserControl
             sclist.Add("type", New TypeComparer())
             ' Type values have no natural order, so the index sorts the type field by NameOfType.
             Dim name_index As Table.Index = name_table.GetIndex("name_idx_type", New String() {"name", "idx", "type"}, sclist)
-            name_index.SetFilter(m_Name, m_Index, Kind)
+            name_index.SetFilter(CacheName(), m_Index, Kind)
             name_index.FilterDataSet.First()
             While Not name_index.FilterDataSet.Eof()
                 Dim item As New ComboItem(name_index.FilterDataSet.Fields.FieldByName("family").Value, name_index.FilterDataSet.Fields.FieldByName("familyname").Value.ToString())
@@ -362,7 +365,7 @@ Public Class EquipmentConnUserControl
             Dim sclist As New Dictionary(Of String, IComparer)
             sclist.Add("type", New TypeComparer())
             Dim tid_index As Table.Index = tid_table.GetIndex("name_idx_type_family", New String() {"name", "idx", "type", "family"}, sclist)
-            tid_index.SetFilter(m_Name, m_Index, Kind, Family)
+            tid_index.SetFilter(CacheName(), m_Index, Kind, Family)
             tid_index.FilterDataSet.First()
             While Not tid_index.FilterDataSet.Eof()
                 Dim item As New ComboItem(tid_index.FilterDataSet.Fields.FieldByName("typeid").Value, tid_index.FilterDataSet.Fields.FieldByName("typeidname").Value.ToString())
