@@ -72,8 +72,9 @@ Public Class FixholdGenerate
             End Using
         End Using
         ' Every roof drain starts a walk from its connection 0. m_Processed is shared by all
-        ' drains, so an element reached from two drains throws just like a loop.
+        ' drains, so a drain already reached by an earlier drain's walk is skipped.
         For Each roofHandle As Handle In m_roofdrains
+            If m_Processed.Contains(roofHandle) Then Continue For
             Dim roofconn As PipeSystemConnection = DirectCast(m_Wrappers(roofHandle), RoofDrainPC)(0)
             CalculateRecursion(doc, roofconn, roofconn.Point, New List(Of Point3d), m_Processed, m_Wrappers)
         Next
@@ -125,12 +126,12 @@ Public Class FixholdGenerate
             If ic <> ix Then
                 Dim baseVector As Vector3d = beginPoint.GetVectorTo(lastConnection.Point)
                 ' A parallel continuation keeps the same start point and fix points. Otherwise the
-                ' straight ends here (tees excepted) and a new one starts at this element's entry
+                ' straight ends here (tees entered along the main excepted) and a new one starts at this element's entry
                 ' point.
                 If baseVector.IsParallelTo(current(ix).Point.GetVectorTo(current(ic).Point), T) Then
                     CalculateRecursion(doc, current(ic), beginPoint, fixPoints, m_Processed, m_Wrappers)
                 Else
-                    If Not TypeOf current Is Tee Then
+                    If Not TypeOf current Is Tee OrElse (ix = 2 AndAlso ic = 0) Then
                         DrawSection(doc, beginPoint, lastConnection.Point, fixPoints)
                     End If
                     CalculateRecursion(doc, current(ic), current(ix).Point, New List(Of Point3d), m_Processed, m_Wrappers)
