@@ -595,7 +595,9 @@ Public Class FloorHeatingCalc
 
                     ' Ports come in pairs per circuit, so index \ 2 gives the circuit; ports 2 and
                     ' 3 belong to circuit 1.
-                    psr_dwg_whichcircle.Add(cr.Connected, cr.Connection.Index \ 2)
+                    If Not psr_dwg_whichcircle.ContainsKey(cr.Connected) Then
+                        psr_dwg_whichcircle.Add(cr.Connected, cr.Connection.Index \ 2)
+                    End If
                 End If
             End If
         Next
@@ -1412,6 +1414,7 @@ Public Class FloorHeatingCalc
                 Next
 
                 'Összeadja az összteljesítményt
+                If Not fhm_fhordwg_whichcircle_cr_new.ContainsKey(table_manifold) Then Continue For
                 Dim fh_or_dwg_index_list As List(Of Floorheating_Or_DrywetGroup) = _
                     fhm_fhordwg_whichcircle_cr_new.Item(table_manifold).Keys.ToList
 
@@ -1519,7 +1522,7 @@ Public Class FloorHeatingCalc
                     ' the lower clamp resets cv, to 10.8456, which is close to the curve's value
                     ' at 0.25. That clamp also flags the circuit with failure = 1 in its table
                     ' row.
-                    If nearestValve > 2.5 Then
+                    If nearestValve > 2.5 OrElse Double.IsNaN(nearestValve) Then
                         nearestValve = 2.5
                     ElseIf nearestValve < 0.25 Then
                         nearestValve = 0.25
