@@ -472,8 +472,8 @@ Public Class FloorHeatingForm
                 returnTempValue,
                 m_RoomTemp,
                 fxMode)
-            ' A zero or NaN result leaves the power box empty and skips the per-area and
-            ' temperature update. Those two boxes are cleared only when a step throws.
+            ' A zero or NaN result leaves the power box empty and clears the per-area and
+            ' temperature boxes, as does a step that throws.
             If heatingPower <> 0 AndAlso Not Double.IsNaN(heatingPower) Then
                 HeatingPowerTextBox.Text = heatingPower.ToString
                 ' Rounded to 2 decimals, so 1500 W over 18 m² gives 83.33. Setting this text
@@ -481,6 +481,9 @@ Public Class FloorHeatingForm
                 ' after.
                 HeatingPowerPerAreaTextBox.Text = Math.Round(heatingPower / areaValue, 2).ToString
                 AvTempCompare()
+            Else
+                HeatingPowerPerAreaTextBox.Text = ""
+                AverageTemperatureTextBox.Text = ""
             End If
         Catch ex As Exception
             HeatingPowerPerAreaTextBox.Text = ""
@@ -628,6 +631,10 @@ Public Class FloorHeatingForm
     End Sub
 
     Private Sub FixingModeComboBox_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs) Handles FixingModeComboBox.SelectedIndexChanged
+        ValueChanged()
+    End Sub
+
+    Private Sub ZoneTypeComboBox_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs) Handles ZoneTypeComboBox.SelectedIndexChanged
         ValueChanged()
     End Sub
 
