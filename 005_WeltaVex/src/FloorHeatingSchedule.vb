@@ -43,20 +43,25 @@ Public Class FloorHeatingSchedule
 				Sheets.Start()
 				Try
 					Dim docrep As New DocumentReplacer(project, Sheets, True)
+					Dim calcfailed As Boolean = False
 					Try
 						Dim fhcalc As New FloorHeatingCalc()
 						Dim err, ch As Integer
-						' A result of 0 means some drawing has errors. Exit Sub still runs the
-						' Finally blocks, so docrep is disposed and the project unlocked.
+						' A result of 0 means some drawing has errors. After docrep is disposed the
+						' sheets are ended, so the error markers stay, and Exit Sub still runs the
+						' Finally block, so the project is unlocked.
 						If fhcalc.FHCalc(docrep, err, ch) = 0 Then
 							System.Windows.Forms.MessageBox.Show("Egyes rajzokban hibák vannak", "WeltaVex", Windows.Forms.MessageBoxButtons.OK, Windows.Forms.MessageBoxIcon.Error)
-							Exit Sub
+							calcfailed = True
 						End If
 					Finally
 						docrep.Dispose()
 					End Try
+					If calcfailed Then
+						Sheets.End()
+						Exit Sub
+					End If
 					
-					Sheets.End()
 					Sheets.SaveDocuments()
 					Sheets.End()
 				Catch
