@@ -123,10 +123,10 @@ Public Class HeatingCalc
                 Return 0
             End Try
 
-            ' Every pipe starts with zero heat load and heating mode. The equipment walk below
-            ' only adds to these values.
+            ' Every pipe starts with zero heat load and no mode yet (-1, treated as heating). The
+            ' equipment walk below adds to the load and sets the mode.
             pipetables_equipmentunique.Add(i, 0.0)
-            pipetables_calctype.Add(i, 0)
+            pipetables_calctype.Add(i, -1)
         Next
 
         Dim emptyfittingtable As New FittingTable
@@ -155,12 +155,15 @@ Public Class HeatingCalc
             ' loads below it.
             Do Until backward <= 0
                 pipetables_equipmentunique(backward) = pipetables_equipmentunique(backward) + emptyequipmenttable.uniquevalue
-                pipetables_calctype(backward) = 0
                 If TypeOf emptyequipmenttable.psr.PipeSystem Is FloorHeatingManifold Then
                     Dim fh As FloorHeatingManifold = emptyequipmenttable.psr.PipeSystem
-                    If fh.CoolingJust Then
+                    If Not fh.CoolingJust Then
+                        pipetables_calctype(backward) = 0
+                    ElseIf CInt(pipetables_calctype(backward)) = -1 Then
                         pipetables_calctype(backward) = 1
                     End If
+                Else
+                    pipetables_calctype(backward) = 0
                 End If
                 emptypipetable = pipetables(backward)
                 emptypipetable.postequipmentids_full.Add(i)
