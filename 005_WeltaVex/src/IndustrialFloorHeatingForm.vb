@@ -16,6 +16,9 @@ Public Class IndustrialFloorHeatingForm
     ''' </summary>
     Public ReadOnly Property SelectedFamilyType As FloorHeatingForm.eFloorHeatingType
         Get
+            If Me.DialogResult <> Windows.Forms.DialogResult.OK Then
+                Return FloorHeatingForm.eFloorHeatingType.Invalid
+            End If
             Return m_Save_IndustrialFloorHeating_FamilyType
         End Get
     End Property
@@ -47,9 +50,8 @@ Public Class IndustrialFloorHeatingForm
     Private Sub IndustrailFloorHeatingForm_FormClosing(sender As Object, e As FormClosingEventArgs) Handles MyBase.FormClosing
 
         If Me.DialogResult <> Windows.Forms.DialogResult.OK Then
-            ' Any close other than OK, including the title bar close box, stores Invalid, which
-            ' SelectedFamilyType then returns.
-            m_Save_IndustrialFloorHeating_FamilyType = FloorHeatingForm.eFloorHeatingType.Invalid
+            ' Any close other than OK, including the title bar close box, keeps the stored choice;
+            ' SelectedFamilyType then returns Invalid.
         Else
             m_Save_IndustrialFloorHeating_FamilyType = Me.IndustrialFloorHeating_FamilyType
         End If
