@@ -270,6 +270,7 @@ Public Class IndustrialFloorHeatingForm_Soil
 			WinterTemp = m_SaveWinterTemp
 		End If
 		FontSize = m_SaveFontSize
+		BasePipeMaxDistFromActArea = m_SaveBasePipeMaxDistFromActArea
 	End Sub
 
 	''' <summary>
@@ -282,9 +283,9 @@ Public Class IndustrialFloorHeatingForm_Soil
         DiameterComboBox.Items.Add(cmbObject)
         cmbObject = New ComboItem(25, "25")
         DiameterComboBox.Items.Add(cmbObject)
-		' m_SavePipeDiameter holds the combo's Text (see SaveParameters). It must stay a numeric
-		' string for CInt to succeed.
-		FormSupport.SetComboValue(DiameterComboBox, CInt(m_SavePipeDiameter))
+		' m_SavePipeDiameter holds the combo's Text (see SaveParameters). Val reads an empty or
+		' non-numeric string as 0, which selects no item.
+		FormSupport.SetComboValue(DiameterComboBox, CInt(Val(m_SavePipeDiameter)))
 	End Sub
 
 	Protected Sub FillWindSpeed()
@@ -349,6 +350,7 @@ Public Class IndustrialFloorHeatingForm_Soil
         HeatingPowerTextBox.Text = ""
         HeatingPowerPerAreaTextBox.Text = ""
         AverageTemperatureTextBox.Text = ""
+        PipeLengthTextBox.Text = ""
         Try
             ' The pipe distance is parsed from the displayed text, while wind speed and soil type
             ' use the item values. The text and value of each distance item must therefore match.
@@ -376,6 +378,7 @@ Public Class IndustrialFloorHeatingForm_Soil
             HeatingPowerTextBox.Text = ""
             HeatingPowerPerAreaTextBox.Text = ""
             AverageTemperatureTextBox.Text = ""
+            PipeLengthTextBox.Text = ""
             Exit Sub
         End Try
     End Sub
