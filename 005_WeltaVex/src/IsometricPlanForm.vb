@@ -229,8 +229,15 @@ Public Class IsometricPlanForm
         TB = TryCast(sender, TextBox)
         If TB Is Nothing Then Exit Sub
         If TB.Text <> "" Then
-            ' This handler also runs for BlockMultTextBox, together with
-            ' BlockMultTextBox_Validating.
+            ' BlockMultTextBox is checked as a Double by BlockMultTextBox_Validating and
+            ' TextBox_LSize as a Double here; the other boxes take whole numbers.
+            If TB Is BlockMultTextBox Then Exit Sub
+            If TB Is TextBox_LSize Then
+                If Not FormSupport.CheckTextBoxDouble(ErrorProvider, TB, "Az értéknek pozitív számnak kell lennie", True, 0.0, "") Then
+                    e.Cancel = True
+                End If
+                Exit Sub
+            End If
             If Not FormSupport.CheckTextBoxInteger(ErrorProvider, TB, "Az értéknek pozitív egész számnak kell lennie", True) Then
                 e.Cancel = True
                 Exit Sub
