@@ -126,11 +126,11 @@ Public Class LevelHeights
         ' selected before the message.
         For Each rw As DataGridViewRow In DataGridView1.Rows
             rw.Selected = False
-            If rw.Cells(1).Value Is Nothing And Not rw.Cells(2).Value Is Nothing Then
+            If IsEmptyCell(rw.Cells(1).Value) And Not IsEmptyCell(rw.Cells(2).Value) Then
                 rw.Cells(1).Selected = True
                 MissingValue = 0
             End If
-            If rw.Cells(2).Value Is Nothing And Not rw.Cells(1).Value Is Nothing Then
+            If IsEmptyCell(rw.Cells(2).Value) And Not IsEmptyCell(rw.Cells(1).Value) Then
                 rw.Cells(2).Selected = True
                 MissingValue = 0
             End If
@@ -152,7 +152,7 @@ Public Class LevelHeights
 
         For Each rw As DataGridViewRow In DataGridView1.Rows
             If CStr(rw.Tag) <> DEFAULT_TAG Then   'rendes értéksor
-                Dim str As String = CStr(rw.Cells(1).Value)   'az első érték
+                Dim str As String = Convert.ToString(rw.Cells(1).Value)   'az első érték
                 If str = "" Then
                     Continue For
                 Else
@@ -333,6 +333,10 @@ Public Class LevelHeights
             End If
         Next
         Return True
+    End Function
+
+    Private Shared Function IsEmptyCell(ByVal v As Object) As Boolean
+        Return v Is Nothing OrElse IsDBNull(v)
     End Function
 
     Private Sub DataGridView1_CellMouseClick( _
