@@ -21,13 +21,17 @@ Public Class ListOfResources_CoilHelpers
                 Else
                     nSummLength = dSummLength
                 End If
+            Else
+                nSummLength = dSummLength
             End If
         Else
             nSummLength = dSummLength
         End If
         ' расчет количества бунтов с учетом длины участка и габаритов бунтов (с добавкой)
         For Each dCoilUnitLenght In dCoilUnitLenghts
-            If CInt(dCoilUnitLenght) >= 0 Then
+            If CInt(dCoilUnitLenght) = 0 Then
+                llct.Add("0")
+            ElseIf CInt(dCoilUnitLenght) > 0 Then
                 Dim lenght As Integer = CInt(dCoilUnitLenght)
                 ' Count whole coils, with "+1" for any remainder. A run of 250 with coils of 100
                 ' gives "2+1", 200 gives "2", and 50 gives "1".
