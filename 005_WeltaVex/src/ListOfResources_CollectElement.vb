@@ -215,14 +215,16 @@ Public Class ListOfResources_CollectElement
 
                             Try
                                 Dim str As String = ""
+                                Dim circuitLength As Double = 0
                                 For j As Integer = 0 To circuit.Register - 1
-                                    p_wetelements2 += circuit(j)
+                                    circuitLength += circuit(j)
                                     ' The result looks like " [1]4.5m [2]3m" with a leading space.
                                     str += " [" & (j + 1).ToString & "]" & circuit.Length_s(j) & "m"
                                 Next
                                 ' The row columns are the properties text, PipeDist, Register and
                                 ' the per-register lengths text.
                                 p_wetelements1.Add({s, String.Format("{0}", circuit.PipeDist), String.Format("{0}", circuit.Register), str})
+                                p_wetelements2 += circuitLength
 
                             Catch ex As Exception    'při chybě se berou délky Length1 až Length3
 
@@ -501,7 +503,7 @@ Public Class ListOfResources_CollectElement
                                         typeId = Replace(typeId, "_2D_", "")
 
                                         Dim fhm As Objects.FloorHeatingManifold = Nothing
-                                        Dim h = ListOfResources_UtilityFunc.checkAndCreateHashtable(p_eqfittings, TypeName(fhm), typeId, "0")
+                                        Dim h = ListOfResources_UtilityFunc.checkAndCreateHashtable(p_eqfittings, GetType(Objects.FloorHeatingManifold).Name, typeId, "0")
 
                                         Dim cnt = h.Count
 
