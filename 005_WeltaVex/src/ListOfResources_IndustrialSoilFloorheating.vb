@@ -278,8 +278,8 @@ Public Class ListOfResources_IndustrialSoilFloorheating
 
     ''' <summary>
     ''' The article number depends only on the base-diameter group, 110/125 or 160/200.
-    ''' GetSaddleNameByDiameter gives 110 and 125 different names for 20 mm pipe, yet both share one
-    ''' number here.
+    ''' GetSaddleNameByDiameter gives 110 and 125 the same name for each heating pipe size, and both
+    ''' share one number here.
     ''' </summary>
     Private Shared Function GetSaddleTypeIdByDiameter(ByVal p_BasePipeDiameter As Integer, p_FloorHeatingPipeDiameter As Integer) As String
         Select Case p_BasePipeDiameter
@@ -313,8 +313,8 @@ Public Class ListOfResources_IndustrialSoilFloorheating
             Case 110
                 Select Case p_FloorHeatingPipeDiameter
                     Case 20
-                        saddleName = "Saddle 63/100 x 20"
-                        l_separatorList = New List(Of Integer)({63, 100, 20})
+                        saddleName = "Saddle 63/125 x 25"
+                        l_separatorList = New List(Of Integer)({63, 125, 25})
                     Case 25
                         saddleName = "Saddle 63/125 x 32"
                         l_separatorList = New List(Of Integer)({63, 125, 32})
