@@ -239,12 +239,12 @@ list_rows:
 
                     If p_system = PipeSys.RainDrain Then
                         ' Rain-drain rows are held by diameter and written later in ascending
-                        ' order. Only one row per diameter may reach this point, because
-                        ' SortedDictionary.Add rejects a repeated key. The total is divided by
+                        ' order. A repeated diameter replaces its earlier row, so one row per
+                        ' diameter is kept. The total is divided by
                         ' 1000 for the length column, and pieces are rounded up against the unit
                         ' length times 1000. For example, 7300 with a unit length of 3 gives 7.3
                         ' and 3 pieces.
-                        p_RainAndRoofDrainsPipeslistInfo.Add(nDNum,
+                        p_RainAndRoofDrainsPipeslistInfo(nDNum) =
                         {list_typeid(CType(row_enum.Current, Integer)).ToString(),
                                     familyName,
                                     list_typeid(CType(row_enum.Current, Integer)).ToString(),
@@ -253,7 +253,7 @@ list_rows:
                                     "",
                                     list_pcs_length(CType(row_enum.Current, Integer)).ToString() + " (Fiber)",
                                     Math.Round(p_RainAndRoofDrainsPipeslist(nDNum.ToString) / 1000, 2).ToString(),
-                                        Convert.ToInt32(Math.Ceiling(p_RainAndRoofDrainsPipeslist(nDNum.ToString) / (RainAndRoofDrainsFixingRules.m_nVDPipeUnitLength * 1000))).ToString()})
+                                        Convert.ToInt32(Math.Ceiling(p_RainAndRoofDrainsPipeslist(nDNum.ToString) / (RainAndRoofDrainsFixingRules.m_nVDPipeUnitLength * 1000))).ToString()}
 
                     Else
                         p_querytable.AddRow({
@@ -289,7 +289,7 @@ list_rows:
         If p_system = PipeSys.RainDrain Then
             ' Rows are written in sorted diameter order, and the piece column (index 8) is added
             ' to the per-diameter piece totals.
-            For Each nDiam As Integer In p_RainAndRoofDrainsPipeslistInfo.Keys
+            For Each nDiam As Double In p_RainAndRoofDrainsPipeslistInfo.Keys
                 p_querytable.AddRow(p_RainAndRoofDrainsPipeslistInfo(nDiam), Nothing, Nothing)
                 If Not p_RainAndRoofDrainsMaterial.m_dictDiamToPcs_VDEK.ContainsKey(nDiam.ToString()) Then
                     p_RainAndRoofDrainsMaterial.m_dictDiamToPcs_VDEK.Add(nDiam.ToString(), 0)
