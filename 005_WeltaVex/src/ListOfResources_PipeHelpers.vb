@@ -16,13 +16,13 @@ Public Class ListOfResources_PipeHelpers
 
     ''' <summary>
     ''' Depth-first walk that adds every reachable item to psrlist. Only the item just came from
-    ''' (prepsr) is skipped; no other visited check is made.
+    ''' (prepsr), empty ends and items already in psrlist are skipped.
     ''' </summary>
     Public Shared Sub MakePsrListRecursively(psr As PipeSystemReplacer, psrlist As Generic.List(Of PipeSystemReplacer), Optional prepsr As PipeSystemReplacer = Nothing)
         psrlist.Add(psr)
         Dim connr As ConnectionReplacer
         For Each connr In psr.Connections
-            If Not connr.Connected Is prepsr Then
+            If connr.Connected IsNot Nothing AndAlso Not connr.Connected Is prepsr AndAlso Not psrlist.Contains(connr.Connected) Then
                 MakePsrListRecursively(connr.Connected, psrlist, psr)
             End If
         Next
@@ -58,7 +58,8 @@ Public Class ListOfResources_PipeHelpers
             Dim connr As ConnectionReplacer
             For Each connr In psr.Connections
                 If Not connr.Connected Is Nothing AndAlso Not connr.Connected Is prepsr Then
-                    FirstPipeDiameter(connr.Connected, psr)
+                    Dim d As String = FirstPipeDiameter(connr.Connected, psr)
+                    If d <> "" Then Return d
                 End If
             Next
         End If
