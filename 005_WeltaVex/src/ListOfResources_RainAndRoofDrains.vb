@@ -201,8 +201,8 @@ Public Class ListOfResources_RainAndRoofDrains
         }
 
         For n As Integer = 0 To OriginalBlockNames.Count - 1
-            ' A rail row is added only when more than one rail is needed.
-            If nBarQuantity(n) > 1 Then
+            ' A rail row is added only when at least one rail is needed.
+            If nBarQuantity(n) > 0 Then
                 qt.AddRow(New String() {OriginalBlockNames(n), "Steel bracket", NewBlockNames(n), "", "", "", "", "", nBarQuantity(n)})
             End If
         Next
@@ -249,8 +249,8 @@ Public Class ListOfResources_RainAndRoofDrains
             ' The loop bound comes from OriginalBlockNames, so the name and count lists here must
             ' keep the same two entries in the same order.
             For n As Integer = 0 To OriginalBlockNames.Count - 1
-                ' A suspension element row is added only when the count is above 1.
-                If nPieces2(n) > 1 Then
+                ' A suspension element row is added only when the count is above 0.
+                If nPieces2(n) > 0 Then
                     qt.AddRow(New String() {OriginalBlockNames3(n), "Steel bracket", NewBlockNames3(n), "", "", "", "", "", nPieces2(n)})
                 End If
             Next
