@@ -126,7 +126,7 @@ Public Class ListOfResources_Slab16
     ''' <summary>
     ''' The name must split into exactly four parts, for example Slab16-10x10-10-TOP. If the part
     ''' count or the WxL part is wrong, the outputs are left as they were, and the caller's zeros
-    ''' then reject the name. CInt throws if width or length is not numeric.
+    ''' then reject the name. A non-numeric width or length also leaves the outputs as they were.
     ''' </summary>
     Private Shared Sub Slab16ExplodeName(ByVal strName As String,
                                          ByRef nWide As Integer,
@@ -143,6 +143,10 @@ Public Class ListOfResources_Slab16
         ' vbTextCompare makes "X" separate width and length just like "x".
         Dim sar As String() = Split(ar(1), "x", , vbTextCompare)
         If sar.Count <> 2 Then
+            Exit Sub
+        End If
+
+        If Not IsNumeric(sar(0)) OrElse Not IsNumeric(sar(1)) Then
             Exit Sub
         End If
 
