@@ -11,7 +11,12 @@ Public Class ListOfResources_WallPipes
         'p_wallpipes-> ebben adodnak hozza a vezeteshosszak
 
 
+        If p_checkedelements.Contains(psr) Then
+            Return
+        End If
+
         Dim ht As Hashtable = Nothing
+        Dim skipPsr As PipeSystemReplacer = Nothing
 
         ' Warm and cold water pipes go to the slab table and every other water pipe to the wall
         ' table, keyed by family and then diameter.
@@ -48,6 +53,7 @@ Public Class ListOfResources_WallPipes
                 tb.GetOppositeConnection(psr.Connections, nConnectedIndex, oppPsr)
 
                 WallPipeCollecting(p_system, oppPsr.Connected, p_slabpipes, p_wallpipes, p_checkedelements, oppPsr.ConnectedIndex, psr)
+                skipPsr = oppPsr.Connected
             Else
 
                 ' Only the first connected water pipe counts. The box's manifold distance is added
@@ -105,7 +111,7 @@ vissza:
 
             For Each vpsr As ConnectionReplacer In psr.Connections
                 ' Skipping prepsr stops the walk from turning back into the element it came from.
-                If vpsr.Connected IsNot Nothing AndAlso vpsr.Connected IsNot prepsr Then
+                If vpsr.Connected IsNot Nothing AndAlso vpsr.Connected IsNot prepsr AndAlso vpsr.Connected IsNot skipPsr Then
                     WallPipeCollecting(p_system, vpsr.Connected, p_slabpipes, p_wallpipes, p_checkedelements, vpsr.ConnectedIndex, psr)
                 End If
             Next
