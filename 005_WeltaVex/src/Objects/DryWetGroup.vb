@@ -309,7 +309,7 @@ Public Class DryWetGroup
         MyBase.OnErase(doc)
         ' Cascades the erase to every part of this group, so each part runs its own OnErase
         ' cleanup with the same doc.
-        Using aDoc As Base.Document = Base.AcadExtension.GetCurrentDocument
+        Using aDoc As New Base.Document(doc)
             Dim parts() As Objects.Wrapper
             parts = aDoc.GetParts(Me)
 
