@@ -212,7 +212,7 @@ Namespace Objects
                         ' First rotation turns the +X-built symbol about the Z axis through the
                         ' connection point. The angle comes from the XY projection of the
                         ' connection vector.
-                        Dim angle As Double = v.GetAngleTo(v2)
+                        Dim angle As Double = Math.Atan2(v.Y, v.X)
                         m = Geometry.Matrix3d.Rotation(angle, New Geometry.Vector3d(0, 0, 1), connection.Point)
                         lc.TransformBy(m)
                         rc.TransformBy(m)
@@ -223,7 +223,7 @@ Namespace Objects
                         ' projection by the vector's elevation. For connections built in this
                         ' class the vector has Z = 0, so this angle is 0.
                         v3 = v.RotateBy(-Math.PI / 2, New Geometry.Vector3d(0, 0, 1))
-                        m = Geometry.Matrix3d.Rotation(v.GetAngleTo(connection.Vector), v3, connection.Point)
+                        m = Geometry.Matrix3d.Rotation(v.GetAngleTo(connection.Vector, v3), v3, connection.Point)
                         lc.TransformBy(m)
                         rc.TransformBy(m)
                         l1.TransformBy(m)
@@ -255,14 +255,14 @@ Namespace Objects
 
                         Dim v As Geometry.Vector3d = New Geometry.Vector3d(connection.Vector.X, connection.Vector.Y, 0)
                         Dim v2 As Geometry.Vector3d = New Geometry.Vector3d(1, 0, 0)
-                        Dim angle As Double = v.GetAngleTo(v2)
+                        Dim angle As Double = Math.Atan2(v.Y, v.X)
                         m = Geometry.Matrix3d.Rotation(angle, New Geometry.Vector3d(0, 0, 1), connection.Point)
                         c2.TransformBy(m)
                         l1.TransformBy(m)
                         l2.TransformBy(m)
                         Dim v3 As Geometry.Vector3d = New Geometry.Vector3d
                         v3 = v.RotateBy(-Math.PI / 2, New Geometry.Vector3d(0, 0, 1))
-                        m = Geometry.Matrix3d.Rotation(v.GetAngleTo(connection.Vector), v3, connection.Point)
+                        m = Geometry.Matrix3d.Rotation(v.GetAngleTo(connection.Vector, v3), v3, connection.Point)
                         c2.TransformBy(m)
                         l1.TransformBy(m)
                         l2.TransformBy(m)
