@@ -100,7 +100,7 @@ Namespace Objects
 
         Public Function ParentPipe(ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document) As VacuumPipe
             Dim pos As Point3d = _
-                DirectCast(WrapperCache.Instance.GetDBObject(DrawingManager.Instance.Document, m_Handle),  _
+                DirectCast(WrapperCache.Instance.GetDBObject(doc, m_Handle),  _
                 BlockReference).Position
 
             Using bt As BlockTable = TryCast( _
