@@ -220,8 +220,7 @@ Public Class FloorHeating
 
     ''' <summary>
     ''' Pipe length is always recomputed. Heating power and power per area change only when the room
-    ''' resolves; otherwise they keep their old values. An Area of 0 makes the per-area value
-    ''' Infinity or NaN.
+    ''' resolves; otherwise they keep their old values. An Area of 0 gives a per-area value of 0.
     ''' </summary>
     Public Overridable Sub UpdateHeatingPower()
         Dim pipeDist As Double = CDbl(FormSupport.GetValueOfDomainObj("pipedistance", Me.PipeDistance, "id", "value"))
@@ -229,7 +228,7 @@ Public Class FloorHeating
         Dim heatedRoom As Room = TryCast(WrapperCache.Instance.Retrieve(DrawingManager.Instance.Document, Me.Room, False), Room)
         If heatedRoom IsNot Nothing Then
             Me.m_HeatingPower = Calculate(Me.Area, pipeDist, Me.ThermalFact, DrawingManager.GetDiameterNum(Me.Diameter), Me.SupplyTemp, Me.ReturnTemp, heatedRoom.Temperature, Me.FixingMode)
-            Me.m_HeatingPowerPerArea = Math.Round(Me.HeatingPower / Me.Area, 2)
+            Me.m_HeatingPowerPerArea = If(Me.Area <> 0, Math.Round(Me.HeatingPower / Me.Area, 2), 0.0)
         End If
     End Sub
 #End Region

@@ -68,7 +68,7 @@ Namespace Objects
                 ' Diameter is converted to a number because the calculation only accepts 16, 20 or
                 ' 25.
                 m_HeatingPower = Calculate_HeatingPower_Industrial_Dry(Area, PipeDistance, flooringType, DrawingManager.GetDiameterNum(Diameter), SupplyTemp, ReturnTemp, oRoom.Temperature)
-                m_HeatingPowerPerArea = Math.Round(Me.HeatingPower / Area, 2)
+                m_HeatingPowerPerArea = If(Area <> 0, Math.Round(Me.HeatingPower / Area, 2), 0.0)
             End If
 
         End Sub
