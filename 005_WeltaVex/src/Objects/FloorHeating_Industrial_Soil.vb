@@ -318,7 +318,7 @@ Namespace Objects
                 ' Base line: it carries the combined flow of all registers, and its length is the
                 ' scaled base line plus the fittings' Key. The inner diameter comes from the fixed
                 ' base-pipe family and table, not from the register pipe.
-                nPressureDrop = nPressureDrop + Calculations.PipePressureCalc(Flow * Me.RegisterNumber, Me.GetInnerDiameter(BasePipeFamily, BasePipeDiameter.ToString, BasePipeTypeTableName), SumBaseLineLength + nxPosPressureDrop, tempsFactor)
+                nPressureDrop = nPressureDrop + Calculations.PipePressureCalc(Flow, Me.GetInnerDiameter(BasePipeFamily, BasePipeDiameter.ToString, BasePipeTypeTableName), SumBaseLineLength + nxPosPressureDrop, tempsFactor)
 
 
 
