@@ -73,7 +73,7 @@ Namespace Objects
                 Dim nFlooringType As eFloorHeatingFlooringType_Wet = CType(FlooringType, eFloorHeatingFlooringType_Wet)
                 m_HeatingPower = Calculate_HeatingPower_Industrial_Wet(Me.Area, Me.PipeDistance, nFlooringType, Drawing.DrawingManager.GetDiameterNum(Me.Diameter), Me.SupplyTemp, Me.ReturnTemp, oRoom.Temperature)
                 ' Rounded to two decimals. For example, 5253 over an area of 100 gives 52.53.
-                m_HeatingPowerPerArea = Math.Round(HeatingPower / Area, 2)
+                m_HeatingPowerPerArea = If(Area = 0, 0, Math.Round(HeatingPower / Area, 2))
                 ' The warning appears only in DeployExpiration builds. Other builds keep the zero
                 ' values without notice.
                 If HeatingPower = 0 Or HeatingPowerPerArea = 0 Or Area = 0 Then
