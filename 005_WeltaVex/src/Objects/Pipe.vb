@@ -606,10 +606,10 @@ Public Class Pipe
 			' A size without a quote mark is taken as a plain number in millimetres.
 			Return CDbl(Diameter)
 		End If
-		' Inch sizes: without a slash only the first character is read, so 2" gives 50.8 mm. With
+		' Inch sizes: without a slash the number before the quote mark is read, so 2" gives 50.8 mm. With
 		' a slash, characters 0 and 2 form the fraction, so 3/4" gives 19.05 mm.
 		If Not Diameter.Contains("/") Then
-			Return 25.4 * CDbl(Diameter.Remove(1))
+			Return 25.4 * CDbl(Diameter.Remove(Diameter.IndexOf(Chr(34))))
 		End If
 
 		Return 25.4*(CDbl(Diameter(0).ToString)/CDbl(Diameter(2).ToString))

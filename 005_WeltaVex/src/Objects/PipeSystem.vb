@@ -118,7 +118,7 @@ Namespace Objects
                             Modified(doc)
                         Else
                             ' A link whose ConnectedIndex lies outside the neighbour's connection
-                            ' list is left untouched.
+                            ' list is dropped.
                             If Connection.ConnectedIndex > -1 AndAlso w.ConnectionCount > Connection.ConnectedIndex Then
                                 With w.Connection(Connection.ConnectedIndex)
                                     ' Both the handle and the index must point back; a neighbour
@@ -129,6 +129,9 @@ Namespace Objects
                                         Modified(doc)
                                     End If
                                 End With
+                            Else
+                                Connection.SimplyDisconnect()
+                                Modified(doc)
                             End If
                         End If
                     End If
@@ -172,7 +175,7 @@ Namespace Objects
         End Sub
 
         ''' <summary>
-        ''' Links each free connection to the first connection at the same point that passes
+        ''' Links each free connection to the first free connection at the same point that passes
         ''' CanConnect. Exit For stops a connection from being linked twice.
         ''' </summary>
         Public Sub TryReconnect(ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document)
@@ -180,7 +183,7 @@ Namespace Objects
             For Each Connection As PipeSystemConnection In m_Connections
                 If Not Connection.isConnected Then
                     For Each conn2 As PipeSystemConnection In DrawingManager.Instance.GetPipeSystemConnectionsAt(Connection.Point)
-                        If Connection.CanConnect(Me, conn2, False, False) Then
+                        If Not conn2.isConnected AndAlso Connection.CanConnect(TryCast(conn2.Owner, PipeSystem), conn2, False, False) Then
                             Connection.Connect(conn2)
                             Me.Modified(doc)
                             ' The owner of conn2 must be a PipeSystem, or the Modified call fails
@@ -338,8 +341,8 @@ Namespace Objects
                 ' A plain value without an inch mark is converted straight to Double; a
                 ' non-numeric string throws.
                 If Not Me.Diameter.Contains("""") Then Return Me.Diameter
-                ' Only the first character is read. For example, "2""" gives 25.4 * 2 = 50.8.
-                If Not Me.Diameter.Contains("/") Then Return 25.4 * CType(Me.Diameter.Remove(1), Integer)
+                ' The characters before the inch mark are read. For example, "2""" gives 25.4 * 2 = 50.8.
+                If Not Me.Diameter.Contains("/") Then Return 25.4 * CType(Me.Diameter.Remove(Me.Diameter.IndexOf("""")), Integer)
                 ' The fraction is read from characters 0 and 2. For example, "3/4""" gives 25.4 *
                 ' 0.75 = 19.05.
                 Return 25.4 * (CType(Me.Diameter.Chars(0).ToString, Integer) / CType(Me.Diameter.Chars(2).ToString, Integer))
