@@ -343,8 +343,8 @@ Namespace Objects
             End Select
         End Sub
         Public Shared Sub RecalculateRadiatorPowers(ByVal radiatorlist As List(Of PipeSystemReplacer))
-            ' Any exception ends the whole pass silently. Entries handled before it stay stored,
-            ' and the rest are neither recalculated nor stored.
+            ' Any exception ends the whole pass and is passed on to the caller. Entries handled
+            ' before it stay stored, and the rest are neither recalculated nor stored.
             Try
                 For Each psr As PipeSystemReplacer In radiatorlist
                     If TypeOf psr.PipeSystem Is Radiator Then
@@ -352,9 +352,9 @@ Namespace Objects
 
                         Dim power As Double
                         Dim radiatorPower As Double
-                        ' If the catalogue lookup fails or has no matching type, the rated power
-                        ' is 0, so the stored heating power becomes 0 instead of keeping its old
-                        ' value.
+                        ' If the catalogue has no matching type, the rated power is 0, so the
+                        ' stored heating power becomes 0 instead of keeping its old value. A
+                        ' failed lookup is passed on to the caller.
                         Try
                             Dim t As Table = DatabaseManager.Instance("radiator")
                             Dim index As Table.Index = t.GetIndex("typeid", "typeid")
@@ -365,7 +365,7 @@ Namespace Objects
                                 radiatorPower = 0
                             End If
                         Catch ex As Exception
-                            radiatorPower = 0
+                            Throw
                         End Try
 
 
@@ -389,6 +389,7 @@ Namespace Objects
                     psr.store()
                 Next
             Catch ex As Exception
+                Throw
             End Try
         End Sub
         ''' <summary>
