@@ -93,10 +93,10 @@ Namespace Objects
          Description:="Connections of entity", Store:=False)>
         Public Property SeriesConnectionOfCircuits() As String()
             Get
-                If m_strSeriesConnectionOfCircuits Is Nothing Then
-                    ' This also resets UseSeriesConnectionOfCircuits to False as a side effect of
-                    ' reading.
-                    InitVariablesSeriesConnections() 'init local variables (SeriesConnectionIndexes may be empty!)
+                If String.IsNullOrEmpty(m_strSeriesConnectionOfCircuits) Then
+                    ' A missing string is initialised, which also resets UseSeriesConnectionOfCircuits
+                    ' to False as a side effect of reading.
+                    If m_strSeriesConnectionOfCircuits Is Nothing Then InitVariablesSeriesConnections() 'init local variables (SeriesConnectionIndexes may be empty!)
 
                     If m_Connections.Count > 0 Then
                         ' One cell per 8 connections. For example, 24 connections give 3 empty
