@@ -115,14 +115,14 @@ Public Class Valve
         m1 = New Matrix3d()
 
         ' Turns about Z through connection 0 by the angle between the projection and the X axis.
-        ' GetAngleTo is unsigned, between 0 and π. For example, a projection of (0,1,0) gives π/2.
-        m0 = Matrix3d.Rotation(vRefOrigin.GetAngleTo(New Vector3d(1, 0, 0)), _
+        ' The angle is measured counterclockwise about Z, between 0 and 2π. For example, a projection of (0,1,0) gives π/2.
+        m0 = Matrix3d.Rotation(New Vector3d(1, 0, 0).GetAngleTo(vRefOrigin, New Vector3d(0, 0, 1)), _
                              New Vector3d(0, 0, 1), _
                                      m_Connections(0).Point)
 
-        ' Tilts by the angle between the projection and the full vector. For example, (1,0,1)
+        ' Tilts by the angle from the projection to the full vector, measured about the tilt axis. For example, (1,0,1)
         ' gives π/4, and a horizontal connection gives 0.
-        m1 = Matrix3d.Rotation(vRefOrigin.GetAngleTo(m_Connections(0).Vector), _
+        m1 = Matrix3d.Rotation(vRefOrigin.GetAngleTo(m_Connections(0).Vector, vRefRot), _
                              vRefRot, _
                                      m_Connections(0).Point)
 
