@@ -109,10 +109,12 @@ Namespace Objects
     Public ReadOnly Property Length() As Double
       Get
         ' An arc whose start and end angles are equal has length 0. Otherwise the length is radius
-        ' times the angle span, which is always positive because of Math.Abs. For example, radius
-        ' 2 with angles 0.5 and 2.0 gives 2 × 1.5 = 3.
+        ' times the counterclockwise angle span, adding a full turn when the end angle is smaller
+        ' than the start angle. For example, radius 2 with angles 0.5 and 2.0 gives 2 × 1.5 = 3.
         If Arc And Not (StartAngle = EndAngle) Then
-          Return Radius * Math.Abs(StartAngle - EndAngle)
+          Dim span As Double = EndAngle - StartAngle
+          If span < 0 Then span += 2 * Math.PI
+          Return Radius * span
         ElseIf Not Arc Then
           Return StartPoint.DistanceTo(EndPoint)
         End If
