@@ -11,7 +11,7 @@ Partial Public NotInheritable Class WrapperCache
 
         ''' <summary>
         ''' Maps a system code to its layer name and creates the layer on first use. Existing names
-        ''' are compared case-sensitively with Equals.
+        ''' are compared ignoring case. Unknown system codes map to layer "0".
         ''' </summary>
         Public Function GetLayer(ByVal sys As Integer) As String
             Dim lay As String = ""
@@ -49,6 +49,8 @@ Partial Public NotInheritable Class WrapperCache
                     lay = "_PL_COOLINGSUPPLY"
                 Case WrapperCache.COOLRETURN
                     lay = "_PL_COOLINGRETURN"
+                Case Else
+                    lay = "0"
             End Select
 
             Dim layerTable As LayerTable = CType(Transaction.GetObject(Database.LayerTableId, OpenMode.ForRead), LayerTable)
@@ -58,7 +60,7 @@ Partial Public NotInheritable Class WrapperCache
                         Dim layerTableRecord As LayerTableRecord = CType(Transaction.GetObject(layerId, OpenMode.ForRead), LayerTableRecord)
                         Using layerTableRecord
                             If Not layerTableRecord.IsErased Then
-                                If (layerTableRecord.Name.Equals(lay)) Then
+                                If (String.Equals(layerTableRecord.Name, lay, System.StringComparison.OrdinalIgnoreCase)) Then
                                     layerTableRecord.Dispose()
                                     Return lay
                                 End If
@@ -77,53 +79,53 @@ Partial Public NotInheritable Class WrapperCache
                 ' A new system constant needs a case in both Select blocks of this method.
                 Select Case sys
                     Case WrapperCache.ROOM_SYSTEM
-                        temp.Color = Color.FromColorIndex(ColorMethod.ByLayer, 6)
-                        temp.LinetypeObjectId = GetLineType("CONTINOUS")
+                        temp.Color = Color.FromColorIndex(ColorMethod.ByAci, 6)
+                        temp.LinetypeObjectId = GetLineType("Continuous")
                     Case WrapperCache.FLOOR_SYSTEM
-                        temp.Color = Color.FromColorIndex(ColorMethod.ByLayer, 4)
-                        temp.LinetypeObjectId = GetLineType("CONTINOUS")
+                        temp.Color = Color.FromColorIndex(ColorMethod.ByAci, 4)
+                        temp.LinetypeObjectId = GetLineType("Continuous")
                     Case WrapperCache.COLD_WATER_SYSTEM
-                        temp.Color = Color.FromColorIndex(ColorMethod.ByLayer, 5)
-                        temp.LinetypeObjectId = GetLineType("CONTINOUS")
+                        temp.Color = Color.FromColorIndex(ColorMethod.ByAci, 5)
+                        temp.LinetypeObjectId = GetLineType("Continuous")
                     Case WrapperCache.HOT_WATER_SYSTEM
-                        temp.Color = Color.FromColorIndex(ColorMethod.ByLayer, 1)
+                        temp.Color = Color.FromColorIndex(ColorMethod.ByAci, 1)
                         temp.LinetypeObjectId = GetLineType("ACAD_ISO02W100")
                     Case WrapperCache.HEATING_SUPPLY_SYSTEM
-                        temp.Color = Color.FromColorIndex(ColorMethod.ByLayer, 6)
-                        temp.LinetypeObjectId = GetLineType("CONTINOUS")
+                        temp.Color = Color.FromColorIndex(ColorMethod.ByAci, 6)
+                        temp.LinetypeObjectId = GetLineType("Continuous")
                     Case WrapperCache.HEATING_RETURN_SYSTEM
-                        temp.Color = Color.FromColorIndex(ColorMethod.ByLayer, 5)
+                        temp.Color = Color.FromColorIndex(ColorMethod.ByAci, 5)
                         temp.LinetypeObjectId = GetLineType("HC_CENTER")
                     Case WrapperCache.CIRCULATION_SYSTEM
-                        temp.Color = Color.FromColorIndex(ColorMethod.ByLayer, 2)
+                        temp.Color = Color.FromColorIndex(ColorMethod.ByAci, 2)
                         temp.LinetypeObjectId = GetLineType("ACAD_ISO11W100")
                     Case WrapperCache.SOIL_SYSTEM
-                        temp.Color = Color.FromColorIndex(ColorMethod.ByLayer, 3)
+                        temp.Color = Color.FromColorIndex(ColorMethod.ByAci, 3)
                         temp.LinetypeObjectId = GetLineType("ACAD_ISO11W100")
                     Case WrapperCache.FLOOR_HEATING_SUPPLY_SYSTEM
-                        temp.Color = Color.FromColorIndex(ColorMethod.ByLayer, 6)
-                        temp.LinetypeObjectId = GetLineType("CONTINOUS")
+                        temp.Color = Color.FromColorIndex(ColorMethod.ByAci, 6)
+                        temp.LinetypeObjectId = GetLineType("Continuous")
                     Case WrapperCache.FLOOR_HEATING_RETURN_SYSTEM
-                        temp.Color = Color.FromColorIndex(ColorMethod.ByLayer, 4)
+                        temp.Color = Color.FromColorIndex(ColorMethod.ByAci, 4)
                         temp.LinetypeObjectId = GetLineType("ACAD_ISO02W100")
                     Case WrapperCache.ROOF_SYSTEM
-                        temp.Color = Color.FromColorIndex(ColorMethod.ByLayer, 6)
+                        temp.Color = Color.FromColorIndex(ColorMethod.ByAci, 6)
                         temp.LinetypeObjectId = GetLineType("ACAD_ISO11W100")
                     Case WrapperCache.RAINDRAINAGE_SYSTEM
-                        temp.Color = Color.FromColorIndex(ColorMethod.ByLayer, 5)
-                        temp.LinetypeObjectId = GetLineType("CONTINOUS")
+                        temp.Color = Color.FromColorIndex(ColorMethod.ByAci, 5)
+                        temp.LinetypeObjectId = GetLineType("Continuous")
                     Case WrapperCache.SEWAGE_SYSTEM
-                        temp.Color = Color.FromColorIndex(ColorMethod.ByLayer, 3)
+                        temp.Color = Color.FromColorIndex(ColorMethod.ByAci, 3)
                         temp.LinetypeObjectId = GetLineType("ACAD_ISO11W100")
                     Case WrapperCache.HEATINGCOOLING
-                        temp.Color = Color.FromColorIndex(ColorMethod.ByLayer, 3)
+                        temp.Color = Color.FromColorIndex(ColorMethod.ByAci, 3)
                         temp.LinetypeObjectId = GetLineType("HC_ZIGZAG")
                     Case WrapperCache.COOLRETURN
-                        temp.Color = Color.FromColorIndex(ColorMethod.ByLayer, 6)
-                        temp.LinetypeObjectId = GetLineType("CONTINOUS")
+                        temp.Color = Color.FromColorIndex(ColorMethod.ByAci, 6)
+                        temp.LinetypeObjectId = GetLineType("Continuous")
                     Case WrapperCache.COOLSUPPLY
                         temp.Color = Color.FromRgb(255, 153, 0)
-                        temp.LinetypeObjectId = GetLineType("CONTINOUS")
+                        temp.LinetypeObjectId = GetLineType("Continuous")
                 End Select
                 layerTable.UpgradeOpen()
                 layerTable.Add(temp)
@@ -134,8 +136,8 @@ Partial Public NotInheritable Class WrapperCache
 
         ''' <summary>
         ''' Looks in the drawing first, then loads the name from acadiso.lin, acad.lin and
-        ''' weltavex.lin beside this assembly, in that order. If no file defines it, the function
-        ''' ends without Return and yields the default, null ObjectId.
+        ''' weltavex.lin beside this assembly, in that order. If no file defines it, the drawing's
+        ''' Continuous linetype is returned.
         ''' </summary>
         Private Function GetLineType(ByVal name As String) As ObjectId
             Dim layerTable As LinetypeTable = CType(Transaction.GetObject(Database.LinetypeTableId, OpenMode.ForRead), LinetypeTable)
@@ -167,6 +169,7 @@ Partial Public NotInheritable Class WrapperCache
                 Catch
                 End Try
             End Using
+            Return Database.ContinuousLinetype
         End Function
 
     End Class

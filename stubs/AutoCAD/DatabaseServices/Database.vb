@@ -142,6 +142,13 @@ Namespace DatabaseServices
             End Get
         End Property
 
+        ''' <summary>The drawing's Continuous linetype.</summary>
+        Public ReadOnly Property ContinuousLinetype As ObjectId
+            Get
+                Return DirectCast(m_LinetypeTable.Obj, LinetypeTable)("Continuous")
+            End Get
+        End Property
+
         ''' <summary>Model space (the stand-in has no layouts to switch to).</summary>
         Public ReadOnly Property CurrentSpaceId As ObjectId
             Get
