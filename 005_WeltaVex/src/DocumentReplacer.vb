@@ -790,9 +790,9 @@ Public Class DocumentReplacer
         ' keeps its colour.
         If Not isLayerExists(doc, name) Then
             Dim ltr As New Autodesk.AutoCAD.DatabaseServices.LayerTableRecord
-            Objects.WrapperCache.Instance.AddToSymbolTable(doc, doc.Database.LayerTableId, ltr)
             ltr.Name = name
-            ltr.Color = Autodesk.AutoCAD.Colors.Color.FromColorIndex(Autodesk.AutoCAD.Colors.ColorMethod.ByLayer, col)
+            Objects.WrapperCache.Instance.AddToSymbolTable(doc, doc.Database.LayerTableId, ltr)
+            ltr.Color = Autodesk.AutoCAD.Colors.Color.FromColorIndex(Autodesk.AutoCAD.Colors.ColorMethod.ByAci, col)
         End If
     End Sub
 

@@ -69,11 +69,14 @@ Partial Public NotInheritable Class WrapperCache
     ''' </summary>
     Public Sub DatabaseModification(ByVal id As Autodesk.AutoCAD.DatabaseServices.ObjectId, ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document)
         StartCache(doc)
-        Dim w As Wrapper = Retrieve(doc, id)
-        If (w IsNot Nothing) Then
-            w.OnModify(doc)
-        End If
-        EndCache(doc)
+        Try
+            Dim w As Wrapper = Retrieve(doc, id)
+            If (w IsNot Nothing) Then
+                w.OnModify(doc)
+            End If
+        Finally
+            EndCache(doc)
+        End Try
     End Sub
 
     ''' <summary>
@@ -369,25 +372,25 @@ Partial Public NotInheritable Class WrapperCache
     Public Sub CreateLayer(ByVal doc As Autodesk.AutoCAD.ApplicationServices.Document, ByVal name As String, ByVal col As System.Drawing.Color)
         If Not isLayerExists(doc, name) Then
             Dim ltr As New LayerTableRecord
-            Instance.AddToSymbolTable(doc, doc.Database.LayerTableId, ltr)
             ltr.Name = name
+            Instance.AddToSymbolTable(doc, doc.Database.LayerTableId, ltr)
             ' Select Case uses Color equality, which also compares the colour name. Only the named
             ' colours match, and a colour built with FromArgb falls to Case Else.
             Select Case col
                 Case System.Drawing.Color.White
-                    ltr.Color = Autodesk.AutoCAD.Colors.Color.FromColorIndex(Autodesk.AutoCAD.Colors.ColorMethod.ByLayer, 7)
+                    ltr.Color = Autodesk.AutoCAD.Colors.Color.FromColorIndex(Autodesk.AutoCAD.Colors.ColorMethod.ByAci, 7)
                 Case System.Drawing.Color.Red
-                    ltr.Color = Autodesk.AutoCAD.Colors.Color.FromColorIndex(Autodesk.AutoCAD.Colors.ColorMethod.ByLayer, 1)
+                    ltr.Color = Autodesk.AutoCAD.Colors.Color.FromColorIndex(Autodesk.AutoCAD.Colors.ColorMethod.ByAci, 1)
                 Case System.Drawing.Color.Blue
-                    ltr.Color = Autodesk.AutoCAD.Colors.Color.FromColorIndex(Autodesk.AutoCAD.Colors.ColorMethod.ByLayer, 5)
+                    ltr.Color = Autodesk.AutoCAD.Colors.Color.FromColorIndex(Autodesk.AutoCAD.Colors.ColorMethod.ByAci, 5)
                 Case System.Drawing.Color.Green
-                    ltr.Color = Autodesk.AutoCAD.Colors.Color.FromColorIndex(Autodesk.AutoCAD.Colors.ColorMethod.ByLayer, 3)
+                    ltr.Color = Autodesk.AutoCAD.Colors.Color.FromColorIndex(Autodesk.AutoCAD.Colors.ColorMethod.ByAci, 3)
                 Case System.Drawing.Color.Magenta
-                    ltr.Color = Autodesk.AutoCAD.Colors.Color.FromColorIndex(Autodesk.AutoCAD.Colors.ColorMethod.ByLayer, 6)
+                    ltr.Color = Autodesk.AutoCAD.Colors.Color.FromColorIndex(Autodesk.AutoCAD.Colors.ColorMethod.ByAci, 6)
                 Case System.Drawing.Color.Cyan
-                    ltr.Color = Autodesk.AutoCAD.Colors.Color.FromColorIndex(Autodesk.AutoCAD.Colors.ColorMethod.ByLayer, 4)
+                    ltr.Color = Autodesk.AutoCAD.Colors.Color.FromColorIndex(Autodesk.AutoCAD.Colors.ColorMethod.ByAci, 4)
                 Case Else
-                    ltr.Color = Autodesk.AutoCAD.Colors.Color.FromColorIndex(Autodesk.AutoCAD.Colors.ColorMethod.ByLayer, 4)
+                    ltr.Color = Autodesk.AutoCAD.Colors.Color.FromColorIndex(Autodesk.AutoCAD.Colors.ColorMethod.ByAci, 4)
             End Select
         End If
     End Sub
