@@ -332,7 +332,9 @@ Partial Public NotInheritable Class WrapperCache
                         If Not layerTableRecord.IsErased Then
                             If (layerTableRecord.Name.Equals(layerName)) Then
                                 'set layer of entire after-break element
-                                ent.UpgradeOpen()
+                                If Not ent.IsWriteEnabled Then
+                                    ent.UpgradeOpen()
+                                End If
                                 ent.SetLayerId(layerTableRecord.ObjectId, False)
                                 Return
                             End If
