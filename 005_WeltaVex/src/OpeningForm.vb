@@ -42,6 +42,8 @@ Public Class OpeningForm
 
     Dim openingcounter As Integer
 
+    Dim m_LoadFailed As Boolean = False
+
     ''' <summary>
     ''' These texts replace the designer captions; ColumnHeader5 keeps "U [W/m2K]".
     ''' </summary>
@@ -102,7 +104,8 @@ Public Class OpeningForm
     End Sub
 
     ''' <summary>
-    ''' Any exception ends loading silently, keeping the rows read so far. A repeated id overwrites
+    ''' Any exception ends loading, keeping the rows read so far; it is reported and saving is then
+    ''' skipped. A repeated id overwrites
     ''' the earlier entry.
     ''' </summary>
     Private Sub FillOpeningStrs()
@@ -131,7 +134,8 @@ Public Class OpeningForm
                 tabl.Next()
             End While
         Catch ex As Exception
-
+            m_LoadFailed = True
+            MsgBox(ex.Message)
         End Try
     End Sub
 
@@ -210,13 +214,14 @@ Public Class OpeningForm
     End Sub
 
     ''' <summary>
-    ''' Only an OK close saves. Every stored opening is deleted, then the whole dictionary is
+    ''' Only an OK close after a complete load saves. Every stored opening is deleted, then the whole dictionary is
     ''' inserted again, blank new rows included.
     ''' </summary>
     Private Sub OpeningForm_FormClosing(sender As Object, e As FormClosingEventArgs) Handles MyBase.FormClosing
         If DialogResult <> Windows.Forms.DialogResult.OK Then Return
         ' Closing may already be cancelled here; nothing is written then.
         If e.Cancel Then Return
+        If m_LoadFailed Then Return
         Dim nr As Integer
         Dim tabl As WeltaVex.Database.Table
         Dim ind As WeltaVex.Database.Table.Index
@@ -250,7 +255,7 @@ Public Class OpeningForm
         For Each insp In m_OpeningStrsD.Values
             tabl.Insert()
             ' If a field assignment or Post throws, that row is cancelled and not written. Its old
-            ' row is already deleted, so the opening is absent from the table afterwards.
+            ' row is already deleted, so the error is shown and the form stays open.
             Try
                 tabl.Fields.FieldByName("id").Value = insp.id
                 tabl.Fields.FieldByName("name").Value = insp.name
@@ -261,6 +266,8 @@ Public Class OpeningForm
                 tabl.Post()
             Catch ex As Exception
                 tabl.Cancel()
+                MsgBox(ex.Message)
+                e.Cancel = True
             End Try
 
         Next
