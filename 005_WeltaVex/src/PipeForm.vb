@@ -261,6 +261,7 @@ Partial Public Class PipeForm
             SaveSystem(SaveFamily) = Me.PipeSystem
             SaveTee(SaveFamily) = Me.Tee
         End If
+        SaveDualSystem(SaveFamily) = Me.DualSystem
     End Sub
 
     Private Sub PipeForm_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
@@ -284,7 +285,7 @@ Partial Public Class PipeForm
     End Sub
 
     Private Sub LoadSettings()
-        ' Presence in SaveElbow stands for a full saved set. SaveSettings always writes all nine
+        ' Presence in SaveElbow stands for a full saved set. SaveSettings always writes all ten
         ' dictionaries together, so the other lookups below read without ContainsKey.
         If SaveElbow.ContainsKey(Me.Family) Then
             FormSupport.SetComboValue(DiameterComboBox, SaveDiameter(Me.Family))
@@ -325,9 +326,9 @@ Partial Public Class PipeForm
             FormSupport.FillComboBox(DiameterComboBox, iiDiameter.FilterDataSet, "diameter", Nothing, "", False, "", "", Nothing, "", False)
 
             Dim diaValue As String = Nothing
-            ' This is keyed by SaveFamily, the family last confirmed with OK, not the family just
-            ' selected. LoadSettings afterwards restores by the selected family.
-            If SaveDiameter.ContainsKey(SaveFamily) Then diaValue = SaveDiameter(SaveFamily)
+            ' This is keyed by the family just selected. LoadSettings afterwards restores by the
+            ' same family.
+            If SaveDiameter.ContainsKey(Me.Family) Then diaValue = SaveDiameter(Me.Family)
             FormSupport.SetComboValue(DiameterComboBox, diaValue)
 
             Dim tSystem As Table = DatabaseManager.Instance("pipefamily_system")
@@ -335,11 +336,13 @@ Partial Public Class PipeForm
             iiSystem.SetFilter(FormSupport.GetComboValue(FamilyComboBox))
             FormSupport.FillComboBox(SystemComboBox, iiSystem.FilterDataSet, "systemid", "system", "", True)
             Dim SystemValue As Integer = 0
-            If SaveSystem.ContainsKey(SaveFamily) Then SystemValue = SaveSystem(SaveFamily)
+            If SaveSystem.ContainsKey(Me.Family) Then SystemValue = SaveSystem(Me.Family)
             FormSupport.SetComboValue(SystemComboBox, SystemValue)
 
             FormSupport.FillComboBox(DualSystemComboBox, iiSystem.FilterDataSet, "systemid", "system", "", True)
-            FormSupport.SetComboValue(DualSystemComboBox, SaveDualSystem)
+            Dim DualSystemValue As Integer = 0
+            If SaveDualSystem.ContainsKey(Me.Family) Then DualSystemValue = SaveDualSystem(Me.Family)
+            FormSupport.SetComboValue(DualSystemComboBox, DualSystemValue)
 
             LoadSettings()
         End If
@@ -456,7 +459,8 @@ Partial Public Class PipeForm
 
             If fixedNoTypeElbow Then
                 If SaveElbow.ContainsKey(Me.Family) Then
-                    FormSupport.SetComboValue(ElbowComboBox, SaveElbow(Me.Family))
+                    ElbowComboBox.Text = SaveElbow(Me.Family)
+                    If ElbowComboBox.SelectedIndex < 0 Then FormSupport.SetComboValue(ElbowComboBox, Nothing)
                 Else
                     FormSupport.SetComboValue(ElbowComboBox, Nothing)
                 End If
@@ -529,11 +533,11 @@ Partial Public Class PipeForm
                 FlexCheckBox.Checked = flex
                 FlexCheckBox.Enabled = False
             Else
-                ' A false flex value here unchecks the box but leaves it enabled. The diameter
+                ' A false flex value here unchecks and disables the box. The diameter
                 ' handler disables it in the same case.
                 If Not flex Then
                     FlexCheckBox.Checked = False
-                    FlexCheckBox.Enabled = True
+                    FlexCheckBox.Enabled = False
                 Else
                     FlexCheckBox.Enabled = True
                     If SaveFlex.ContainsKey(Me.Family) Then
