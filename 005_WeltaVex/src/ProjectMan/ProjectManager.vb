@@ -55,7 +55,7 @@ Public NotInheritable Class ProjectManager
                 Dim filename As String = m_Docs(handle).Database.Filename
                 For Each d As Autodesk.AutoCAD.ApplicationServices.Document In Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager
                     ' ha van ilyen filenevű már nyitott doksi, és lehet módosítani, akkor azzal leszünk jók
-                    If (d.Database.Filename.Equals(filename) AndAlso Not d.IsReadOnly) Then
+                    If (Not CType(d, Autodesk.AutoCAD.Runtime.DisposableWrapper).IsDisposed AndAlso d.Database.Filename.Equals(filename) AndAlso Not d.IsReadOnly) Then
                         Return d
                     End If
                 Next
@@ -142,7 +142,7 @@ Public NotInheritable Class ProjectManager
                 For Each d As Autodesk.AutoCAD.ApplicationServices.Document In Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager
                     ' Full paths are compared so that a differently written path still matches an
                     ' open drawing. Disposed and read-only documents are not reused.
-                    If Not CType(d, Autodesk.AutoCAD.Runtime.DisposableWrapper).IsDisposed And Not d.IsReadOnly And _
+                    If Not CType(d, Autodesk.AutoCAD.Runtime.DisposableWrapper).IsDisposed AndAlso Not d.IsReadOnly AndAlso _
                                             My.Computer.FileSystem.GetFileInfo(d.Database.Filename).FullName.Equals(My.Computer.FileSystem.GetFileInfo(s.GetLayout().GetFileName).FullName) Then
                         newdoc = d
                         Exit For
@@ -225,7 +225,7 @@ Public NotInheritable Class ProjectManager
                     tmpPipe.Modified(LevelSheets.Doc(Levels(0).dwghandle))
 
                     ' Covers the middle levels only; with two levels this loop runs zero times.
-                    For i As Integer = 1 To LevelSheets.Count - 2
+                    For i As Integer = 1 To Levels.Count - 2
                         ' pipe létrehása
                         tmpPipe = CreatePipe(Levels(i), IBasePoints.PipeSystem, IBasePoints.Diameter, IBasePoints.Family, x, y, LevelSheets.Doc(Levels(i).dwghandle))
                         tmpOC2 = CreateOuterConnection(Levels(i), IBasePoints.PipeSystem, IBasePoints.Diameter, tmpPipe.Connectivity0, x, y, False, LevelSheets.Doc(Levels(i).dwghandle))
@@ -253,22 +253,22 @@ Public NotInheritable Class ProjectManager
                     Next
 
                     ' utolso
-                    tmpPipe = CreatePipe(Levels(LevelSheets.Count - 1), IBasePoints.PipeSystem, IBasePoints.Diameter, IBasePoints.Family, x, y, LevelSheets.Doc(Levels(LevelSheets.Count - 1).dwghandle))
-                    tmpOC2 = CreateOuterConnection(Levels(LevelSheets.Count - 1), IBasePoints.PipeSystem, IBasePoints.Diameter, tmpPipe.Connectivity0, x, y, False, LevelSheets.Doc(Levels(LevelSheets.Count - 1).dwghandle))
+                    tmpPipe = CreatePipe(Levels(Levels.Count - 1), IBasePoints.PipeSystem, IBasePoints.Diameter, IBasePoints.Family, x, y, LevelSheets.Doc(Levels(Levels.Count - 1).dwghandle))
+                    tmpOC2 = CreateOuterConnection(Levels(Levels.Count - 1), IBasePoints.PipeSystem, IBasePoints.Diameter, tmpPipe.Connectivity0, x, y, False, LevelSheets.Doc(Levels(Levels.Count - 1).dwghandle))
 
                     ' utolsó link az előzőhöz
-                    tmpOC.SetValue("OuterHandle", Levels(LevelSheets.Count - 1).dwghandle)
+                    tmpOC.SetValue("OuterHandle", Levels(Levels.Count - 1).dwghandle)
                     tmpOC.SetValue("ObjectHandle", tmpOC2.Handle.Value)
 
-                    tmpOC.Modified(LevelSheets.Doc(Levels(LevelSheets.Count - 2).dwghandle))
+                    tmpOC.Modified(LevelSheets.Doc(Levels(Levels.Count - 2).dwghandle))
 
-                    tmpOC2.SetValue("OuterHandle", Levels(LevelSheets.Count - 2).dwghandle)
+                    tmpOC2.SetValue("OuterHandle", Levels(Levels.Count - 2).dwghandle)
                     tmpOC2.SetValue("ObjectHandle", tmpOC.Handle.Value)
 
                     LinkPipe(tmpPipe, Nothing, tmpOC2)
 
-                    tmpPipe.Modified(LevelSheets.Doc(Levels(LevelSheets.Count - 1).dwghandle))
-                    tmpOC2.Modified(LevelSheets.Doc(Levels(LevelSheets.Count - 1).dwghandle))
+                    tmpPipe.Modified(LevelSheets.Doc(Levels(Levels.Count - 1).dwghandle))
+                    tmpOC2.Modified(LevelSheets.Doc(Levels(Levels.Count - 1).dwghandle))
 
 
                 Catch ex As Exception
