@@ -314,7 +314,7 @@ Partial Class ProjectManUserControl
         '
         'AllDocsContextMenuStrip
         '
-        Me.AllDocsContextMenuStrip.Name = "AllFloorsContextMenuStrip"
+        Me.AllDocsContextMenuStrip.Name = "AllDocsContextMenuStrip"
         Me.AllDocsContextMenuStrip.Size = New System.Drawing.Size(61, 4)
         '
         'ProjectManUserControl
