@@ -11,6 +11,9 @@ Imports WeltaVex.Objects
 
 Public Class RadiatorSchedule
 
+    ' Elements already entered by the current pipe network walk.
+    Private visitedElements As New HashSet(Of PipeSystemReplacer)
+
     ''' <summary>
     ''' Builds one schedule section per heat source, listing the radiators and floor-heating
     ''' manifolds reached from it, grouped by floor and room. The result is shown in a modal list
@@ -104,6 +107,7 @@ Public Class RadiatorSchedule
                             ' manifold, in walk order. The same index refers to the same element
                             ' in all four lists, so entries must always be added and removed in
                             ' all of them together.
+                            visitedElements.Clear()
                             CollectElementsRecursively(furd.Connections(0).Connected, syst, furd, resultlist, result2list, result3list, radiator5list)
 
                             table.BlankRow()
@@ -147,9 +151,9 @@ Public Class RadiatorSchedule
                                                 ' A heater is listed only if the walk from this heat
                                                 ' source reached it. It is matched first by document
                                                 ' name plus handle, otherwise by its two pressure
-                                                ' drops joined as text, e.g. 12.5 and 3 give
-                                                ' "12.53".
-                                                If resultlist.Contains(kr.Doc.Name + hit.Handle.ToString) OrElse result2list.Contains((kaloriferobjekt.PressureDrop1.ToString + kaloriferobjekt.PressureDrop2.ToString)) Then
+                                                ' drops joined as text with a separator, e.g. 12.5
+                                                ' and 3 give "12.5|3".
+                                                If resultlist.Contains(kr.Doc.Name + hit.Handle.ToString) OrElse result2list.Contains((kaloriferobjekt.PressureDrop1.ToString + "|" + kaloriferobjekt.PressureDrop2.ToString)) Then
                                                     index = index + 1
 
                                                     ' The pressure column is Pressure + TP1 + TP2 +
@@ -168,7 +172,7 @@ Public Class RadiatorSchedule
                                                     If resultlist.Contains(kr.Doc.Name + hit.Handle.ToString) Then
                                                         inde = resultlist.IndexOf(kr.Doc.Name + hit.Handle.ToString)
                                                     Else
-                                                        inde = result2list.IndexOf((kaloriferobjekt.PressureDrop1.ToString + kaloriferobjekt.PressureDrop2.ToString))
+                                                        inde = result2list.IndexOf((kaloriferobjekt.PressureDrop1.ToString + "|" + kaloriferobjekt.PressureDrop2.ToString))
                                                     End If
                                                     ' Removing the matched entry keeps it from being
                                                     ' matched again and from reappearing among the
@@ -294,13 +298,14 @@ Public Class RadiatorSchedule
     ''' which is passed through.
     ''' </summary>
     Private Sub CollectElementsRecursively(ByVal startpoint As PipeSystemReplacer, ByVal system As Integer, ByVal prepsr As PipeSystemReplacer, ByRef resultlist As List(Of String), ByRef result2list As List(Of String), ByRef result3list As List(Of String), ByRef radiator4list As List(Of Objects.PipeSystem))
+        If Not visitedElements.Add(startpoint) Then Exit Sub
         For Each cr As ConnectionReplacer In startpoint.Connections
             If cr.Connected IsNot Nothing Then
                 ' A connection whose stored Connected value is 0 is not followed.
                 If cr.Connection.Connected.Value <> 0 AndAlso Not cr.Connected.Equals(prepsr) Then
                     If TypeOf cr.Connected.PipeSystem Is Objects.Radiator Then
                         resultlist.Add(cr.Connected.Doc.Name + cr.Connected.PipeSystem.Handle.ToString)
-                        result2list.Add(CType(cr.Connected.PipeSystem, Objects.Radiator).PressureDrop1.ToString + CType(cr.Connected.PipeSystem, Objects.Radiator).PressureDrop2.ToString)
+                        result2list.Add(CType(cr.Connected.PipeSystem, Objects.Radiator).PressureDrop1.ToString + "|" + CType(cr.Connected.PipeSystem, Objects.Radiator).PressureDrop2.ToString)
                         ' For radiators, the third list holds Parent.Value as text. Manifolds get
                         ' "0", which the schedule uses to list them after the preceding matched
                         ' heater.
@@ -308,7 +313,7 @@ Public Class RadiatorSchedule
                         radiator4list.Add(TryCast(cr.Connected.PipeSystem, Objects.Radiator))
                     ElseIf TypeOf cr.Connected.PipeSystem Is Objects.FloorHeatingManifold Then
                         resultlist.Add(cr.Connected.Doc.Name + cr.Connected.PipeSystem.Handle.ToString)
-                        result2list.Add(CType(cr.Connected.PipeSystem, Objects.FloorHeatingManifold).PressureDrop1.ToString + CType(cr.Connected.PipeSystem, Objects.FloorHeatingManifold).PressureDrop2.ToString)
+                        result2list.Add(CType(cr.Connected.PipeSystem, Objects.FloorHeatingManifold).PressureDrop1.ToString + "|" + CType(cr.Connected.PipeSystem, Objects.FloorHeatingManifold).PressureDrop2.ToString)
                         result3list.Add("0")
                         radiator4list.Add(TryCast(cr.Connected.PipeSystem, Objects.FloorHeatingManifold))
                     ElseIf TypeOf cr.Connected.PipeSystem IsNot Objects.Equipment OrElse TypeOf cr.Connected.PipeSystem Is Objects.EQFitting Then
