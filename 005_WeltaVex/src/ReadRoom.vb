@@ -163,6 +163,7 @@ Public Class ReadRoom
                             If reader.Name = "Cooling" And HeatingData = 2 Then 'hütési adatok
                                 actID = 40
                                 iscoolingtype = 0
+                                ishestype = -1
                                 Try
                                     If reader.GetAttribute(0) = "yes" Then
                                         iscoolingtype = 1
@@ -178,6 +179,7 @@ Public Class ReadRoom
                                 actID = 8
                             End If
 
+                            If reader.IsEmptyElement And HeatingData > 1 Then HeatingData -= 1
                         Case XmlNodeType.Text 'Display the text in each element.
                             If actID > 0 And actID < 13 Then
                                 ' For example, Area sets actID 2, so its text lands in row(1), the
@@ -195,6 +197,7 @@ Public Class ReadRoom
                             ElseIf actID = 10000 Then
                                 actpath = reader.Value
                                 AddToList(actpath)
+                                actID = 0
                             ElseIf coolingNode = 1 Then 'ezek az értékek nyári profíl hülteni értékek, ezek maxaál lesznek tekintve (autocad csak egyet képes listázni)
                                 Try
                                     ' Text that CInt cannot convert is skipped. The largest value
