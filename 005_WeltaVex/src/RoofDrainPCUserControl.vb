@@ -223,8 +223,8 @@ Public Class RoofDrainPCUserControl
         indx.FilterDataSet.First()
         While Not indx.FilterDataSet.Eof
 
-            ' The id is read from the table's own fields, not from the filtered data set.
-            Dim famId As Integer = tekn.Fields.FieldByName("id").Value
+            ' The id is read from the filtered data set's current record.
+            Dim famId As Integer = indx.FilterDataSet.Fields.FieldByName("id").Value
             Dim ftekn As Table = DatabaseManager.Instance("family")
             Dim fIndx As Table.Index = ftekn.GetIndex("id", "id")
             fIndx.SetFilter(famId)
