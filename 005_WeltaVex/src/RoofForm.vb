@@ -293,7 +293,7 @@ Public Class RoofForm
 
     Private Sub RoofHeightTextBox_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles RoofHeightTextBox.Validating
         ErrorProvider.Clear()
-        If Not CheckTextBoxInteger(ErrorProvider, RoofHeightTextBox, "Az értéknek pozitív egész számnak kell lennie", True) Then
+        If Not CheckTextBoxInteger(ErrorProvider, RoofHeightTextBox, "Az értéknek pozitív egész számnak kell lennie") Then
             e.Cancel = True
         End If
     End Sub
@@ -315,7 +315,7 @@ Public Class RoofForm
             ' other's rounded output. If the percent box already holds a value close to the one
             ' this degree value gives, it is left alone. Example: 30° gives 100·tan(30°) =
             ' 57.735%, and a box showing 57.7 is kept.
-            If (Math.Abs(oldValue - (100.0 * Math.Tan((CDbl(RoofGradTextBox.Text) * Math.PI) / 180.0))) / oldValue) > 0.01 Then
+            If oldValue < 0 OrElse (Math.Abs(oldValue - (100.0 * Math.Tan((CDbl(RoofGradTextBox.Text) * Math.PI) / 180.0))) / oldValue) > 0.01 Then
                 RoofGradRadTextBox.Text = Math.Round(100.0 * Math.Tan((CDbl(RoofGradTextBox.Text) * Math.PI) / 180.0), 3)
             End If
         Catch ex As Exception
@@ -371,7 +371,7 @@ Public Class RoofForm
         End If
         ''ellenorzi, hogy jol van e kitoltve.
         ErrorProvider.Clear()
-        Me.ValidateChildren()
+        If Not Me.ValidateChildren() Then e.Cancel = True
 
         If Not e.Cancel Then
             'Scope the defaults on fiels valid (saved) only 
