@@ -443,20 +443,16 @@ Partial Public Class RoomForm
     End Sub
 
     Private Function OpeningAreaCalc(w As WallStruct) As Double
-        If Not m_Updating Then
-            If WallListView.SelectedIndices.Count > 0 Then
-                Dim open As Double = 0.0
-                For Each o As OpeningStruct In w.m_Openings.Values
-                    If Not Double.IsNaN(o.Width) AndAlso Not Double.IsNaN(o.Height) Then
-                        ' Each opening adds Piece × Width × Height / 1,000,000. For example, 2
-                        ' pieces of 900 × 2100 give 3.78. Openings with a NaN width or height are
-                        ' skipped so that one incomplete entry does not turn the sum into NaN.
-                        open += o.Piece * o.Width * o.Height / 1000000.0
-                    End If
-                Next
-                Return Math.Round(open, 2)
+        Dim open As Double = 0.0
+        For Each o As OpeningStruct In w.m_Openings.Values
+            If Not Double.IsNaN(o.Width) AndAlso Not Double.IsNaN(o.Height) Then
+                ' Each opening adds Piece × Width × Height / 1,000,000. For example, 2
+                ' pieces of 900 × 2100 give 3.78. Openings with a NaN width or height are
+                ' skipped so that one incomplete entry does not turn the sum into NaN.
+                open += o.Piece * o.Width * o.Height / 1000000.0
             End If
-        End If
+        Next
+        Return Math.Round(open, 2)
     End Function
     Private Sub LaminatedStructureButton_Click(sender As Object, e As EventArgs) Handles LaminatedStructureButton.Click
         Dim form As New LaminatedForm
