@@ -71,7 +71,7 @@ Partial Public Class RoomForm
     ''' piece and opening-area columns. It does nothing unless a wall and an opening are both
     ''' selected, and nothing while m_Updating is set.
     ''' </summary>
-    Private Sub PieceTextBox_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles OkButton.Click
+    Private Sub PieceTextBox_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles PieceTextBox.TextChanged
         If m_Updating OrElse WallListView.SelectedIndices.Count = 0 OrElse OpeningListView.SelectedIndices.Count = 0 Then Exit Sub
         Dim index As Integer = WallListView.SelectedIndices.Item(0)
         Dim key As Integer
