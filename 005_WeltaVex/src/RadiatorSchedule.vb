@@ -142,8 +142,8 @@ Public Class RadiatorSchedule
                                     Dim kr As RoomReplacer = krd.Value
                                     For index2 = 0 To kr.Room.HeaterCount - 1
                                         Dim hit = kr.Room.Heaters(index2)
-                                        ' Any failure for a single heater is swallowed, so that
-                                        ' heater is left out of the schedule without notice.
+                                        ' A failure for a single heater is listed as its number and
+                                        ' the error.
                                         Try
                                             Dim wret = WrapperCache.instance.Retrieve(kr.Doc, hit.Handle, False)
                                             If (TypeOf wret Is Objects.Radiator) Then
@@ -227,7 +227,7 @@ Public Class RadiatorSchedule
                                                 End If
                                             End If
                                         Catch ex As System.Exception
-
+                                            table.AddRow((index2 + 1).ToString & ": " & ex.Message, Nothing)
                                         End Try
                                     Next
                                 Next

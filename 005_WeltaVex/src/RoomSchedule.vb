@@ -320,8 +320,9 @@ Public Class RoomSchedule
 								For i2 = 0 To repl.Room.HeaterCount - 1
 									futheldarab += 1
 									Dim fw As HeaterItem = repl.Room.Heaters(i2)
-									' An exception here drops only this heater's row. The room
-									' and the rest of the schedule still print.
+									' An exception here prints the heater's number and the error
+									' in place of its row. The room and the rest of the schedule
+									' still print.
 									Try
 
 										Dim w2 As Object = WrapperCache.Instance.Retrieve(repl.Doc, fw.Handle, False)
@@ -339,7 +340,7 @@ Public Class RoomSchedule
 
 										End If
 									Catch ex As Exception
-
+										table.AddRow((i2 + 1).ToString & ": " & ex.Message, Nothing)
 									End Try
 								Next
 								If futheldarab > 1 Then table.AddRow(New String() {"", "", "", "", "", "", Math.Round(radszallitasa2, 2).ToString}, Nothing, Nothing)
@@ -637,6 +638,7 @@ Public Class RoomSchedule
 
 										End If
 									Catch ex As Exception
+										table.AddRow((i2 + 1).ToString & ": " & ex.Message, Nothing)
 
 									End Try
 								Next
