@@ -42,6 +42,7 @@ Public Class SectionPlanGenerator
     Private _element_lengths As New Dictionary(Of PipeSystemReplacer, Double)
     Private _element_lastpipe As New Dictionary(Of PipeSystemReplacer, PipeSystemReplacer)
     Private _element_lastswitchpipe As New Dictionary(Of PipeSystemReplacer, PipeSystemReplacer)
+    Private _pre_visited As New List(Of PipeSystemReplacer)
 #Region "Section Plan pipes"
 
     ''' <summary>
@@ -87,6 +88,7 @@ Public Class SectionPlanGenerator
         If heights Is Nothing Then
             Return Nothing
         End If
+        heights.Dispose()
         Try
             Dim doc As Autodesk.AutoCAD.ApplicationServices.Document
             Dim result As List(Of ObjectId) = Nothing
@@ -131,6 +133,7 @@ Public Class SectionPlanGenerator
         If DialogResult.OK = VersionShift.ShowModal(dlg, True) Then
             Return dlg
         End If
+        dlg.Dispose()
         Return Nothing
     End Function
 
@@ -555,6 +558,7 @@ Public Class SectionPlanGenerator
                     If Not conns(0).isConnected Then Continue For
                     Dim system As Integer = CType(conns(0), EquipmentConnection).System
                     If system = -1 Then Continue For
+                    If Not _wr_outer_conns.ContainsKey(eq_wr) Then Continue For
                     ' A pinned riser reuses the x set by its linked connection and takes no new
                     ' slot. Otherwise it takes the next 300-wide slot and is centred in it.
                     Dim xx As Double = acutalwidth + distance
@@ -570,8 +574,8 @@ Public Class SectionPlanGenerator
 
                     Dim y As Double = 0
 
-                    ' Reads the riser info without a key check, so every outer connection that
-                    ' gets this far must have been recorded by WalkPreOrderStrang.
+                    ' Every outer connection that gets this far was recorded by WalkPreOrderStrang
+                    ' (checked above), so the riser info is read without a key check.
                     If _wr_outer_conns(eq_wr).prefixedx = 1 Then
                         ' A continued riser starts 70 below the floor base. A new one starts 300
                         ' below and gets the start circle further down.
@@ -827,6 +831,7 @@ Public Class SectionPlanGenerator
         If path.Contains(eq_wr) Then Exit Sub
         path.Add(eq_wr)
         For Each conn As ConnectionReplacer In eq_wr.Connections
+            If conn.Connected Is Nothing Then Continue For
             If TypeOf (conn.Connected.PipeSystem) Is WeltaVex.Objects.Pipe Then
                 Dim p As WeltaVex.Objects.Pipe = conn.Connected.PipeSystem
                 p.SetValue("StrangNumber", s)
@@ -1004,7 +1009,7 @@ Public Class SectionPlanGenerator
                         Exit For
                     End If
                 Next
-                If Not downconn Is Nothing Then
+                If Not downconn Is Nothing AndAlso _floor_handles.ContainsKey(conn.Connected.FloorHandle) Then
                     Dim oc_info As OuterConnInfo = New OuterConnInfo
                     Dim act_conn As PipeSystemReplacer = Nothing
                     ' The info is keyed on the lower end of the pair: the partner when this end is
@@ -1073,6 +1078,7 @@ Public Class SectionPlanGenerator
 
             Dim path As New List(Of PipeSystemReplacer)
 
+            _pre_visited.Clear()
             WalkPreOrderEqSequence_Pre(starter, netsystem, path, Nothing, starter, starter)
             WalkPreOrderEqSequence(starter, netsystem, elagazas_db, dist)
         Next
@@ -1085,6 +1091,9 @@ Public Class SectionPlanGenerator
     ''' </summary>
     Private Sub WalkPreOrderEqSequence_Pre(ByVal root As PipeSystemReplacer, ByVal system As Integer, ByVal _path As List(Of PipeSystemReplacer), _
                                            ByVal lastadded As PipeSystemReplacer, ByVal lastpipe As PipeSystemReplacer, ByVal lastswitchpipe As PipeSystemReplacer)
+        If _pre_visited.Contains(root) Then Exit Sub
+        _pre_visited.Add(root)
+        Dim entrypipe As PipeSystemReplacer = lastpipe
         For Each conn As ConnectionReplacer In root.Connections
             ' Leaving a fitting with more than one connection counts as a branch. Every neighbour
             ' joins _path, and the pipe seen before the branch becomes the switch pipe.
@@ -1092,8 +1101,8 @@ Public Class SectionPlanGenerator
                 If root.Connections.Count > 1 Then
                     _path.Add(conn.Connected)
                     lastadded = conn.Connected
-                    If Not lastpipe Is Nothing Then
-                        lastswitchpipe = lastpipe
+                    If Not entrypipe Is Nothing Then
+                        lastswitchpipe = entrypipe
                     End If
                     lastpipe = Nothing
                 End If
@@ -1143,6 +1152,7 @@ Public Class SectionPlanGenerator
                     _element_lastswitchpipe(conn.Connected) = lastswitchpipe
 
                     For Each wr As PipeSystemReplacer In _path
+                        If wr Is Nothing Then Continue For
                         If Not _element_eq_counts.ContainsKey(wr) Then
                             _element_eq_counts.Add(wr, 0)
                         End If
@@ -1176,13 +1186,19 @@ Public Class SectionPlanGenerator
                 ' repeated key. Counts above a tie move up by one. For two tied branches, the one
                 ' with the longer recorded pipe length moves up, so the shorter branch is visited
                 ' first.
+                For Each conn As ConnectionReplacer In root.Connections
+                    If conn.Connected IsNot Nothing AndAlso Not _element_eq_counts.ContainsKey(conn.Connected) Then
+                        _element_eq_counts.Add(conn.Connected, 0)
+                    End If
+                Next
                 Dim i As Integer = 0
                 While i <> -1
                     i = -1
                     lookat.Clear()
                     For Each conn As ConnectionReplacer In root.Connections
-                        ' Needs an entry for every neighbour, so WalkPreOrderEqSequence_Pre must
-                        ' have run from the same starter first.
+                        ' Neighbours without an entry from WalkPreOrderEqSequence_Pre were given 0
+                        ' above.
+                        If conn.Connected Is Nothing Then Continue For
                         If lookat.ContainsKey(_element_eq_counts(conn.Connected)) Then
                             i = _element_eq_counts(conn.Connected)
                             Exit For
@@ -1192,14 +1208,15 @@ Public Class SectionPlanGenerator
                     If i > -1 Then
                         Dim path As PipeSystemReplacer = Nothing
                         For Each conn As ConnectionReplacer In root.Connections
+                            If conn.Connected Is Nothing Then Continue For
                             If _element_eq_counts(conn.Connected) > i Then
                                 _element_eq_counts(conn.Connected) += 1
                             ElseIf _element_eq_counts(conn.Connected) = i Then
                                 If Not path Is Nothing Then
-                                    ' Both tied neighbours must have a length recorded by the pre
-                                    ' pass, which records lengths only for pipes reached after a
-                                    ' branch.
-                                    If _element_lengths(path) > _element_lengths(conn.Connected) Then
+                                    ' A tied neighbour without a length recorded by the pre pass,
+                                    ' which records lengths only for pipes reached after a branch,
+                                    ' counts as 0.
+                                    If ElementLength(path) > ElementLength(conn.Connected) Then
                                         _element_eq_counts(path) += 1
                                     Else
                                         _element_eq_counts(conn.Connected) += 1
@@ -1285,6 +1302,13 @@ Public Class SectionPlanGenerator
 
         Next
     End Sub
+
+    Private Function ElementLength(ByVal wr As PipeSystemReplacer) As Double
+        If _element_lengths.ContainsKey(wr) Then
+            Return _element_lengths(wr)
+        End If
+        Return 0
+    End Function
 
     ''' <summary>
     ''' Base line at y 0, then one level per floor. A slab line sits below each level and a ceiling
