@@ -146,9 +146,9 @@ Public Class SmartMove
         Next
         For Each w As WeltaVex.Objects.Wrapper In p
             Dim pp As WeltaVex.Objects.Pipe = TryCast(w, WeltaVex.Objects.Pipe)
-			' Same test as in the loop: a pipe with no moved neighbour moves whole. Otherwise only
-			' the end at the moved neighbour shifts and the pipe stretches; end 0 is tested first.
-			If (Not disp.Contains(pp(0).Connected) Or pp(0).Connected.Value = 0) And (Not disp.Contains(pp(1).Connected) Or pp(1).Connected.Value = 0) Then
+			' A pipe with no moved neighbour, or with moved neighbours at both ends, moves whole.
+			' Otherwise only the end at the moved neighbour shifts and the pipe stretches.
+			If ((Not disp.Contains(pp(0).Connected) Or pp(0).Connected.Value = 0) And (Not disp.Contains(pp(1).Connected) Or pp(1).Connected.Value = 0)) Or (disp.Contains(pp(0).Connected) And disp.Contains(pp(1).Connected)) Then
 				pp.Displace(displaceBy, Me.m_Document)
 			Else
 				If disp.Contains(pp(0).Connected) Then
