@@ -415,7 +415,7 @@ letYourempathyflow:
                 Else
                     docr.showError(actpipe.psr, "Nem találok megfelelő méretezést! A megjelölt cső helyére valószínüleg más családból származó csövet kell tenni.")
                     volthiba_nl = 1
-                    If Not docnames_nl.Contains(actpipe.psr.Doc.Name) Then
+                    If Not (", " & docnames_nl & ", ").Contains(", " & actpipe.psr.Doc.Name & ", ") Then
                         If docnames_nl <> "" Then
                             docnames_nl = docnames_nl & ", "
                         End If
@@ -455,7 +455,7 @@ letYourempathyflow:
                 If (actpipe.hperd > 0.8 AndAlso actualflag < 3 AndAlso actualflag > 0) OrElse (actpipe.hperd < 0.3 AndAlso actualflag = 2) Then
                     docr.showError(actpipe.psr, "Nem találok megfelelő méretezést!")
                     volthiba_nl = 1
-                    If Not docnames_nl.Contains(actpipe.psr.Doc.Name) Then
+                    If Not (", " & docnames_nl & ", ").Contains(", " & actpipe.psr.Doc.Name & ", ") Then
                         If docnames_nl <> "" Then
                             docnames_nl = docnames_nl & ", "
                         End If
