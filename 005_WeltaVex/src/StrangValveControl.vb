@@ -22,6 +22,7 @@ Public Class StrangValveControl
     ''' The system list depends on the type, so it is rebuilt on every type change.
     ''' </summary>
     Protected Overrides Sub TypeIdChanged()
+        If SystemComboBox.SelectedIndex >= 0 Then saveSystem = Sys
         LoadSystems()
         MyBase.TypeIdChanged()
     End Sub
@@ -30,6 +31,7 @@ Public Class StrangValveControl
         Dim o As Equipment = TryCast(Activator.CreateInstance(Type), Equipment)
         ' Nothing is returned when Type does not yield an Equipment.
         If o IsNot Nothing Then
+            saveSystem = Sys
             o.Initialize(TypeId)
             o.SetValue("System", Sys)
             o.CreateObject(p, doc, "0")
