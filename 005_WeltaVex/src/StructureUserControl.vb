@@ -328,10 +328,11 @@ Public Class StructureUserControl
                         AdjustmentTextBox.Clear()
                     End If
 
-                    ' Setting the type fires TypeComboBox_SelectedIndexChanged, which recomputes U
-                    ' from the still empty layer list. The stored U is therefore assigned after
-                    ' the type, so it wins.
+                    ' Setting the type and calling CalcType recomputes U from the still empty
+                    ' layer list and refreshes the allowed U. The stored U is therefore assigned
+                    ' after the type, so it wins.
                     SetComboValue(TypeComboBox, CInt(i.FilterDataSet.Fields.FieldByName("type").Value))
+                    CalcType()
                     UTextBox.Text = CStr(i.FilterDataSet.Fields.FieldByName("u").Value)
                     CompareU()
 
