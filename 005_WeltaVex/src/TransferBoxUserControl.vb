@@ -74,10 +74,10 @@ Public Class TransferBoxUserControl
         If bRet = False Then Return bRet
 
         If AutoConnectToManifoldCheckBox.Checked = True Then
-            ' Because Option Strict is Off, the text is converted to a number for this comparison.
-            ' Empty or non-numeric text throws a conversion exception instead of setting an error,
-            ' so only values of zero or less reach the message.
-            If DistanceFromManifoldEditBox.Text <= 0 Then
+            ' The text is parsed as a number for this comparison. Empty or non-numeric text and
+            ' values of zero or less reach the message.
+            Dim dDistance As Double
+            If Not Double.TryParse(DistanceFromManifoldEditBox.Text, dDistance) OrElse dDistance <= 0 Then
                 ErrorProvider.SetError(DistanceFromManifoldEditBox, "Please set the distance from the manifold!")
                 Return False
             End If
@@ -92,10 +92,14 @@ Public Class TransferBoxUserControl
         SeriesConnectionsCtrllist.Add(SeriesConnections6EditBox)
 
         Dim _List As New List(Of Integer)
-        ' This count is SelectedIndex + 1 (index 3 gives 4). BeforeCommit and
-        ' UpdateSeriesConneCtrls use half of that instead.
+        ' This count is SelectedIndex + 1 (index 3 gives 4). Only the rows shown, half of that as in
+        ' BeforeCommit and UpdateSeriesConneCtrls, are checked.
         Dim nCircuits = TypeIdComboBox.SelectedIndex + 1
+        Dim nRows As Integer = Math.Floor(nCircuits / 2)
+        Dim iRow As Integer = 0
         For Each Ctrl In SeriesConnectionsCtrllist
+            If iRow >= nRows Then Exit For
+            iRow += 1
             If Ctrl.Text.Length <> 0 Then
                 bRet = TransferBox.CheckSeriesConnections(Ctrl.Text, nCircuits, _List)
                 If bRet = False Then
