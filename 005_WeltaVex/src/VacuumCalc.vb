@@ -1672,6 +1672,7 @@ Public Class VacuumCalc
             pt.diameter = family_diameter(pt.family)(family_diameter(pt.family).IndexOf(pt.diameter) + 1)
         Else
             MCV = 0
+            Dim origd As Double = pt.diameter
             Try
                 While MCV < 20
                     pt.diameter = family_diameter(pt.family)(family_diameter(pt.family).IndexOf(pt.diameter) + 1)
@@ -1681,9 +1682,11 @@ Public Class VacuumCalc
                     MCV += 1
                 End While
                 If MCV > 15 Then
+                    pt.diameter = origd
                     Return False
                 End If
             Catch ex As Exception
+                pt.diameter = origd
                 Return False
             End Try
         End If
@@ -1781,7 +1784,7 @@ Public Class VacuumCalc
                 actualdiameter = family_diameter(awaitingpipetable.family).IndexOf(awaitingpipetable.mindiameter)
                 refleshneeded = 1
             End If
-            If actrealptdiameter + realpt.maxsmallerdifference < actualdiameter Then
+            If finalized = 1 AndAlso actrealptdiameter + realpt.maxsmallerdifference < actualdiameter Then
                 WriteError(awaitingpipetable.psr, "Nem illeszkedik a kifolyó felé eső cső átmérőjéhez, de az átmérője tovább nem csökkenthető!")
             End If
 
@@ -1894,7 +1897,7 @@ Public Class VacuumCalc
                 refleshneeded = 1
             End If
             If actrealptdiameter < actualdiameter - realpt.maxsmallerdifference Then
-                WriteError(awaitingpipetable.psr, "Nem illeszkedik a fej felé eső cső átmérőjéhez, de az átmérője tovább nem növelhető a sebesség miatt!")
+                WriteError(realpt.psr, "Nem illeszkedik a fej felé eső cső átmérőjéhez, de az átmérője tovább nem növelhető a sebesség miatt!")
             End If
             If realpt.maxdiameter < realpt.mindiameter Then
                 realpt.maxdiameter = realpt.mindiameter
@@ -1919,14 +1922,14 @@ Public Class VacuumCalc
 
     ''' <summary>
     ''' Reports each element once; the first message wins. Sets the error flag and adds the
-    ''' element's document name to the comma-separated list, using a substring test on that list.
+    ''' element's document name to the comma-separated list unless it is already listed.
     ''' </summary>
     Private Sub WriteError(ByVal tpsr As PipeSystemReplacer, ByVal str As String)
         If Not failedpsrs.Contains(tpsr) Then
             failedpsrs.Add(tpsr)
             docr.showError(tpsr, str)
             volthiba_nl = 1
-            If Not docnames_nl.Contains(tpsr.Doc.Name) Then
+            If Not (", " & docnames_nl & ", ").Contains(", " & tpsr.Doc.Name & ", ") Then
                 If Not docnames_nl = "" Then docnames_nl &= ", "
                 docnames_nl &= tpsr.Doc.Name
             End If
