@@ -188,6 +188,8 @@ Public Class VacuumPage
     ''' 100 ev
     ''' </summary>
     Private Sub RainStrength100TextBox_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles RainStrength100TextBox.Validating
+        ErrorProvider.Clear()
+
         If (Not Me.RainStrength100TextBox.Text.Equals("")) AndAlso (Not FormSupport.CheckInteger(Me.RainStrength100TextBox.Text, True)) Then
             ErrorProvider.SetError(Me.RainStrength100TextBox, "Az értéknek pozitív egész számnak kell lennie")
             e.Cancel = True
