@@ -80,6 +80,7 @@ Public Class WallHeating
 					Exit While
 			End Select
 		End While
+		form.Dispose()
 	End Sub
 
 	''' <summary>
