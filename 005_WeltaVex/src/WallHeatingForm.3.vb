@@ -440,10 +440,6 @@ Partial Public Class WallHeatingForm
         ' The first accepted field fixes WetDry and Type for the whole selection. Every later
         ' field must match both, or it is rejected.
         If m_wallheatingfields Is Nothing Then
-            ' Init_Main must run only once per form. Its Dictionary.Add calls would throw on keys
-            ' that already exist, and its pipe-distance combo items are not cleared first.
-            Init_Main()
-
             ' The wet indexer returns area in the unit used by `area`. Dry Area is multiplied by
             ' 1,000,000 below to reach that unit. The wet limit of 100000 is therefore 0.1 of the
             ' dry unit, half the dry limit of 0.2.
@@ -451,6 +447,11 @@ Partial Public Class WallHeatingForm
                 MessageBox.Show("Nem megfelelő elem! Túl kicsi a terület!", "WeltaVex", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 Return False
             End If
+
+            ' Init_Main must run only once per form, so it waits until a first field passes the
+            ' size check. Its Dictionary.Add calls would throw on keys that already exist, and its
+            ' pipe-distance combo items are not cleared first.
+            Init_Main()
 
             If TypeOf wh_element Is WetWallField Then
                 WetDry = 0

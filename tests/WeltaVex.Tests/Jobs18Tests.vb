@@ -230,7 +230,8 @@ Public Class Jobs18Tests
         Assert.DoesNotContain(-1, chosen)
     End Sub
 
-    ' J13: a wet wall field and a dry ceiling panel in the room; wall heating on the wet field in
+    ' J13: a wet wall field and a dry ceiling panel in the room; wall heating, first on a wet field
+    ' too small for it (a message, then Hozzáadás picks the other), on the wet field in
     ' 2 circuits: one group block on _PL_SURFACEHC holding the field, with a supply and a return
     ' connection (systems 6, 7) per circuit. On the sheet, floor-heating pipes from a manifold's
     ' outlets end joined at the wet and the dry group's connectors.
@@ -243,7 +244,20 @@ Public Class Jobs18Tests
         Dim dry As String = Last("_PL_SURFACEHC")
         Assert.Equal(Convert.ToInt64(room, 16).ToString(), Prop(dry, "Room"))
         Assert.Equal("DP-CEIL-1200", Prop(dry, "TypeId"))
-        Run(AddressOf Answer, "HCAD_WALLHEATING", wet, "300", "0,1500", "0", "300", "0,2500", "0")
+        ' A wet field of 50 mm; the dialog's next show ends the drawing (Answer's last case).
+        fields = 0
+        Run(Sub(f)
+                Answer(f)
+                If fields = 1 Then fields = 2
+            End Sub, "HCAD_DRAWFIELD", room, "0,3100", "0,3150")
+        Dim small As String = Last("_PL_SURFACEHC", "Line")
+        Dim shown As Integer = 0
+        Run(Sub(f)
+                If TypeOf f Is WeltaVex.WallHeatingForm Then shown += 1
+                If shown <> 1 Then Answer(f) : Return
+                AddHandler f.VisibleChanged, Sub() If Not f.Visible Then f.Tag = Nothing
+                f.DialogResult = DialogResult.Yes
+            End Sub, "HCAD_WALLHEATING", small, wet, "300", "0,1500", "0", "300", "0,2500", "0")
         Dim grp As String = Last("_PL_SURFACEHC")
         Dim parts As List(Of String) = Nothing
         Assert.Equal(2, Prop(grp, "Circuits._CNT", parts))
