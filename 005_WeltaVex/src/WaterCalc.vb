@@ -101,7 +101,6 @@ Public Class WaterCalc
         Dim k As Double()
         k = {0.002, 0.002, 0.002, 0.002, 0.002, 0.002, 0.003, 0.003, 0.004}
 
-        tempaparam = 149
         projectdata.a = a(a.Length - 1)
         projectdata.k = k(k.Length - 1)
         For i = dn.Length - 1 To 0 Step -1
@@ -213,7 +212,13 @@ Public Class WaterCalc
             actualpipe = pipetables.Item(equipmenttable_.prepipeid)
             actualpipe.postequipmentids.Add(CInt(tempivenumerator.Current))
             tempnextpipeid = equipmenttable_.prepipeid
+            Dim visitedpipeids As New List(Of Integer)
             While tempnextpipeid > 0
+                If visitedpipeids.Contains(tempnextpipeid) Then
+                    returnstring = "Hibás rajz. Kör!  " & tempnextpipeid.ToString
+                    Return 0
+                End If
+                visitedpipeids.Add(tempnextpipeid)
                 invalidminendpipecounter = tempnextpipeid
                 Dim aa As Double = CDbl(pipetables_equipmentunique.Item(tempnextpipeid))
                 pipetables_equipmentunique.Item(tempnextpipeid) = aa + equipmenttable_.uniquevalue
@@ -247,6 +252,8 @@ Public Class WaterCalc
             Dim miertlepettki As Integer = -1
 
             bw = WaterCalc_OneBranch(akt_equipmentid, miertlepettki)
+            volthiba_nemleallas = volthiba_nl
+            docnames_nemleallas = docnames_nl
             If bw = -1 Then
                 returnstring = "Hibás rajz. Kör!  " & akt_equipmentid.ToString
                 Return 0
@@ -300,7 +307,10 @@ Public Class WaterCalc
                                         If (tempselectablediameter > akt_diameter) Then
                                             actualpipe.diameter = tempselectablediameter
                                             actualpipe.changed = 1
+                                            actualpipe.processed = 0
                                             bw = WaterCalc_OneBranch(akt_equipmentid, miertlepettki)
+                                            volthiba_nemleallas = volthiba_nl
+                                            docnames_nemleallas = docnames_nl
                                             If (kk < actualpipe.selectablediameters.Count - 1) Then
                                                 tempprocessed = 1
                                             End If
@@ -402,7 +412,7 @@ Public Class WaterCalc
                         notgoodpipes.Add(counter)
                         docr.showError(akt_pipetable.psr, "Sebesség probléma")
                         volthiba_nl = 1
-                        If (Not docnames_nl.Contains(akt_pipetable.psr.Doc.Name)) Then
+                        If (Array.IndexOf(docnames_nl.Split(New String() {", "}, StringSplitOptions.None), akt_pipetable.psr.Doc.Name) < 0) Then
                             If docnames_nl <> "" Then
                                 docnames_nl = docnames_nl + ", "
                             End If

@@ -139,8 +139,8 @@ Public Class Jobs21Tests
 
     ' J23 hot water: a public connection feeds a water heater's cold inlet (WH-200 at z 200), whose hot outlet
     ' (z 1200, its start: 10000 Pa below the inlet) feeds an end point at z 1500. The cold run first: 3018 mm of
-    ' DN25 at 15 °C lose 2308.86 Pa (2295.09 per 3 m), so the inlet keeps 400000 - 2308.86 Pa; the hot run at
-    ' 60 °C (rho 983.24, mu 0.000469, lambda 0.01987 after five Colebrook passes) loses 1426.89 Pa over 2834 mm.
+    ' DN25 at 15 °C lose 2308.78 Pa (2295.01 per 3 m), so the inlet keeps 400000 - 2308.78 Pa; the hot run at
+    ' 60 °C (rho 983.24, mu 0.000469, lambda 0.01987 after five Colebrook passes) loses 1426.83 Pa over 2834 mm.
     <Fact>
     Public Sub J23HotWaterCalculationStartsAtTheWaterHeater()
         WithNetwork(Sub()
@@ -152,10 +152,10 @@ Public Class Jobs21Tests
                         Run(AddressOf Answer, "HCAD_CALCCWATER")
                         Assert.Contains("MessageBoxForm|WeltaVex|Talált: 1 hálózat. Ellenőrizve: 1." & vbLf & " Nem találtam hibát.", Dialogs("HCAD_CALCHWATER"))
                         Dim heater As String = OnLayer("0").Single(Function(b) b.Contains("WH_LI_200"))
-                        Assert.Contains("Connection_0_PROP.Pressure: (40 397691.13", heater)
+                        Assert.Contains("Connection_0_PROP.Pressure: (40 397691.22", heater)
                         Dim pipe As String = OnLayer("_PL_HOT_WATER").Single(Function(b) b.Contains("_PROP.Length: (40 2834)"))
-                        Assert.Contains("_PROP.p_s: (40 1426.88", pipe)
-                        Assert.Contains("_PROP.v_flow: (40 0.92496", pipe)
+                        Assert.Contains("_PROP.p_s: (40 1426.83", pipe)
+                        Assert.Contains("_PROP.v_flow: (40 0.92495", pipe)
                     End Sub)
     End Sub
 
@@ -275,9 +275,9 @@ Public Class Jobs21Tests
                     End Sub)
     End Sub
 
-    ' J23: the run sized from the end point's one fixture unit: flow 0.2*(1*1.002)^(1/2.15) = 0.2002 l/s
+    ' J23: the run sized from the end point's one fixture unit: flow 0.2*(1*1.002)^(1/2.2) = 0.2002 l/s
     ' (stored as Velocity), 0.2002e-3/(pi/4*0.0166^2) = 0.925 m/s in DN25 (v_flow), below 1.0 m/s so DN25 stays;
-    ' loss over 3 m at 15 °C (rho 999.13, mu 0.00114, lambda 0.02971 after five Colebrook passes) 2295.09 Pa.
+    ' loss over 3 m at 15 °C (rho 999.13, mu 0.00114, lambda 0.02971 after five Colebrook passes) 2295.01 Pa.
     <Fact>
     Public Sub J23ColdWaterCalculationSizesTheRun()
         Dim d As List(Of String) = Dialogs("HCAD_CALCCWATER")
@@ -285,8 +285,8 @@ Public Class Jobs21Tests
         Dim pipe As String = OnLayer("_PL_COLD_WATER").Single(Function(b) b.StartsWith("Line "))
         Assert.Contains("_PROP.Diameter: (1 25)", pipe)
         Assert.Contains("_PROP.Velocity: (40 0.20018", pipe)
-        Assert.Contains("_PROP.v_flow: (40 0.92496", pipe)
-        Assert.Contains("_PROP.p_s: (40 2295.09", pipe)
+        Assert.Contains("_PROP.v_flow: (40 0.92495", pipe)
+        Assert.Contains("_PROP.p_s: (40 2295.00", pipe)
         Assert.Empty(OnLayer("_HCAD_ERROR"))
     End Sub
 
