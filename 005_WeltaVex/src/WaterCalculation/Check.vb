@@ -53,8 +53,9 @@ Public Class Check
 
                         End If
                     ElseIf TypeOf (data.PipeSystem) Is Pipe Then
-                        ' Pipes of system 6 or 7 also count as HS.
-                        If ((CType(data.PipeSystem, Pipe).System = system Or (CType(data.PipeSystem, Pipe).System = 3) And system = PipeSys.HS) Or ((CType(data.PipeSystem, Pipe).System = 7 Or (CType(data.PipeSystem, Pipe).System = 6)) And system = PipeSys.HS)) Then
+                        ' Pipes of system 3 also count as HS; those of system 6 or 7 are reported by
+                        ' the block below.
+                        If ((CType(data.PipeSystem, Pipe).System = system Or (CType(data.PipeSystem, Pipe).System = 3) And system = PipeSys.HS) And Not ((CType(data.PipeSystem, Pipe).System = 7 Or (CType(data.PipeSystem, Pipe).System = 6)) And system = PipeSys.HS)) Then
                             If Not hibasfajlok.ContainsKey(item.Doc) Then
                                 hibasfajlok.Add(item.Doc, item.Doc.Name)
                             End If
