@@ -98,8 +98,7 @@ Friend Class Collect
 
 		' Circulation is handled separately, without the floor or pressure tables.
 		If system = PipeSys.Circulate Then
-			collectCirculate(doc, pccount, retval, actualpc, docnames)
-			Return True
+			Return collectCirculate(doc, pccount, retval, actualpc, docnames)
 		End If
 
 		Dim hash_ppsr As Dictionary(Of PipeSystemReplacer, PipeSystemReplacer)
@@ -241,7 +240,7 @@ Friend Class Collect
 							Return False
 						End If
 						If pcanyag_szivattyu = 0 Then
-							pcanyag_szivattyu = system
+							pcanyag_szivattyu = pc_furn_conn.System
 						ElseIf (pcanyag_szivattyu = 2 AndAlso pc_furn_conn.System <> 3) OrElse (pcanyag_szivattyu = 3 AndAlso pc_furn_conn.System <> 2) Then
 							MessageBox.Show("Hiba! Nem megfelelő kazán kapcsolatok!", "WeltaVex", MessageBoxButtons.OK, MessageBoxIcon.Error)
 							doc.sendError(pcpsr, "Hiba! Nem megfelelő kazán kapcsolatok!")
