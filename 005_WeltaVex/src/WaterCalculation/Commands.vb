@@ -444,7 +444,7 @@ Namespace WaterCalculation
                         End Using
 
                         levelSheet.[End]()
-                    Catch ex As Autodesk.AutoCAD.Runtime.Exception
+                    Catch ex As System.Exception
                         levelSheet.Cancel()
                         Throw
                     End Try
