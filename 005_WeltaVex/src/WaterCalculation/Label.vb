@@ -32,6 +32,7 @@ Friend Class Label
 
             ' False means the settings dialog was not confirmed, and nothing is drawn.
             If Query.getQuerySettings(labelSettings, system__1) = False Then
+                WrapperCache.Instance.EndCache(doc)
                 Exit Sub
             End If
 
@@ -193,6 +194,9 @@ Friend Class Label
 
         While pending.Count > 0
             currentHandle = pending.Pop()
+            If examinedPipes.IndexOf(currentHandle) <> -1 Then
+                Continue While
+            End If
             currentIW = DirectCast(WrapperCache.Instance.Retrieve(doc, currentHandle, False), ILabelable)
 
             getPipeFullLength += currentIW.Length
@@ -203,7 +207,7 @@ Friend Class Label
             End If
 
             Dim currentList As List(Of PipeSystemConnection) = currentIW.Get_Conns_I
-            For ix As Integer = 0 To Iwrapper.ConnectionCount_I - 1
+            For ix As Integer = 0 To currentIW.ConnectionCount_I - 1
                 If examinedPipes.IndexOf(currentList(ix).Connected) = -1 Then
                     Dim targetIW As Wrapper = WrapperCache.Instance.Retrieve(doc, currentList(ix).Connected, False)
 
