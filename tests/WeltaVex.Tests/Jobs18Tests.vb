@@ -365,11 +365,12 @@ Public Class Jobs18Tests
     ' 0.69 Pa, plus the Ø16 hose's 0.002 Pa: 128.64 Pa. The heating material list then holds the
     ' floor and wall pipes, rails, Euroconus and couplings by their catalogue codes, though the
     ' cold-water list ran first: that one, in bars, lists the press coupling of 6460 mm of ML 16
-    ' and none of the heating items.
+    ' and none of the heating items. The heating list in bars gives the 40 m of ML 16 feeds as 8 bars of 5 m.
     <Fact>
     Public Sub FloorHeatingCalculatedAndScheduledPerCircuit()
         Dim drops As Double() = Nothing
         Dim water As String = Nothing
+        Dim bars As String = Nothing
         OnSheet(Sub()
                     pipe = {"0", "16"}
                     Run(AddressOf Answer, "HCAD_PIPE", "3", "20000,-60000", "26460,-60000")
@@ -379,6 +380,9 @@ Public Class Jobs18Tests
                     Shown.Clear()
                     Run(AddressOf Answer, "HCAD_CALCFLOORHEATING", "HCAD_FLOORHEATINGDATASCHEDULE", "HCAD_MATERIALHEATING")
                     drops = {Prop(dryGroup, "HPressureDrop"), Prop(wetGroup, "Circuits_0_PROP.HPressureDrop")}
+                    Run(Steps.InBars(AddressOf Answer), "HCAD_MATERIALHEATING")
+                    bars = Shown.Last()
+                    Shown.RemoveRange(Shown.Count - 2, 2)
                 End Sub)
         Assert.Equal("Talált: 2 hálózat. Ellenőrizve: 2." & vbLf & " Nem találtam hibát.", Shown(0))
         Dim manifolds As String() = Shown(1).Split({vbLf & vbLf}, StringSplitOptions.RemoveEmptyEntries)
@@ -391,6 +395,7 @@ Public Class Jobs18Tests
         Assert.All({"ML-16-FH-TEK;Ötrétegű PE-Xc/Al/PE cső;", "WH-16-TEK;Falfűtés cső;", "WH-10-TEK;Falfűtés cső;", vbLf & "WH-SIN;", vbLf & "EK-16;", vbLf & "WH-KS-16x10;"}, Sub(r) Assert.Contains(r, list))
         Assert.Contains(vbLf & "ML-K-16;", water)
         Assert.All({"EK-16", "WH-"}, Sub(r) Assert.DoesNotContain(r, water))
+        Assert.Contains(vbLf & "ML-16-5M;Ötrétegű PE-Xc/Al/PE cső;ML-16-5M;16;;;5 (Szál);40;8" & vbLf, bars)
         Dim rows As String() = manifolds.Single(Function(m) m.Contains(";101;")).Split(ChrW(10))
         Assert.StartsWith("PFO-2;", rows(0))
         Dim c As List(Of String()) = rows.Skip(1).Where(Function(r) r <> "").Select(Function(r) r.Split(";"c)).ToList()

@@ -752,7 +752,7 @@ Namespace WaterCalculation
                                     ' the total of all chains after the loop. Other families are
                                     ' cut and coupled chain by chain.
                                     If families.Current.ToString = "0" OrElse families.Current.ToString = "2" OrElse families.Current.ToString = "14" Then
-                                        If floorh = 0 AndAlso needfitting Then
+                                        If floorh = 0 AndAlso needfitting AndAlso TypeOf psrkeys.Current Is PipeSystemReplacer Then
                                             ' Chain 14.5 with a maximum piece of 6: 14.5 > 6 adds
                                             ' a coupling, 8.5 > 6 adds another, and 2.5 stops.
                                             ' That gives 2 couplings.
@@ -761,8 +761,8 @@ Namespace WaterCalculation
                                                 pipelength -= CDbl(lengths(maxindex))
                                             End While
                                         End If
-                                    ElseIf Not isFromOnePiece(lengths, pieceindexes, pieces, maxindex, pipelength) Then
-                                        cutToPiecesRecursive(lengths, pieceindexes, pieces, maxindex, pipelength, CType(psrkeys.Current, PipeSystemReplacer), floorh, needfitting)
+                                    ElseIf pipelength > 0 AndAlso Not isFromOnePiece(lengths, pieceindexes, pieces, maxindex, pipelength) Then
+                                        cutToPiecesRecursive(lengths, pieceindexes, pieces, maxindex, pipelength, TryCast(psrkeys.Current, PipeSystemReplacer), floorh, needfitting AndAlso TypeOf psrkeys.Current Is PipeSystemReplacer)
                                     End If
                                 End While
 
@@ -793,11 +793,11 @@ Namespace WaterCalculation
                                 ' shows 23.4 and 5. The row is held back so diameters come out in
                                 ' ascending order.
                                 If system = 8 Then
-                                    pipesuilist_for_rd.Add(diameter, New String() {typeids(CInt(piecekeys.Current)).ToString, familyname, _
+                                    pipesuilist_for_rd(diameter) = New String() {typeids(CInt(piecekeys.Current)).ToString, familyname, _
                                                                                    typeids(CInt(piecekeys.Current)).ToString, diameter.ToString, "", "", _
                                                                                    lengths(CInt(piecekeys.Current)).ToString & " (Szál)", _
                                                                                    Math.Round(pipeslist(diameter.ToString) / 1000, 2).ToString, _
-                                                                                   Convert.ToInt32(Math.Ceiling(pipeslist(diameter.ToString) / 5000)).ToString})
+                                                                                   Convert.ToInt32(Math.Ceiling(pipeslist(diameter.ToString) / 5000)).ToString}
                                 Else
                                     qt.AddRow(New String() {typeids(CInt(piecekeys.Current)).ToString, familyname, _
                                                             typeids(CInt(piecekeys.Current)).ToString, diameter.ToString, "", "", _
@@ -821,9 +821,9 @@ Namespace WaterCalculation
             ' System 8 pipe rows are written after all families. Each row's piece count is also
             ' added to that diameter's electro-coupling count in vdeks.
             If system = 8 Then
-                Dim rddiameter As Integer
+                Dim rddiameter As Double
                 For Each rdkey As Double In pipesuilist_for_rd.Keys
-                    rddiameter = CInt(rdkey)
+                    rddiameter = rdkey
                     qt.AddRow(pipesuilist_for_rd(rddiameter), Nothing, Nothing)
                     If Not vdeks.ContainsKey(rddiameter.ToString) Then
                         vdeks.Add(rddiameter.ToString, 0)
@@ -1262,11 +1262,13 @@ Namespace WaterCalculation
                                 ' are used instead, showing at most three registers.
                                 Try
                                     Dim acel As String = ""
+                                    Dim crLength As Double = 0
                                     For acel_i = 0 To cr.Register - 1
-                                        wetelements2 += cr(acel_i)
+                                        crLength += cr(acel_i)
                                         acel &= " [" & (acel_i + 1).ToString & "]" & cr.Length_s(acel_i) & "m"
                                     Next
                                     wetelements1.Add(New String() {pv, String.Format("{0}", cr.PipeDist), String.Format("{0}", cr.Register), acel})
+                                    wetelements2 += crLength
                                 Catch ex As Exception
                                     wetelements2 += cr.Length1 + cr.Length2 + cr.Length3
                                     wetelements1.Add(New String() {pv, String.Format("{0}", cr.PipeDist), String.Format("{0}", cr.Register), _
@@ -1864,8 +1866,8 @@ Namespace WaterCalculation
         End Sub
 
         ''' <summary>
-        ''' Depth-first collection skipping only the element just come from, so the network is
-        ''' walked as a tree.
+        ''' Depth-first collection; the element just come from and elements already listed are
+        ''' skipped.
         ''' </summary>
         Private Sub MakePsrListRecursively(ByVal psr As PipeSystemReplacer, _
         ByVal psrlist As List(Of PipeSystemReplacer), Optional ByVal prepsr As PipeSystemReplacer = Nothing)
@@ -1873,7 +1875,7 @@ Namespace WaterCalculation
 
             For Each c As ConnectionReplacer In psr.Connections
 
-                If Not c.Connected Is prepsr Then
+                If Not c.Connected Is Nothing AndAlso Not c.Connected Is prepsr AndAlso Not psrlist.Contains(c.Connected) Then
 
                     MakePsrListRecursively(c.Connected, psrlist, psr)
 
@@ -2037,6 +2039,7 @@ Namespace WaterCalculation
         End Function
         'Felfűtés bekötő csöveinek teljes összegyűjtése a wallelementpipesbe
         Private Sub WallPipeCollecting(ByVal psr As PipeSystemReplacer, Optional ByVal prepsr As PipeSystemReplacer = Nothing)
+            If checkedelements.Contains(psr) Then Return
             If TypeOf psr.PipeSystem Is WaterPipe Then
                 checkedelements.Add(psr)
 
