@@ -723,7 +723,7 @@ Public Class WriteDb
                                 'If Not ok then elbowelement
                                 'Else vacuumelbow
                                 For Each connection As ConnectionReplacer In fittingpsr.Connections
-                                    If Not (TypeOf connection.Connected.PipeSystem Is Elbow Or TypeOf connection.Connected.PipeSystem Is VacuumPipe Or TypeOf connection.Connected.PipeSystem Is Coupling And TypeOf connection.Connected.Connections(1 - connection.Connection.ConnectedIndex).Connected.PipeSystem Is VacuumPipe) Then
+                                    If Not (TypeOf connection.Connected.PipeSystem Is Elbow OrElse TypeOf connection.Connected.PipeSystem Is VacuumPipe OrElse (TypeOf connection.Connected.PipeSystem Is Coupling AndAlso TypeOf connection.Connected.Connections(1 - connection.Connection.ConnectedIndex).Connected.PipeSystem Is VacuumPipe)) Then
                                         elbowdiameterok = 0
                                     End If
                                 Next
@@ -1320,15 +1320,14 @@ Public Class WriteDb
         Next
 
         ' retval rises only for a fully successful run. On failure, each flagged document's file
-        ' name (text after the last backslash) is appended on a new line. Contains is a substring
-        ' test, so a name found inside the text already listed is not added again.
+        ' name (text after the last backslash) is appended on a new line, once.
         If allok = 1 Then
             retval = retval + 1
         Else
             For Each dr As Autodesk.AutoCAD.ApplicationServices.Document In httemp.Keys
                 Dim aslname As String = httemp(dr).ToString
                 If aslname.Contains("\") Then aslname = aslname.Substring(aslname.LastIndexOf("\") + 1)
-                If Not docnames.Contains(aslname) Then
+                If Not (docnames & vbLf).Contains(vbLf & aslname & vbLf) Then
                     docnames = docnames & vbLf & aslname
                 End If
             Next
