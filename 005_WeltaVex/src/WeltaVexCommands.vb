@@ -457,6 +457,7 @@ Public Class WeltaVexCommands
         If (per.Status = PromptStatus.OK) Then
             Objects.WrapperCache.Instance.StartCache(Core.Application.DocumentManager.MdiActiveDocument)
 
+            Try
             Dim ps As Objects.PipeSystem = CType(Objects.WrapperCache.Instance.Retrieve(Core.Application.DocumentManager.MdiActiveDocument, per.ObjectId, False), Objects.PipeSystem)
             Dim per2 As PromptIntegerResult = ed.GetInteger("Connection Id")
 
@@ -482,7 +483,9 @@ Public Class WeltaVexCommands
                 End If
             End If
 
+            Finally
             Objects.WrapperCache.Instance.EndCache(Core.Application.DocumentManager.MdiActiveDocument)
+            End Try
         End If
     End Sub
 
@@ -495,6 +498,7 @@ Public Class WeltaVexCommands
         If (per.Status = PromptStatus.OK) Then
             Objects.WrapperCache.Instance.StartCache(Core.Application.DocumentManager.MdiActiveDocument)
 
+            Try
             Dim ps As Objects.PipeSystem = CType(Objects.WrapperCache.Instance.Retrieve(Core.Application.DocumentManager.MdiActiveDocument, per.ObjectId, False), Objects.PipeSystem)
 
             For i As Integer = 0 To ps.ConnectionCount - 1
@@ -512,7 +516,9 @@ Public Class WeltaVexCommands
                 Objects.WrapperCache.Instance.AddToBlockTable(Core.Application.DocumentManager.MdiActiveDocument, t)
             Next
 
+            Finally
             Objects.WrapperCache.Instance.EndCache(Core.Application.DocumentManager.MdiActiveDocument)
+            End Try
         End If
     End Sub
 
