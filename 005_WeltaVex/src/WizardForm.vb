@@ -78,7 +78,7 @@ Public Class WizardForm
             SetActivePage(m_ActiveIndex + 1)
         Else
             ' There is no later page here, so OnPageNext is the page's final check before OK.
-            If Not m_ActivePage.OnPageNext() Then
+            If m_ActivePage IsNot Nothing AndAlso Not m_ActivePage.OnPageNext() Then
                 Return
             End If
             Me.DialogResult = System.Windows.Forms.DialogResult.OK
