@@ -165,7 +165,9 @@ Public Class WrapperUserControl
                             'Define Browsable atrribute
                             AddAttributeToPropertyBld(PropertyBldr, GetType(BrowsableAttribute), New Type() {GetType(Boolean)}, New Object() {True})
                             'Define DefaultValue
-                            AddAttributeToPropertyBld(PropertyBldr, GetType(DefaultValueAttribute), New Type() {GetType(Object)}, New Object() {""})
+                            If curProp.PropertyType Is GetType(String) Then
+                                AddAttributeToPropertyBld(PropertyBldr, GetType(DefaultValueAttribute), New Type() {GetType(Object)}, New Object() {""})
+                            End If
                             'Define Category
                             If WrapProperty.Category <> "" Then
                                 AddAttributeToPropertyBld(PropertyBldr, GetType(CategoryAttribute), New Type() {GetType(String)}, New String() {WrapProperty.Category.ToString})
