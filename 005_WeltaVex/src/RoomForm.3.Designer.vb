@@ -1,4 +1,0 @@
-Partial Public Class RoomForm
-    Inherits System.Windows.Forms.Form
-
-End Class
