@@ -108,7 +108,7 @@ Public Class ListOfResources_DatabaseHelpers
                                                         p_FloorheatingPipe As Boolean, Optional p_WallheatingPipe As Boolean = False, Optional p_IsIndustrialFloorPipe As Boolean = False)
         Dim tb As Table = DatabaseManager.Instance("pipetypeids")
         If tb IsNot Nothing Then
-            Dim ind As Table.Index = tb.GetIndex("Something", New String() {"family", "diameter"})
+            Dim ind As Table.Index = tb.GetIndex("typeids_family_diameter", New String() {"family", "diameter"})
             ind.SetFilter(New Object() {p_family, p_diameter})
             If ind.FilterDataset.RecordCount > 0 Then
                 ind.FilterDataset.First()

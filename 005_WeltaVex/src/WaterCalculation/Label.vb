@@ -71,17 +71,17 @@ Friend Class Label
                 Dim dict As New Dictionary(Of Wrapper, ObjectId)
 
                 For Each objID As ObjectId In ids
-                    Dim iban1 As Wrapper = WrapperCache.Instance.Retrieve(doc, objID, False)
+                    Dim entityWrapper As Wrapper = WrapperCache.Instance.Retrieve(doc, objID, False)
 
-                    ' Ha RoofDrain, előkészítés SDR_célvonalhoz (csak RoofDrainnél ==> TASK_00161_High)
-                    If system__1 = PipeSys.RainDrain AndAlso TypeOf iban1 Is RoofDrain Then
+                    ' Ha RoofDrain, előkészítés SDR_célvonalhoz
+                    If system__1 = PipeSys.RainDrain AndAlso TypeOf entityWrapper Is RoofDrain Then
                         ' Roof drains are labelled after the pipe loop. A duplicate wrapper key
                         ' would throw here.
-                        dict.Add(iban1, objID)
+                        dict.Add(entityWrapper, objID)
                     End If
 
-                    If TypeOf iban1 Is ILabelable Then
-                        Dim wr As ILabelable = DirectCast(iban1, ILabelable)
+                    If TypeOf entityWrapper Is ILabelable Then
+                        Dim wr As ILabelable = DirectCast(entityWrapper, ILabelable)
 
                         If wr IsNot Nothing Then
                             ' Elements of system 3 are also labelled under HS, and those of system
@@ -132,8 +132,8 @@ Friend Class Label
                 ' Ha RoofDrain, cellvonak feliratozása
                 If system__1 = PipeSys.RainDrain Then
 
-                    For Each ibanW As Wrapper In dict.Keys
-                        Dim rd As RoofDrain = DirectCast(ibanW, RoofDrain)
+                    For Each drainWrapper As Wrapper In dict.Keys
+                        Dim rd As RoofDrain = DirectCast(drainWrapper, RoofDrain)
                         Dim datastr As String = String.Empty
                         If labelSettings.RDName Then
                             datastr &= rd.RoofDrainName
@@ -160,7 +160,7 @@ Friend Class Label
 
                         End If
                         If Not String.IsNullOrEmpty(datastr) Then
-                            AcadHelper.CreateLabel(layer, doc, dict(ibanW), datastr, Nothing, labelSettings.TextSize, labelSettings.Diameter)
+                            AcadHelper.CreateLabel(layer, doc, dict(drainWrapper), datastr, Nothing, labelSettings.TextSize, labelSettings.Diameter)
                         End If
 
                     Next

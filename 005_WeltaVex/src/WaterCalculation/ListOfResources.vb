@@ -1939,7 +1939,7 @@ Namespace WaterCalculation
             If Not _tbl Is Nothing Then
 
 
-                Dim index As WeltaVex.Database.Table.Index = _tbl.GetIndex("Something", "family", "diameter")
+                Dim index As WeltaVex.Database.Table.Index = _tbl.GetIndex("typeids_family_diameter", "family", "diameter")
                 index.SetFilter(f, d)
 
 
