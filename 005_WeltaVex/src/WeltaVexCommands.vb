@@ -458,33 +458,33 @@ Public Class WeltaVexCommands
             Objects.WrapperCache.Instance.StartCache(Core.Application.DocumentManager.MdiActiveDocument)
 
             Try
-            Dim ps As Objects.PipeSystem = CType(Objects.WrapperCache.Instance.Retrieve(Core.Application.DocumentManager.MdiActiveDocument, per.ObjectId, False), Objects.PipeSystem)
-            Dim per2 As PromptIntegerResult = ed.GetInteger("Connection Id")
+                Dim ps As Objects.PipeSystem = CType(Objects.WrapperCache.Instance.Retrieve(Core.Application.DocumentManager.MdiActiveDocument, per.ObjectId, False), Objects.PipeSystem)
+                Dim per2 As PromptIntegerResult = ed.GetInteger("Connection Id")
 
-            If (per2.Status = PromptStatus.OK) Then
-                Dim i As Integer = per2.Value
-                ' The index must be in the range 0 to ConnectionCount - 1; any other value draws
-                ' nothing.
-                If (i >= 0 AndAlso i < ps.ConnectionCount) Then
-                    Dim pt = ps(i).Point
-                    Dim n As New Vector3d(0, 0, 1)
-                    ' Marks the connection point with a circle of radius 20 on a plane normal to
-                    ' Z, added to the drawing as an ordinary entity.
-                    Dim c As New Circle(pt, n, 20)
-                    Objects.WrapperCache.Instance.AddToBlockTable(Core.Application.DocumentManager.MdiActiveDocument, c)
-                    If (ps(i).isConnected) Then
-                        ' Looks up the connected object and the point of its matching connection,
-                        ' so both ends of the link get a circle.
-                        Dim bpt = CType(Objects.WrapperCache.Instance.Retrieve(Core.Application.DocumentManager.MdiActiveDocument, ps(i).Connected, False), Objects.PipeSystem)(ps(i).ConnectedIndex).Point
-                        n = New Vector3d(0, 0, 1)
-                        Dim bc As New Circle(bpt, n, 20)
-                        Objects.WrapperCache.Instance.AddToBlockTable(Core.Application.DocumentManager.MdiActiveDocument, bc)
+                If (per2.Status = PromptStatus.OK) Then
+                    Dim i As Integer = per2.Value
+                    ' The index must be in the range 0 to ConnectionCount - 1; any other value draws
+                    ' nothing.
+                    If (i >= 0 AndAlso i < ps.ConnectionCount) Then
+                        Dim pt = ps(i).Point
+                        Dim n As New Vector3d(0, 0, 1)
+                        ' Marks the connection point with a circle of radius 20 on a plane normal to
+                        ' Z, added to the drawing as an ordinary entity.
+                        Dim c As New Circle(pt, n, 20)
+                        Objects.WrapperCache.Instance.AddToBlockTable(Core.Application.DocumentManager.MdiActiveDocument, c)
+                        If (ps(i).isConnected) Then
+                            ' Looks up the connected object and the point of its matching connection,
+                            ' so both ends of the link get a circle.
+                            Dim bpt = CType(Objects.WrapperCache.Instance.Retrieve(Core.Application.DocumentManager.MdiActiveDocument, ps(i).Connected, False), Objects.PipeSystem)(ps(i).ConnectedIndex).Point
+                            n = New Vector3d(0, 0, 1)
+                            Dim bc As New Circle(bpt, n, 20)
+                            Objects.WrapperCache.Instance.AddToBlockTable(Core.Application.DocumentManager.MdiActiveDocument, bc)
+                        End If
                     End If
                 End If
-            End If
 
             Finally
-            Objects.WrapperCache.Instance.EndCache(Core.Application.DocumentManager.MdiActiveDocument)
+                Objects.WrapperCache.Instance.EndCache(Core.Application.DocumentManager.MdiActiveDocument)
             End Try
         End If
     End Sub
@@ -499,25 +499,25 @@ Public Class WeltaVexCommands
             Objects.WrapperCache.Instance.StartCache(Core.Application.DocumentManager.MdiActiveDocument)
 
             Try
-            Dim ps As Objects.PipeSystem = CType(Objects.WrapperCache.Instance.Retrieve(Core.Application.DocumentManager.MdiActiveDocument, per.ObjectId, False), Objects.PipeSystem)
+                Dim ps As Objects.PipeSystem = CType(Objects.WrapperCache.Instance.Retrieve(Core.Application.DocumentManager.MdiActiveDocument, per.ObjectId, False), Objects.PipeSystem)
 
-            For i As Integer = 0 To ps.ConnectionCount - 1
-                ' The line runs from the connection point along 10 times its Vector. For example,
-                ' point (0,0,0) with vector (1,0,0) gives a line ending at (10,0,0).
-                Dim l As New Line(ps(i).Point, ps(i).Point + ps(i).Vector * 10)
-                Dim t As New DBText
-                t.SetDatabaseDefaults()
-                t.Position = ps(i).Point
-                t.Height = 15
-                ' Each label is the connection index in text height 15, placed at the point. This
-                ' is the index that HCAD_CHECKCONNECTION asks for.
-                t.TextString = i.ToString
-                Objects.WrapperCache.Instance.AddToBlockTable(Core.Application.DocumentManager.MdiActiveDocument, l)
-                Objects.WrapperCache.Instance.AddToBlockTable(Core.Application.DocumentManager.MdiActiveDocument, t)
-            Next
+                For i As Integer = 0 To ps.ConnectionCount - 1
+                    ' The line runs from the connection point along 10 times its Vector. For example,
+                    ' point (0,0,0) with vector (1,0,0) gives a line ending at (10,0,0).
+                    Dim l As New Line(ps(i).Point, ps(i).Point + ps(i).Vector * 10)
+                    Dim t As New DBText
+                    t.SetDatabaseDefaults()
+                    t.Position = ps(i).Point
+                    t.Height = 15
+                    ' Each label is the connection index in text height 15, placed at the point. This
+                    ' is the index that HCAD_CHECKCONNECTION asks for.
+                    t.TextString = i.ToString
+                    Objects.WrapperCache.Instance.AddToBlockTable(Core.Application.DocumentManager.MdiActiveDocument, l)
+                    Objects.WrapperCache.Instance.AddToBlockTable(Core.Application.DocumentManager.MdiActiveDocument, t)
+                Next
 
             Finally
-            Objects.WrapperCache.Instance.EndCache(Core.Application.DocumentManager.MdiActiveDocument)
+                Objects.WrapperCache.Instance.EndCache(Core.Application.DocumentManager.MdiActiveDocument)
             End Try
         End If
     End Sub

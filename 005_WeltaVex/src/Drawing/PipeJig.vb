@@ -239,28 +239,28 @@ Namespace Drawing
                     ' Only the first qualifying connection opens the dialog; cancelling it refuses
                     ' the start.
                     Using frm As PipeForm = New PipeForm
-                    frm.InitFamily(connFamily)
-                    frm.InitForElbowTeeSelect(connSystem, connDiameter)
-                    If DialogResult.OK <> VersionShift.ShowModal(frm, True) Then
-                        Return Nothing
-                    Else
-                        ' On OK the run switches to the connection's family, system and diameter,
-                        ' and the supporter is rebuilt. Here it is always flexible or a single
-                        ' elbow, never a double elbow. m_Tee is kept.
-                        m_System = connSystem
-                        m_Family = connFamily
-                        m_Diameter = connDiameter
-                        m_Elbow = frm.Elbow
-                        m_IsFlexible = frm.isFlexible
-                        If m_IsFlexible Then
-                            m_Supporter = New FlexibleSupporter(Me, m_DualDrawing, New Vector3d(m_DualX, m_DualY, m_DualZ), m_DualSystem)
+                        frm.InitFamily(connFamily)
+                        frm.InitForElbowTeeSelect(connSystem, connDiameter)
+                        If DialogResult.OK <> VersionShift.ShowModal(frm, True) Then
+                            Return Nothing
                         Else
-                            m_Supporter = New ElbowSupporter(Me, m_Elbow, m_DualDrawing, New Vector3d(m_DualX, m_DualY, m_DualZ), m_DualSystem)
+                            ' On OK the run switches to the connection's family, system and diameter,
+                            ' and the supporter is rebuilt. Here it is always flexible or a single
+                            ' elbow, never a double elbow. m_Tee is kept.
+                            m_System = connSystem
+                            m_Family = connFamily
+                            m_Diameter = connDiameter
+                            m_Elbow = frm.Elbow
+                            m_IsFlexible = frm.isFlexible
+                            If m_IsFlexible Then
+                                m_Supporter = New FlexibleSupporter(Me, m_DualDrawing, New Vector3d(m_DualX, m_DualY, m_DualZ), m_DualSystem)
+                            Else
+                                m_Supporter = New ElbowSupporter(Me, m_Elbow, m_DualDrawing, New Vector3d(m_DualX, m_DualY, m_DualZ), m_DualSystem)
+                            End If
+                            m_IsFixed = frm.isFixed
+                            cancel = False
+                            Return DirectCast(c, PipeSystemConnection)
                         End If
-                        m_IsFixed = frm.isFixed
-                        cancel = False
-                        Return DirectCast(c, PipeSystemConnection)
-                    End If
                     End Using
                 Next
                 cancel = True
