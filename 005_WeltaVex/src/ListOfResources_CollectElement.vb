@@ -502,7 +502,6 @@ Public Class ListOfResources_CollectElement
 
                                         typeId = Replace(typeId, "_2D_", "")
 
-                                        Dim fhm As Objects.FloorHeatingManifold = Nothing
                                         Dim h = ListOfResources_UtilityFunc.checkAndCreateHashtable(p_eqfittings, GetType(Objects.FloorHeatingManifold).Name, typeId, "0")
 
                                         Dim cnt = h.Count

@@ -208,7 +208,6 @@ Namespace Objects
                         Dim m As Geometry.Matrix3d = New Geometry.Matrix3d
 
                         Dim v As Geometry.Vector3d = New Geometry.Vector3d(connection.Vector.X, connection.Vector.Y, 0)
-                        Dim v2 As Geometry.Vector3d = New Geometry.Vector3d(1, 0, 0)
                         ' First rotation turns the +X-built symbol about the Z axis through the
                         ' connection point. The angle comes from the XY projection of the
                         ' connection vector.
@@ -254,7 +253,6 @@ Namespace Objects
                         Dim m As Geometry.Matrix3d = New Geometry.Matrix3d
 
                         Dim v As Geometry.Vector3d = New Geometry.Vector3d(connection.Vector.X, connection.Vector.Y, 0)
-                        Dim v2 As Geometry.Vector3d = New Geometry.Vector3d(1, 0, 0)
                         Dim angle As Double = Math.Atan2(v.Y, v.X)
                         m = Geometry.Matrix3d.Rotation(angle, New Geometry.Vector3d(0, 0, 1), connection.Point)
                         c2.TransformBy(m)
