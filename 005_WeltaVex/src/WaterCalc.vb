@@ -412,7 +412,7 @@ Public Class WaterCalc
                         notgoodpipes.Add(counter)
                         docr.showError(akt_pipetable.psr, "Sebesség probléma")
                         volthiba_nl = 1
-                        If (Array.IndexOf(docnames_nl.Split(New String() {", "}, StringSplitOptions.None), akt_pipetable.psr.Doc.Name) < 0) Then
+                        If Not (", " & docnames_nl & ", ").Contains(", " & akt_pipetable.psr.Doc.Name & ", ") Then
                             If docnames_nl <> "" Then
                                 docnames_nl = docnames_nl + ", "
                             End If
