@@ -83,6 +83,8 @@ Public Class DocumentReplacer
             PipeSystems.Item(sheethandle).Add(p.Handle, strater)
 
             Dim weight As Integer = 0
+            ' A trace that stops early leaves pc as it is, so the first trace's neighbour is cleared.
+            pc = Nothing
             inserted = Me.insertPipeSystemWithConnection(floorhandle, sheethandle, p.Connection(i).Connected, p.Connection(i).ConnectedIndex, doc, p.System, pc, weight)
 
             Dim IsConnected As New ConnectionReplacer(p.Connection(i), pc)
@@ -297,8 +299,8 @@ Public Class DocumentReplacer
                         psr.Connections.Item(idx).ConnectedIndex = i
                     ElseIf h.Equals(oc.PipeSystem.Handle) Then
                         conn.Connected = oc
-                        oc.Connections.Item(idx).Connected = ps
-                        oc.Connections.Item(idx).ConnectedIndex = i
+                        oc.Connections.Item(idxoc).Connected = ps
+                        oc.Connections.Item(idxoc).ConnectedIndex = i
                     End If
                 End If
             Next
