@@ -48,13 +48,13 @@ Public Class Jobs16Tests
         f.Tag = Nothing
     End Sub
 
-    ''' <summary>"Új..." and the five pages filled in: client, site, the discipline defaults, floors Földszint 0 and Emelet 3000.</summary>
-    Private Shared Function NewProject(name As String, Optional refused As List(Of String) = Nothing) As String
+    ''' <summary>"Új..." and the five pages filled in: client, site (the folder typed with the given ending), the discipline defaults, floors Földszint 0 and Emelet 3000.</summary>
+    Private Shared Function NewProject(name As String, Optional refused As List(Of String) = Nothing, Optional ending As String = "") As String
         Dim dir As String = IO.Path.Combine(IO.Path.GetTempPath(), "jobs16-" & Guid.NewGuid().ToString("N"))
         Pick(Sub(f)
                  Dim wf As WizardForm = CType(f, WizardForm)
                  Dim cdp As ClientDataPage = CType(wf.Pages(0), ClientDataPage)
-                 cdp.ProjectName = name : cdp.ProjectPath = dir : cdp.ClientName = "Kiss Béla" : cdp.Country = 1 : cdp.City = "Budapest" : cdp.Zip = "1111"
+                 cdp.ProjectName = name : cdp.ProjectPath = dir & ending : cdp.ClientName = "Kiss Béla" : cdp.Country = 1 : cdp.City = "Budapest" : cdp.Zip = "1111"
                  wf.NextButton.PerformClick()
                  If refused IsNot Nothing Then refused.Add(wf.Text)
                  cdp.Address = "Fő utca 1"
@@ -89,6 +89,10 @@ Public Class Jobs16Tests
         Assert.Equal({"Földszint:0", "Emelet:3000"}, p.Floors.Select(Function(fl) fl.Name & ":" & fl.Height).ToArray())
         p.CloseProject()
         Assert.Equal(dst, IO.File.ReadAllLines(IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.Personal), "WeltaVex_recent.log"))(0))
+        CloseProject()
+        ' A folder typed with a closing backslash: the sheet set is still the project folder's Demo.dst.
+        dst = NewProject("Demo", Nothing, "\")
+        Assert.True(IO.File.Exists(dst.Replace("\", "/")), dst)
         CloseProject()
     End Sub
 

@@ -182,7 +182,7 @@ Public Class Jobs22Tests
     End Function
 
     ' J31: the ground plan sheets of the floor sheet, for water and for heating: the lower pipe broken 150 wide
-    ' at the crossing; no heating pipes.
+    ' at the crossing; no heating pipes. Both stay under the floor's documentation when the project is edited.
     <Fact>
     Public Sub J31GroundPlanBreaksTheLowerPipeAtACrossing()
         FloorSheet()
@@ -196,6 +196,14 @@ Public Class Jobs22Tests
         Run(plan, "HCAD_GROUNDPLAN_HEATING")
         Assert.Empty(Entities("Fűtési alaprajz - FSZ.dwg"))
         Acad.DocumentManager.MdiActiveDocument = start
+        Click(Palette.ProjectElementsTreeView.Nodes(0), Palette.EditToolStripMenuItem, Sub(f)
+                                                                                          For i As Integer = 1 To 5
+                                                                                              CType(f, WizardForm).NextButton.PerformClick()
+                                                                                          Next
+                                                                                      End Sub)
+        Dim docs As TreeNode = Palette.ProjectElementsTreeView.Nodes(0).Nodes.Cast(Of TreeNode)().Single(Function(n) n.Text = "Dokumentáció")
+        Dim floor As TreeNode = docs.Nodes.Cast(Of TreeNode)().Single(Function(n) n.Text = "Földszint")
+        Assert.Subset(New HashSet(Of String)(floor.Nodes.Cast(Of TreeNode)().Select(Function(s) s.Text)), New HashSet(Of String) From {"Alaprajz - FSZ", "Fűtési alaprajz - FSZ"})
     End Sub
 
     ''' <summary>OK on a placing job's dialogs: a public connection, an end point and pipes at elevation 0, cold water.</summary>

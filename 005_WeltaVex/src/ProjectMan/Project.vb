@@ -63,18 +63,18 @@ Public Class Project
         Dim FullFileName As String
 
 
-        ' The original length is kept before the project folder name is appended. An empty or
-        ' one-character path gives InStr a start position below 1, which InStr rejects.
+        ' A path that already ends in a backslash gets no second one before the project folder
+        ' name. An empty or one-character path gives InStr a start position below 1, which InStr
+        ' rejects.
         DocPathUseOK = Len(path)
 
-        path = path & "\" & name
-        Directory.CreateDirectory(path)
-
         If InStr(DocPathUseOK - 1, path, "\", CompareMethod.Text) = DocPathUseOK Then
-            FullFileName = path & name & ".dst"
+            path = path & name
         Else
-            FullFileName = path & "\" & name & ".dst"
+            path = path & "\" & name
         End If
+        Directory.CreateDirectory(path)
+        FullFileName = path & "\" & name & ".dst"
 
         m_SheetDb = m_SheetSetMgr.CreateDatabase(FullFileName, "", True)
         m_FileName = FullFileName
@@ -424,7 +424,12 @@ cont:
         End If
 
         SetCustomProperty("Floor", True, ss)
-        ss.SetName(flr.Name)
+        Lock()
+        Try
+            ss.SetName(flr.Name)
+        Finally
+            Unlock()
+        End Try
         SetCustomProperty("Height", flr.Height, ss)
         Return TryCast(ss, IAcSmSubset)
 
@@ -464,7 +469,8 @@ cont:
         CheckProject()
         Lock()
         Try
-            ' Same pruning as UpdateFloors, but for the documentation container.
+            ' Same pruning as UpdateFloors, but for the documentation container, whose subsets
+            ' are matched to the floors by name as GetDocumentationOfFloor makes them.
             SetCustomProperty("AllDocs", True, floors)
             Dim deletelist As New List(Of IAcSmComponent)
 
@@ -474,7 +480,7 @@ cont:
             While Not ss Is Nothing
                 If ss.GetTypeName = "AcSmSubset" Then
                     For Each flr As Floor In flrs
-                        If flr.Handle.Equals(ss.GetObjectId.GetHandle) Then
+                        If flr.Name.Equals(ss.GetName) Then
                             ss = subSetIt.Next
                             GoTo cont
                         End If
