@@ -91,6 +91,7 @@ Public Class Labeller
       If annotationTable Is Nothing Then
         MsgBox(String.Format("A " & _
                              "tábla ({0:G}) nem létezik az adatbázisban!", "TypeIdAnnotation"))
+        Objects.WrapperCache.Instance.AbortCache(doc)
         Exit Sub
       End If
 
@@ -122,7 +123,7 @@ Public Class Labeller
       Objects.WrapperCache.Instance.EndCache(doc)
 
 
-    Catch ex As Autodesk.AutoCAD.Runtime.Exception
+    Catch ex As System.Exception
       Objects.WrapperCache.Instance.AbortCache(doc)
       ErrorHandler.Instance.ErrorMessage(ex, MsgBoxStyle.OkOnly)
     End Try

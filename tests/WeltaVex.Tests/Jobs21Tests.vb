@@ -361,11 +361,20 @@ Public Class Jobs21Tests
         Assert.Contains(OnLayer("_PL_ANNOTAT_CW"), Function(m) m.Contains("Contents: %%C25mm"))
     End Sub
 
-    ' J26: the public connection's annotation (table TypeIdAnnotation) at its insertion point on _PL_LABEL_EN.
+    ' J26: the public connection's annotation (table TypeIdAnnotation) at its insertion point on _PL_LABEL_EN; a run
+    ' without that table says so and leaves no session open, so a later command's cancel (HCAD_MOVE with nothing
+    ' chosen) keeps the label.
     <Fact>
     Public Sub J26EquipmentLabelsAnnotateTheirTypes()
         Ready()
-        Run("HCAD_LABELEQUIPMENT")
+        Dim tables As Database.DatabaseManager.TableCollection = Database.DatabaseManager.Instance.Tables
+        Dim annotation As Database.Table = tables("TypeIdAnnotation")
+        tables.Remove(annotation)
+        Shown.Clear()
+        Run(AddressOf Answer, "HCAD_LABELEQUIPMENT")
+        tables.Add(annotation)
+        Assert.Contains(Shown, Function(s) s.Contains("tábla (TypeIdAnnotation) nem létezik"))
+        Run("HCAD_LABELEQUIPMENT", "HCAD_MOVE", "")
         Dim label As String = OnLayer("_PL_LABEL_EN").Single()
         Assert.Contains("Contents: Közműcsatlakozás 25", label)
         Assert.Contains("Location: (0,0,0)", label)
