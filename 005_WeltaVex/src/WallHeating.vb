@@ -103,6 +103,15 @@ Public Class WallHeating
 			' With f.Circuits of zero or less, no connections are placed.
 			Dim cood As DualConnection = doc.PlaceDualConnection(6, 7, 25, f.PipeDistance, 15)
 			If cood Is Nothing Then
+				' The connections already placed for the earlier circuits are erased, so the
+				' retry does not leave them in the drawing.
+				For Each placed As DualConnection In connections
+					For Each ph As Handle In placed.Handles
+						Dim ent As DBObject = WrapperCache.Instance.GetDBObject(doc.document, ph)
+						ent.UpgradeOpen()
+						ent.Erase()
+					Next
+				Next
 				ret = False
 				' ret is still False here.
 				Exit Function

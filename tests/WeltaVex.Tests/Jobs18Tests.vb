@@ -232,8 +232,9 @@ Public Class Jobs18Tests
 
     ' J13: a wet wall field and a dry ceiling panel in the room; wall heating, first on a wet field
     ' too small for it (a message, then Hozzáadás picks the other), on the wet field in
-    ' 2 circuits: one group block on _PL_SURFACEHC holding the field, with a supply and a return
-    ' connection (systems 6, 7) per circuit. On the sheet, floor-heating pipes from a manifold's
+    ' 2 circuits, the second connection's placing first cancelled (the dialog again, and the first
+    ' circuit's connection taken away): one group block on _PL_SURFACEHC holding the field, with a
+    ' supply and a return connection (systems 6, 7) per circuit, none left beside it. On the sheet, floor-heating pipes from a manifold's
     ' outlets end joined at the wet and the dry group's connectors.
     <Fact>
     Public Sub WallAndCeilingFieldsThenWallHeatingInTwoCircuits()
@@ -251,13 +252,17 @@ Public Class Jobs18Tests
                 If fields = 1 Then fields = 2
             End Sub, "HCAD_DRAWFIELD", room, "0,3100", "0,3150")
         Dim small As String = Last("_PL_SURFACEHC", "Line")
+        Dim connectionCircles As Func(Of Integer) = Function() Text.RegularExpressions.Regex.Matches(Run("LIST"), "^Circle  handle [^\n]*\n(    (?!Radius)[^\n]*\n)*    Radius: 15\n", Text.RegularExpressions.RegexOptions.Multiline).Count
+        Dim circles As Integer = connectionCircles()
         Dim shown As Integer = 0
         Run(Sub(f)
                 If TypeOf f Is WeltaVex.WallHeatingForm Then shown += 1
                 If shown <> 1 Then Answer(f) : Return
                 AddHandler f.VisibleChanged, Sub() If Not f.Visible Then f.Tag = Nothing
                 f.DialogResult = DialogResult.Yes
-            End Sub, "HCAD_WALLHEATING", small, wet, "300", "0,1500", "0", "300", "0,2500", "0")
+            End Sub, "HCAD_WALLHEATING", small, wet, "300", "0,1800", "0", "*cancel*", "300", "0,1500", "0", "300", "0,2500", "0")
+        Assert.Equal(3, shown)
+        Assert.Equal(circles, connectionCircles())
         Dim grp As String = Last("_PL_SURFACEHC")
         Dim parts As List(Of String) = Nothing
         Assert.Equal(2, Prop(grp, "Circuits._CNT", parts))
