@@ -56,7 +56,8 @@ Public Class Jobs20Tests
     ' Copy of the elbow and riser 2000 up: two clones linked to each other, not to the pipe. Elbow and
     ' riser moved away cut the pipe's link on both sides; moved back, the elbow is linked again, and
     ' HCAD_CHECKCONNECTION marks both ends of that link. Rotated 90° about the public connection, the run
-    ' keeps its links; mirrored, the clones are kept beside the sources (N) or replace them (Y).
+    ' keeps its links; elbow and riser mirrored and kept (N) stay linked to the pipe; the whole run mirrored,
+    ' the clones are kept beside the sources (N) or replace them (Y).
     <Fact>
     Public Sub CopyMoveRotateAndMirrorKeepTheRunsLinks()
         Messages.Clear()
@@ -77,6 +78,9 @@ Public Class Jobs20Tests
         Run(AddressOf Answer, "HCAD_ROTATE", String.Join(" ", kc, pipe, elbow, riser), "20000,0", "90")
         l = Listed()
         Assert.Equal({"20000,1000", "19000,1000", pipe, riser}, {Pt(l(elbow), "Position"), Pt(l(riser), "EndPoint"), Link(l(elbow), 0), Link(l(elbow), 1)})
+        Run(AddressOf Answer, "HCAD_MIRROR", elbow & " " & riser, "30000,0", "30000,1000", "N")
+        l = Listed()
+        Assert.Equal({pipe, elbow}, {Link(l(elbow), 0), Link(l(pipe), 1)})
 
         Dim m As List(Of String) = Added("HCAD_MIRROR", String.Join(" ", kc, pipe, elbow, riser), "18000,0", "18000,1000", "N")
         Dim me1 As String = m.Single(Function(t) t.Contains("Objects.Elbow)"))

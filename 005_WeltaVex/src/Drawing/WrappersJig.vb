@@ -330,6 +330,12 @@ Public Class WrappersJig
         '----------------
         EraseSource()
 
+        ' Sources that are kept are linked again to the outside pipes DeleteOuterConnections cut;
+        ' erased ones have left m_Wrappers.
+        For Each wrp As Wrapper In m_Wrappers.Values
+            If TypeOf wrp Is PipeSystem Then DirectCast(wrp, PipeSystem).TryReconnect(m_Editor.Document)
+        Next
+
         Return True
     End Function
 
