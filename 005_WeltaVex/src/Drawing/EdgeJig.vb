@@ -894,6 +894,9 @@ Namespace Drawing
         ''' then copied into the edge data.
         ''' </summary>
         Private Sub UpdateArc()
+            ' No circle passes through three points on one line, so the arc is left as it was
+            ' until the middle point moves off the line.
+            If New Line3d(m_Start, m_End).IsOn(m_ThirdPoint) Then Return
             Dim oArc As Autodesk.AutoCAD.DatabaseServices.Arc = m_Curve
             Dim oCArc As Autodesk.AutoCAD.Geometry.CircularArc3d = New Autodesk.AutoCAD.Geometry.CircularArc3d(m_Start, m_ThirdPoint, m_End)
             ' Set the Arc entity to the circular arc's center and radius

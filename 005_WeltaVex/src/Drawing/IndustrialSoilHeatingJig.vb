@@ -66,6 +66,8 @@ Namespace Drawing
             Dim vEndPoint = ed.EndPoint
 
             Dim vBaseLine = vStartPoint.GetVectorTo(vEndPoint)
+            ' The line of a rejected attempt is erased before its replacement is added.
+            If Me.m_IndustrailSoilHeating_BaseLine IsNot Nothing Then Me.m_IndustrailSoilHeating_BaseLine.Erase()
             ' This is the unit edge direction scaled to 710.
             Dim vPerpBaseLine = (vBaseLine / vBaseLine.Length) * m_IndustrialSoilHeating_BaseLineExtension
 
@@ -430,7 +432,7 @@ Namespace Drawing
 
                             ' This puts the base line back on the reference edge before each
                             ' attempt, so a rejected attempt does not keep the last offset. Each
-                            ' call also adds another line to the drawing.
+                            ' call replaces the line of the attempt before in the drawing.
                             SetBaseLine(nRefBaseLineIndex)
 
                             pPrRes = p_doc.Editor.Drag(Me)

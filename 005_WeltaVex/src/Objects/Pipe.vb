@@ -69,10 +69,10 @@ Public Class Pipe
 							connend = CType(ent2, Pipe)
 						End If
 
-						' A neighbour is absorbed only if it is a straight pipe with the same
-						' Family, Diameter and System as p1; the first mismatch or open end stops
-						' the walk on that side.
-						Do While connend IsNot Nothing AndAlso connend.Family = p1.Family AndAlso Not connend.Arc AndAlso connend.Diameter.Equals(p1.Diameter) AndAlso connend.System = p1.System
+						' A neighbour is absorbed only if it is a straight pipe, not yet walked,
+						' with the same Family, Diameter and System as p1; the first mismatch or
+						' open end stops the walk on that side.
+						Do While connend IsNot Nothing AndAlso Not processedPipes.Contains(connend.Handle) AndAlso connend.Family = p1.Family AndAlso Not connend.Arc AndAlso connend.Diameter.Equals(p1.Diameter) AndAlso connend.System = p1.System
 							processedPipes.Add(connend.Handle)
 
 							' conni(i) is the end of connend that the chain arrives at, so the
