@@ -453,7 +453,12 @@ cont:
                         End Try
                     End If
                 Next
-                ss.RemoveSheet(CType(sheet, AcSmSheet))
+                Lock()
+                Try
+                    ss.RemoveSheet(CType(sheet, AcSmSheet))
+                Finally
+                    Unlock()
+                End Try
             End If
 
             sheet = subSetIt.Next
