@@ -80,7 +80,7 @@ Public Class Jobs20Tests
         Assert.Equal({"20000,1000", "19000,1000", pipe, riser}, {Pt(l(elbow), "Position"), Pt(l(riser), "EndPoint"), Link(l(elbow), 0), Link(l(elbow), 1)})
         Run(AddressOf Answer, "HCAD_MIRROR", elbow & " " & riser, "30000,0", "30000,1000", "N")
         l = Listed()
-        Assert.Equal({pipe, elbow}, {Link(l(elbow), 0), Link(l(pipe), 1)})
+        Assert.Equal({pipe, elbow, "0"}, {Link(l(elbow), 0), Link(l(pipe), 1), Link(l(riser), 1)})
 
         Dim m As List(Of String) = Added("HCAD_MIRROR", String.Join(" ", kc, pipe, elbow, riser), "18000,0", "18000,1000", "N")
         Dim me1 As String = m.Single(Function(t) t.Contains("Objects.Elbow)"))

@@ -330,11 +330,12 @@ Public Class WrappersJig
         '----------------
         EraseSource()
 
-        ' Sources that are kept are linked again to the outside pipes DeleteOuterConnections cut;
-        ' erased ones have left m_Wrappers.
-        For Each wrp As Wrapper In m_Wrappers.Values
-            If TypeOf wrp Is PipeSystem Then DirectCast(wrp, PipeSystem).TryReconnect(m_Editor.Document)
-        Next
+        ' Sources that are kept are linked again, as after a move, to the outside pipes
+        ' DeleteOuterConnections cut; erased ones have left m_Wrappers.
+        If m_Wrappers.Count > 0 Then
+            FillHandleWrappers(New Dictionary(Of ObjectId, Wrapper)(m_Wrappers))
+            CheckOuterConnections()
+        End If
 
         Return True
     End Function
