@@ -234,8 +234,9 @@ Public Class Jobs18Tests
     ' too small for it (a message, then Hozzáadás picks the other), on the wet field in
     ' 2 circuits, the second connection's placing first cancelled (the dialog again, and the first
     ' circuit's connection taken away): one group block on _PL_SURFACEHC holding the field, with a
-    ' supply and a return connection (systems 6, 7) per circuit, none left beside it. On the sheet, floor-heating pipes from a manifold's
-    ' outlets end joined at the wet and the dry group's connectors.
+    ' supply and a return connection (systems 6, 7) per circuit, none left beside it. On the sheet,
+    ' floor-heating pipes from a manifold's outlets end joined at the wet and the dry group's
+    ' connectors.
     <Fact>
     Public Sub WallAndCeilingFieldsThenWallHeatingInTwoCircuits()
         Dim room As String = DrawRoom()
